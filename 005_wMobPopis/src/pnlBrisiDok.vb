@@ -1,0 +1,102 @@
+''' <summary>
+''' Panel that clears every count sheet and its lines from the device. It reports where the host
+''' form should go next through BaraIzlez.
+''' </summary>
+Public Class pnlBrisiDok
+    Private bIzlezenStatus As frmGlavna.IzlezniStatusi
+    Private bVoForma As OpstForm
+
+    Public Sub New(ByVal VoForma As OpstForm)
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+        bVoForma = VoForma
+        'Add any initialization after the InitializeComponent() call
+
+        DrugoInic()
+    End Sub
+
+#Region " Vnatresni promenlivi "
+    Private txtOpis As OpstParLblTxt
+    Private txtStatus As OpstParLblTxt
+    Private WithEvents cmdPocni As OpstButtonLok
+    Private WithEvents cmdIzlez As OpstButtonLok
+#End Region
+#Region " Nastani "
+    Public Event BaraIzlez(ByVal IzlStatus As frmGlavna.IzlezniStatusi)
+#End Region
+    Private Sub DrugoInic()
+        txtStatus = New OpstParLblTxt(Me, 52, 10, 190, ResNasi.Daj("status") & ":")
+        txtStatus.Enabled = False
+        txtOpis = New OpstParLblTxt(Me, 52, 35, 180, ResNasi.Daj("pazi") & ":")
+        txtOpis.Enabled = True
+        txtOpis.Height = 100
+        txtOpis.Multiline = True
+        txtOpis.Text = ResNasi.Daj("poraka-brisam-listi")
+        cmdPocni = New OpstButtonLok(Me, 10, 150, 90, 30, "k-brisi")
+        cmdIzlez = New OpstButtonLok(Me, 130, 150, 90, 30, "k-izlez")
+    End Sub
+    Public ReadOnly Property IzlStatus() As frmGlavna.IzlezniStatusi
+        Get
+            Return Me.bIzlezenStatus
+        End Get
+    End Property
+#Region " GotFocusi i ostanato "
+    Private Sub pnlBrisiSe_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.GotFocus
+        cmdIzlez.Focus()
+    End Sub
+#End Region
+#Region " Promena status "
+    Private Sub PorStatus(ByVal Poraka As String)
+        txtStatus.Text = Poraka
+        ' DoEvents lets the status text repaint before the deletion, which runs on the UI thread,
+        ' starts.
+        System.Windows.Forms.Application.DoEvents()
+    End Sub
+#End Region
+#Region " Izlez - nazad "
+    Private Sub cmdIzlez_Kliknat() Handles cmdIzlez.Kliknat
+        RaiseEvent BaraIzlez(frmGlavna.IzlezniStatusi.Kraj)
+    End Sub
+#End Region
+#Region " Pocni so prekontrola "
+    Private Sub cmdPocni_Kliknat() Handles cmdPocni.Kliknat
+        ' Nothing on this panel enables the button again, even after a failure, so a second tap
+        ' cannot start another deletion.
+        cmdPocni.Enabled = False
+        Me.PorStatus("Pocnuvam brisenje")
+        If Me.Izbrisi() Then
+            Me.PorStatus("IZBRISANO")
+            ' NovaLista is sent only on success. On failure the panel stays open with the error
+            ' showing.
+            RaiseEvent BaraIzlez(frmGlavna.IzlezniStatusi.NovaLista)
+        End If
+    End Sub
+    ''' <summary>
+    ''' BazaPopListiCE is cleared first. If that fails, BazaPopisCE is not touched. Any failure or
+    ''' exception returns False, and nothing here rolls back a deletion that already finished.
+    ''' </summary>
+    Private Function Izbrisi() As Boolean
+        Dim bRezultat As Boolean = True
+        Try
+            If Not BazaPopListiCE.BrisiSiteZapisi() Then
+                System.Windows.Forms.MessageBox.Show("Ne se izbrisaa stavki")
+                Return False
+            End If
+            If Not BazaPopisCE.BrisiSiteZapisi() Then
+                Me.PorStatus("Ne se izbrisaa popisni listi")
+                Return False
+            End If
+        Catch myExc As System.Data.SqlServerCe.SqlCeException
+            UnvCE.PrikaziCEGreska(myExc)
+            Return False
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Return False
+        End Try
+        Return bRezultat
+    End Function
+#End Region
+
+End Class
