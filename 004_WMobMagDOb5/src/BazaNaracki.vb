@@ -26,7 +26,7 @@ Public Class BazaNaracki
             MsgBox(objExcep.Message & objExcep.GetType.ToString)
             Call ResetKonekcijaSQL()
         End Try
-        Call ZatvoriServerSQL(, OpcDrziKonekcija)
+        Call ZatvoriServerSQL(False, OpcDrziKonekcija)
         Return JavPodNaracka
     End Function
     Private Shared Sub ParamKlucNar(ByVal MojCmd As SqlCommand, ByVal wKlucNaracki As KlucNaracki)
@@ -292,7 +292,7 @@ Public Class BazaNaracki
             End Try
             Call ResetKonekcijaSQL()
         End Try
-        Call ZatvoriServerSQL(, OpcDrziKonekcija)
+        Call ZatvoriServerSQL(False, OpcDrziKonekcija)
         ' Error text collected by the helpers is shown once, after the connection is released.
         If PorakaPrvaRacka <> "" Then MessageBox.Show(PorakaPrvaRacka)
         Return JavZapisDok

@@ -3,7 +3,7 @@
 ''' "N", KojTipPodatoci "S" and KojTipNumeric "B".
 ''' </summary>
 Public Class DataGridMojColumnStyle
-    Inherits System.Windows.Forms.DataGridColumnStyle
+    Inherits System.Windows.Forms.DataGridTextBoxColumn
 
     Public ImeId As String = ""
     Public DaliSuma As String = "N"

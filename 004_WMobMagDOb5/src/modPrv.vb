@@ -17,7 +17,7 @@ Module modPrv
     Public Passwordot As String = "PASSWORD_PLACEHOLDER"
     Private Kultura As String = "MK"
     Public PatekaKonfig As String = Path.GetDirectoryName( _
-    System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\"
+    System.Reflection.Assembly.GetExecutingAssembly().Location) & "\"
     Public PatekaXml As String = "\wIzves\"
     Public ImeBazaCE As String = "\wmob\wMobMagDob.sdf"
 

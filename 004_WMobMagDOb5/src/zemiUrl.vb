@@ -15,7 +15,7 @@ Public Class zemiUrl
     ''' </summary>
     Public Shared Function GetWebServiceUrl(Optional ByVal Server As Integer = 0) As String
         Try
-            Dim path As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+            Dim path As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
             Dim fn As String = path & "\WebServiceUrl.ini"
 
             Dim myStream As New System.IO.FileStream(fn, _
@@ -55,7 +55,7 @@ Public Class zemiUrl
     Public Shared Function GetFtpServer() As String
         Dim vRes As String = ""
         Try
-            Dim path As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+            Dim path As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
             Dim fn As String = path & "\WebServiceUrl.ini"
 
             Dim myStream As New System.IO.FileStream(fn, _

@@ -19,7 +19,7 @@ Module modPrv
     Public GlavnaForma As frmGlavna
 
     Public PatekaKonfig As String = System.IO.Path.GetDirectoryName( _
-               System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\"
+               System.Reflection.Assembly.GetExecutingAssembly().Location) & "\"
 
     Public PatekaXml As String = "\wIzves\"
     Public ImeBazaCE As String = "\wmob\wMobPopis.sdf"

@@ -7,9 +7,9 @@ Public Class zemiUrl
     Public Shared Function GetWebServiceUrl() As String
         Dim Url As String
         Try
-            ' CodeBase gives the assembly path, so the settings file is found next to the DLL,
+            ' Location gives the assembly path, so the settings file is found next to the DLL,
             ' not in the current directory.
-            Dim sPathExe As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+            Dim sPathExe As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
             Dim sIniFile As String = sPathExe + "\WebServiceUrl.ini"
 
             Dim fs As System.IO.FileStream
@@ -44,7 +44,7 @@ Public Class zemiUrl
 
         Dim Url As String = ""
         Try
-            Dim sPathExe As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+            Dim sPathExe As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
             Dim sIniFile As String = sPathExe + "\WebServiceUrl.ini"
 
             Dim fs As System.IO.FileStream

@@ -1,0 +1,9 @@
+namespace IxroVex.RFID
+{
+	/// <summary>
+	/// A tag found by RfidReaderBase.ScanForAvailableTags.
+	/// </summary>
+	public class RfidTag
+	{
+	}
+}

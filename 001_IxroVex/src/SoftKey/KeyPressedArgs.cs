@@ -1,0 +1,11 @@
+using System;
+
+namespace IxroVex.SoftKey
+{
+	/// <summary>
+	/// Event data of KeyPressedEventHandler.
+	/// </summary>
+	public class KeyPressedArgs : EventArgs
+	{
+	}
+}
