@@ -126,14 +126,13 @@ Partial Public Class frmGlavna
                             End With
                         Next
                         Dim vsb As System.Windows.Forms.VScrollBar
-                        ' Reads private scrollbar fields of the DataGrid by name. If the field is
-                        ' not found, GetField returns Nothing and the GetValue call throws.
-                        vsb = dg.GetType().GetField("m_sbVert", Reflection.BindingFlags.NonPublic Or _
-                          Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField).GetValue(dg)
+                        ' Reads the DataGrid's protected scrollbar properties by name.
+                        vsb = GetType(DataGrid).GetProperty("VertScrollBar", Reflection.BindingFlags.NonPublic Or _
+                          Reflection.BindingFlags.Instance).GetValue(dg, Nothing)
 
                         Dim hsb As System.Windows.Forms.HScrollBar
-                        hsb = dg.GetType().GetField("m_sbHorz", Reflection.BindingFlags.NonPublic Or _
-                                        Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField).GetValue(dg)
+                        hsb = GetType(DataGrid).GetProperty("HorizScrollBar", Reflection.BindingFlags.NonPublic Or _
+                                        Reflection.BindingFlags.Instance).GetValue(dg, Nothing)
                         ' Scrollbars are set back to a fixed 10 pixels instead of being doubled.
                         vsb.Width = 10
                         hsb.Height = 10

@@ -43,6 +43,14 @@ Public Class IfcBarKod
     End If
 
   End Sub
+
+  Public Sub IskluciZrakSkener()
+    myUSI.EnableScanner(False)
+  End Sub
+
+  Public Sub VkluciZrakSkener()
+    myUSI.EnableScanner(True)
+  End Sub
 End Class
 
 Public Class IfcBarKodDalsavan
@@ -177,5 +185,12 @@ Public Class IfcBarKodSymbol
 
   Public Sub DeAktBarKodCitac()
     StopRead()
+  End Sub
+
+  Public Sub ZavrsiBarKodCitac()
+    ' StopRead removes the handler and flushes the queue before the reader objects are disposed.
+    StopRead()
+    MyReader.Dispose()
+    MyReaderData.Dispose()
   End Sub
 End Class

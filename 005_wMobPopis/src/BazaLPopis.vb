@@ -317,7 +317,7 @@ Public Class BazaLPopis
     ''' The key is kept in the p fields so a load with a caller-given key leaves the current key
     ''' untouched.
     ''' </summary>
-    Public Function Podigni(ByVal wIDPopis As Int32, ByVal wBrLista As Int32, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wIDPopis As Int32, ByVal wBrLista As Int32, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pIDPopis = wIDPopis
         pBrojLista = wBrLista
         Return Podigni(False, OpcPostoi, NasaGreska)

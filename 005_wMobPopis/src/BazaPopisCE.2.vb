@@ -7,7 +7,7 @@ Imports System.Data.SqlServerCe
 ''' Cached, lazily prepared queries on ePopis and eKatArt. They follow the same build-once
 ''' pattern as BazaPopListiCE, and CmdInicSite resets them.
 ''' </summary>
-Public Class BazaPopisCE
+Partial Public Class BazaPopisCE
 
 
     Public Shared cmdKartArtZaPopis As SqlCeCommand
@@ -19,9 +19,9 @@ Public Class BazaPopisCE
 
     ''' <summary>
     ''' Sets every command to Nothing so each is rebuilt on next use, picking up the current
-    ''' cn.
+    ''' cn. CmdInicSite in BazaPopisCE.vb calls it.
     ''' </summary>
-    Public Shared Sub CmdInicSite()
+    Private Shared Sub CmdInicSiteDrugi()
         cmdKartArtZaPopis = Nothing
         cmdZemiStrPopNiza = Nothing
         cmdZemiStrPop = Nothing

@@ -2,7 +2,7 @@
 ''' All members are Shared and use the module-level connection cn. Errors are shown to the user and
 ''' reported through the False or -1 return values rather than rethrown.
 ''' </summary>
-Public Class BazaPopisCE
+Partial Public Class BazaPopisCE
 
     ''' <summary>
     ''' Holds one ePopis header row; PopisId is the key that PopListi rows refer to.
@@ -44,6 +44,7 @@ Public Class BazaPopisCE
         cmdBrisiPopis = Nothing
         cmdPreglNaDok = Nothing
         cmdZemiPoslNepraten = Nothing
+        CmdInicSiteDrugi()
 
     End Sub
 

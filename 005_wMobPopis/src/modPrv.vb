@@ -43,6 +43,7 @@ Module modPrv
         BezBKCitac
         SymbolMC70
         SymbolMC50
+        SymbolMC30
     End Enum
     Public Enum PodTipUredi
         Standard
