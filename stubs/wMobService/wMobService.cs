@@ -61,9 +61,7 @@ namespace wMobService
 				reader.ReadToFollowing("Body", Soap);
 				reader.ReadStartElement();
 				reader.MoveToContent();
-				object[] sent = (object[])Serializer(method, false).Deserialize(reader);
-				object[] arguments = new object[method.GetParameters().Length];
-				Array.Copy(sent, arguments, Math.Min(sent.Length, arguments.Length));
+				object[] arguments = (object[])Serializer(method, false).Deserialize(reader);
 				List<object> results = new List<object> { method.Invoke(null, arguments) };
 				foreach (ParameterInfo parameter in method.GetParameters())
 					if (parameter.ParameterType.IsByRef)
