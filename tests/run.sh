@@ -15,7 +15,7 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:97
   sleep 1
 fi
-export WMOB_SQL_PORT=${WMOB_SQL_PORT:-14330}
+export WMOB_SQL_PORT=${WMOB_SQL_PORT:-14330} WMOB_WEB_PORT=${WMOB_WEB_PORT:-14331}
 bash stubs/start.sh "$WMOB_SQL_PORT" "$out/stand-ins.pid" "$out/central.db" >/dev/null
 pids+=($(cat "$out/stand-ins.pid"))
 

@@ -1,0 +1,16 @@
+#!/usr/bin/env bash
+# Starts WMobMagDOb5 as a user would, on the display given (DISPLAY): the central SQL Server
+# stand-in with its try data on 127.0.0.1,PORT (WMOB_SQL_PORT, default 14330), a fresh local
+# database from LokalnaBaza.sql with the try settings (stubs/eKonfig004.sql: no scanner, typed
+# input), Konfig.xml beside the exe naming that database, then the program under mono.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+port=${WMOB_SQL_PORT:-14330}
+dotnet build WMobSuite.slnx -nologo -v q -clp:ErrorsOnly
+bin=$PWD/004_WMobMagDOb5/src/bin/Debug/net48
+run=$(mktemp -d)
+bash stubs/start.sh "$port" "$run/stand-ins.pid" "$run/central.db"
+trap 'kill $(cat "$run/stand-ins.pid") 2>/dev/null || true' EXIT
+sed "s/PORT/$port/" stubs/eKonfig004.sql | cat 004_WMobMagDOb5/src/LokalnaBaza.sql - | sqlite3 "$run/wMobMagDob.sdf"
+echo "<Konfig><ImeBazaSpec>$run/wMobMagDob.sdf</ImeBazaSpec></Konfig>" > "$bin/Konfig.xml"
+MONO_IOMAP=all mono "$bin/WMobMagDOb5.exe"
