@@ -51,3 +51,21 @@ VALUES (1, 1, 'V', '000101', 24, 42, 52, 40, 5, 'A', 0, '', '', 'D', 'D'),
 	(1, 2, 'V', '000102', 20, 26.25, 33, 25, 5, 'A', 0, '', '', 'D', 'D');
 
 INSERT INTO Popis VALUES (1, 1, '2024-03-05 00:00:00', 'Godisen popis', 'D', 'N', 'N', 991, 992, 0, 0, NULL);
+
+-- Taken from the handheld's lists (7 days back): an open order from the dairy (unit 1, type 2, number 8) and
+-- an open receipt from it (type 10, number 13), both from yesterday; an order closed as realised (1-1/55) though its line was not delivered.
+INSERT INTO Naracki VALUES (901, 1, 2, 8, 'N-8', '000201', NULL, date('now', 'localtime', '-1 day') || ' 00:00:00', 0, 0, 30, 0,
+	NULL, 1, 'D', 'D', NULL, 'oper1', datetime('now', 'localtime', '-1 day'), 'N', 'N'),
+	(902, 1, 1, 55, 'N-55', '000202', NULL, '2024-03-01 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D', NULL, 'oper1',
+	'2024-03-01 10:00:00', 'D', 'N');
+INSERT INTO StaNaracki VALUES
+	(901, 1, '000101', 36, 0, 'N', 42, 52, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
+	(901, 2, '000105', 40, 0, 'N', 110, 135, 18, 'B', 0, '', 'kom', NULL, 'D', 'D'),
+	(902, 1, '000102', 10, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D');
+INSERT INTO Dokr (DokrID, Sifra_Oe, Sifra_Dok, Broj_Dok, VlIzl, Sifra_Za, Sifra_Nal, Identif_Br, Opis, Sifra_Kup,
+	Datum_Dok, Uces, Kasa, Rok, Kurs, Toc200, DanDokCena, DanMagCena, Kod_Danok, Sifra_Oper, Datum_Vnes, Realiziran)
+VALUES (901, 1, 10, 13, 'V', '1', 10, 'F-2024-131', 'pak.l. 0', '000201', date('now', 'localtime', '-1 day') || ' 09:00:00',
+	0, 0, 30, 1, 0, 'D', 'D', '', 'oper1', datetime('now', 'localtime', '-1 day'), 'N');
+INSERT INTO Stavr (DokrID, RBr, VlIzl, Sifra_Art, Kolic, DokCena, MagCena, NabCena, POsn, PTar, Uces, ImeMat, EdMera,
+	DanDokCena, DanMagCena)
+VALUES (901, 1, 'V', '000105', 60, 110, 135, 95, 18, 'B', 0, '', '', 'D', 'D');
