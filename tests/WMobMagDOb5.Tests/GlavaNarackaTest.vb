@@ -101,6 +101,17 @@ Public Class GlavaNarackaTest
         Return Poraki
     End Function
 
+    ''' <summary>
+    ''' On the scan tab, types the milk's barcode and Enter; a question is answered No. Returns the messages.
+    ''' </summary>
+    Private Shared Function Skeniraj(ByVal g As frmGlavna) As List(Of String)
+        CType(Del(g, "TabCel"), TabControl).SelectedIndex = 2
+        Dim sken As TextBox = Del(Del(g, "pnlStavki"), "txtFokus")
+        sken.Text = "5310000001018"
+        Return Cekor(Sub() GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(sken, New Object() {New KeyEventArgs(Keys.Enter)}),
+                     Sub(f) f.DialogResult = DialogResult.No)
+    End Function
+
     Private Shared Function Stavki(ByVal g As frmGlavna) As String
         Return String.Join(" ", g.TabelaNar.Rows.Cast(Of DataRow).Select(Function(r) r("Sifra_Art") & "x" & r("Kolic") & "/" & r("Paketi")))
     End Function
@@ -235,24 +246,16 @@ Public Class GlavaNarackaTest
         VoGlavna("",
                  Sub(g, p)
                      ZemiNaracka(p, "1", "56")
-                     Dim Tab As TabControl = Del(g, "TabCel")
-                     Tab.SelectedIndex = 1
-                     Dim nar = Del(g, "pnlNaracki")
-                     CType(Del(nar, "bGridPrik"), DataGrid).Parent.Refresh()
-                     CType(Del(nar, Opcija), RadioButton).PerformClick()
-                     Tab.SelectedIndex = 2
-                     Dim sken As TextBox = Del(Del(g, "pnlStavki"), "txtFokus")
-                     sken.Text = "5310000001018"
-                     Dim Poraki = Cekor(Sub() GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(sken, New Object() {New KeyEventArgs(Keys.Enter)}),
-                                        Sub(f) f.DialogResult = DialogResult.No)
-                     Assert.Equal(If(Prasanje = "", New String() {}, {Prasanje}), Poraki)
+                     CType(Del(g, "TabCel"), TabControl).SelectedIndex = 1
+                     CType(Del(Del(g, "pnlNaracki"), Opcija), RadioButton).PerformClick()
+                     Assert.Equal(If(Prasanje = "", New String() {}, {Prasanje}), Skeniraj(g))
                      Assert.Equal(1, CType(Del(Del(g, "pnlStavki"), "TabStavki"), DataTable).Rows.Count)
                  End Sub)
     End Sub
 
     ''' <summary>
-    ''' Job 13: k-cmd-brisi asks first; Yes clears the order's lines, the customer and the order, No
-    ''' keeps them.
+    ''' Job 13: k-cmd-brisi asks first; Yes clears the order's lines, the scanned items, the customer and
+    ''' the order, No keeps them.
     ''' </summary>
     <Theory>
     <InlineData(DialogResult.Yes, "")>
@@ -261,8 +264,11 @@ Public Class GlavaNarackaTest
         VoGlavna("",
                  Sub(g, p)
                      ZemiNaracka(p, "1", "56")
+                     Skeniraj(g)
+                     CType(Del(g, "TabCel"), TabControl).SelectedIndex = 0
                      Assert.Equal({"Da se ponistat site"}, Cekor(Sub() Pritisni(p, "cmdBrisiDok"), Sub(f) f.DialogResult = Odgovor))
                      Assert.Equal(Ostanuva, Stavki(g))
+                     Assert.Equal(Ostanuva <> "", g.ImaNestoSkenirano)
                      Assert.Equal(Ostanuva <> "", CBool(Del(p, "ImaNaracka")) OrElse g.Sifra_Dob <> "")
                  End Sub)
     End Sub
