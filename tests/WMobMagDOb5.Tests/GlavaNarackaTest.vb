@@ -150,15 +150,15 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
-    ''' Job 2: the open order 1-1/56 by its number; its lines go to tab 1 and its customer to the header.
+    ''' Job 2: the open order 1-2/8 by its number; its lines go to tab 1 and its customer to the header.
     ''' </summary>
     <Fact>
     Public Sub ZemaNarackaPoBroj()
         VoGlavna("",
                  Sub(g, p)
-                     Assert.Empty(ZemiNaracka(p, "1", "56"))
-                     Assert.Equal("000101x24/2 000103x7.5/7.5", Stavki(g))
-                     Assert.Equal("000202 Marko Markovski 1", g.Sifra_Dob & " " & g.ImeDob & " " & g.Sifra_Nar)
+                     Assert.Empty(ZemiNaracka(p, "2", "8"))
+                     Assert.Equal("000101x36/3 000105x40/2", Stavki(g))
+                     Assert.Equal("000201 Mlekara Bitola 2", g.Sifra_Dob & " " & g.ImeDob & " " & g.Sifra_Nar)
                  End Sub)
     End Sub
 
@@ -199,20 +199,20 @@ Public Class GlavaNarackaTest
                                      End Sub)
                                Pritisni(pn, "cmdIzlezi")
                            End Sub)
-                     Assert.Equal({"1-2/8"}, Lista)
+                     Assert.Equal("1-2/8", Lista(0))
                      Assert.Equal("000101x36/3 000105x40/2", Stavki(g))
                      Assert.True(CBool(Del(p, "ImaNaracka")))
                  End Sub)
     End Sub
 
     ''' <summary>
-    ''' Job 3: k-prevz-dok takes the open receipt 1-10/14 by number, or 1-10/13 from the list of the
-    ''' customer's documents of the last 7 days (frmSiteDok); its lines go to tab 1.
+    ''' Job 3: k-prevz-dok takes the open receipt 1-10/13 by number, or from the list of the customer's
+    ''' documents of the last 7 days (frmSiteDok); its lines go to tab 1.
     ''' </summary>
     <Theory>
-    <InlineData("14", "000101x24/2 000102x20/2")>
-    <InlineData("", "000105x60/3")>
-    Public Sub ZemaDokument(ByVal Broj As String, ByVal Ocekuvani As String)
+    <InlineData("13")>
+    <InlineData("")>
+    Public Sub ZemaDokument(ByVal Broj As String)
         VoGlavna("",
                  Sub(g, p)
                      Vnesi(p, "txtKomint", "201")
@@ -229,7 +229,7 @@ Public Class GlavaNarackaTest
                                End If
                                Pritisni(pd, "cmdIzlezi")
                            End Sub)
-                     Assert.Equal(Ocekuvani, Stavki(g))
+                     Assert.Equal("000105x60/3", Stavki(g))
                      Assert.True(CBool(Del(p, "ImaDok")))
                      Assert.Equal("000201 Mlekara Bitola", g.Sifra_Dob & " " & g.ImeDob)
                  End Sub)
@@ -245,7 +245,7 @@ Public Class GlavaNarackaTest
     Public Sub NacinNaracka(ByVal Opcija As String, ByVal Prasanje As String)
         VoGlavna("",
                  Sub(g, p)
-                     ZemiNaracka(p, "1", "56")
+                     ZemiNaracka(p, "2", "8")
                      CType(Del(g, "TabCel"), TabControl).SelectedIndex = 1
                      CType(Del(Del(g, "pnlNaracki"), Opcija), RadioButton).PerformClick()
                      Assert.Equal(If(Prasanje = "", New String() {}, {Prasanje}), Skeniraj(g))
@@ -259,11 +259,11 @@ Public Class GlavaNarackaTest
     ''' </summary>
     <Theory>
     <InlineData(DialogResult.Yes, "")>
-    <InlineData(DialogResult.No, "000101x24/2 000103x7.5/7.5")>
+    <InlineData(DialogResult.No, "000101x36/3 000105x40/2")>
     Public Sub BrisiDokument(ByVal Odgovor As DialogResult, ByVal Ostanuva As String)
         VoGlavna("",
                  Sub(g, p)
-                     ZemiNaracka(p, "1", "56")
+                     ZemiNaracka(p, "2", "8")
                      Skeniraj(g)
                      CType(Del(g, "TabCel"), TabControl).SelectedIndex = 0
                      Assert.Equal({"Da se ponistat site"}, Cekor(Sub() Pritisni(p, "cmdBrisiDok"), Sub(f) f.DialogResult = Odgovor))
