@@ -336,6 +336,7 @@ Public Class pnlOeDokBr
 
         If PomFrm.BrStavki > 0 Then
             PomFrm.ShowDialog()
+            txtOrgEd.Text = PomFrm.Sifra_OE
             txtBrojDok.Text = PomFrm.Broj_Dok
             txtSifraDok.Text = PomFrm.Sifra_Dok
 

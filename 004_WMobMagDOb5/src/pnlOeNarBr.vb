@@ -254,6 +254,7 @@ Public Class pnlOeNarBr
         JaviRaboti(False)
         If NarForm.BrStavki > 0 Then
             NarForm.ShowDialog()
+            txtOrgEd.Text = NarForm.Sifra_OE
             txtBrojNar.Text = NarForm.Broj_Nar
             txtSifraNar.Text = NarForm.Sifra_Nar
             ' The status panel was already hidden above, so the lookup runs without it.

@@ -179,10 +179,12 @@ Public Class GlavaNarackaTest
 
     ''' <summary>
     ''' Job 2 from the list: with the customer chosen, k-prikazi-naracki lists its open orders of the last
-    ''' 7 days (frmSiteNaracki); the chosen one is taken.
+    ''' 7 days (frmSiteNaracki) in the unit typed, or in all units when none is; the chosen one is taken.
     ''' </summary>
-    <Fact>
-    Public Sub ZemaNarackaOdLista()
+    <Theory>
+    <InlineData("1")>
+    <InlineData("")>
+    Public Sub ZemaNarackaOdLista(ByVal OrgEd As String)
         VoGlavna("",
                  Sub(g, p)
                      Vnesi(p, "txtKomint", "201")
@@ -191,6 +193,7 @@ Public Class GlavaNarackaTest
                            Sub(f)
                                If Not TypeOf f Is frmOeNarBr Then Exit Sub
                                Dim pn = Del(f, "pnlOeNarBroj")
+                               CType(Del(pn, "txtOrgEd"), TextBox).Text = OrgEd
                                Cekor(Sub() Pritisni(pn, "cmdPrikaziNaracki"),
                                      Sub(l)
                                          Dim pl = Del(l, "pnlSiteNar")
@@ -207,12 +210,12 @@ Public Class GlavaNarackaTest
 
     ''' <summary>
     ''' Job 3: k-prevz-dok takes the open receipt 1-10/13 by number, or from the list of the customer's
-    ''' documents of the last 7 days (frmSiteDok); its lines go to tab 1.
+    ''' documents of the last 7 days in all units (frmSiteDok); its lines go to tab 1.
     ''' </summary>
     <Theory>
-    <InlineData("13")>
-    <InlineData("")>
-    Public Sub ZemaDokument(ByVal Broj As String)
+    <InlineData("1", "13")>
+    <InlineData("", "")>
+    Public Sub ZemaDokument(ByVal OrgEd As String, ByVal Broj As String)
         VoGlavna("",
                  Sub(g, p)
                      Vnesi(p, "txtKomint", "201")
@@ -220,6 +223,7 @@ Public Class GlavaNarackaTest
                            Sub(f)
                                If Not TypeOf f Is frmOeDokBr Then Exit Sub
                                Dim pd = Del(f, "pnlOeDokBroj")
+                               CType(Del(pd, "txtOrgEd"), TextBox).Text = OrgEd
                                CType(Del(pd, "txtSifraDok"), TextBox).Text = "10"
                                CType(Del(pd, "txtBrojDok"), TextBox).Text = Broj
                                If Broj = "" Then
