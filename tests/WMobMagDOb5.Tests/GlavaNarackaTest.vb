@@ -135,6 +135,24 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
+    ''' Part of a name and a space lists the matching customers (the grid under the field); Enter on a
+    ''' row takes its code and name.
+    ''' </summary>
+    <Fact>
+    Public Sub KomintPoIme()
+        VoGlavna("",
+                 Sub(g, p)
+                     Dim k As TextBox = Del(p, "txtKomint")
+                     k.Text = "mar "
+                     Dim Grid As DataGrid = Del(k, "bMojGrid")
+                     Assert.Equal(2, CType(Grid.DataSource, DataTable).Rows.Count)
+                     Grid.CurrentRowIndex = 1
+                     GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Grid, New Object() {New KeyEventArgs(Keys.Enter)})
+                     Assert.Equal("000202 Marko Markovski", g.Sifra_Dob & " " & g.ImeDob)
+                 End Sub)
+    End Sub
+
+    ''' <summary>
     ''' A blocked customer is refused when ProvDozvKomint is D, and a document type outside
     ''' SifNarDozvZaRab goes back to the configured one.
     ''' </summary>
