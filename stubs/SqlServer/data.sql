@@ -53,7 +53,8 @@ VALUES (1, 1, 'V', '000101', 24, 42, 52, 40, 5, 'A', 0, '', '', 'D', 'D'),
 INSERT INTO Popis VALUES (1, 1, '2024-03-05 00:00:00', 'Godisen popis', 'D', 'N', 'N', 991, 992, 0, 0, NULL);
 
 -- Taken from the handheld's lists (7 days back): an open order from the dairy (unit 1, type 2, number 8) and
--- an open receipt from it (type 10, number 13), both from yesterday; an order closed as realised (1-1/55) though its line was not delivered.
+-- an open receipt from it (type 10, number 13), both from yesterday; an order closed as realised (1-1/55)
+-- though its line was not delivered.
 INSERT INTO Naracki VALUES (901, 1, 2, 8, 'N-8', '000201', NULL, date('now', 'localtime', '-1 day') || ' 00:00:00', 0, 0, 30, 0,
 	NULL, 1, 'D', 'D', NULL, 'oper1', datetime('now', 'localtime', '-1 day'), 'N', 'N'),
 	(902, 1, 1, 55, 'N-55', '000202', NULL, '2024-03-01 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D', NULL, 'oper1',
