@@ -19,10 +19,12 @@ export WMOB_SQL_PORT=${WMOB_SQL_PORT:-14330}
 bash stubs/start.sh "$WMOB_SQL_PORT" "$out/stand-ins.pid" "$out/central.db" >/dev/null
 pids+=($(cat "$out/stand-ins.pid"))
 
+# The label printer is a pseudo-terminal; Debian's Mono 6.8 needs stubs/PtyModem to open one as a serial port.
+gcc -shared -fPIC -o "$out/ptymodem.so" stubs/PtyModem/ptymodem.c -ldl
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 rc=0
 for t in tests/*/bin/Debug/net48/*.Tests.dll; do
-  mono "$runner" "$t" -noappdomain -parallel none -nologo -xml "$out/$(basename "$t").xml" || rc=1
+  LD_PRELOAD="$out/ptymodem.so" mono "$runner" "$t" -noappdomain -parallel none -nologo -xml "$out/$(basename "$t").xml" || rc=1
 done
 python3 - "$out" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET

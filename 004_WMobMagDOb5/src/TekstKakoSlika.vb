@@ -44,7 +44,7 @@ Public Class TekstKakoSlika
             Dim drawFormat As New StringFormat With _
                    {.Alignment = StringAlignment.Near, .LineAlignment = StringAlignment.Near}
 
-            Dim bmp As New System.Drawing.Bitmap(iSirina, iVisina, Imaging.PixelFormat.Format16bppRgb555)
+            Dim bmp As New System.Drawing.Bitmap(iSirina, iVisina, Imaging.PixelFormat.Format24bppRgb)
             Dim gr As Graphics
             gr = System.Drawing.Graphics.FromImage(bmp)
 

@@ -128,7 +128,7 @@ Public Class pnlPratiBrisi
 
         ' The text is converted to a number of days. Compaction runs only when the delete reports
         ' success.
-        If BazaPakListaCE.BrisiPreneseni(Konv.TxtVoInt(txtKolkuDena.Text), False) Then
+        If BazaPakListaCE.BrisiPreneseni(Konv.TxtVoInt(txtKolkuDena.Text), True) Then
             BrisiPoprav = True
         Else
             BrisiPoprav = False

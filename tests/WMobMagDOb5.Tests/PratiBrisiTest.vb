@@ -1,0 +1,48 @@
+Imports WMobMagDOb5
+
+Public Class PratiBrisiTest
+    Private Const Listi As String =
+        "INSERT INTO ePakLista VALUES (1, 901, date('now', '-10 days'), 0, NULL), (1, 902, date('now', '-10 days'), 0, 'D'), (1, 903, date('now'), 0, NULL);" &
+        "INSERT INTO ePakListaStav VALUES (1, 901, '000101', 2, '5310000001018', 1, '', 0, NULL), (1, 902, '000102', 1, '', 1, '', 0, NULL)," &
+        "(1, 903, '000103', 1.5, '', 1, '', 0, NULL);"
+
+    ''' <summary>
+    ''' Tab 5 "k-prati": every list not yet sent goes to the central tables and is marked sent;
+    ''' a list already sent is not sent again.
+    ''' </summary>
+    <Fact>
+    Public Sub PratiGiNeprateniteListi()
+        Dim Baza = NovaBaza()
+        Sqlite3(Baza, Listi)
+        Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakListaStav WHERE Sifra_Art = '000103' AND Kolicina = 1.5")
+        Dim PredListi As Integer = Centralno("SELECT COUNT(*) FROM PakLista")
+        Dim Poraki = SoGlavna(Sub(f)
+                                  Clen(f, "TabCel").SelectedIndex = 5
+                                  CType(Clen(Clen(f, "pnlPrati"), "cmdPrenesi"), Button).PerformClick()
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal(0L, Lokalno(Baza, "SELECT COUNT(*) FROM ePakLista WHERE ePrenesen IS NULL"))
+        Assert.Equal(PredListi + 2, Centralno("SELECT COUNT(*) FROM PakLista"))
+        Assert.Equal(Pred + 1, Centralno("SELECT COUNT(*) FROM PakListaStav WHERE Sifra_Art = '000103' AND Kolicina = 1.5"))
+    End Sub
+
+    ''' <summary>
+    ''' Tab 5 "k-brisi": sent lists older than the days given go, with their lines; lists not yet
+    ''' sent and the newest list stay; the database is compacted and its copy written.
+    ''' </summary>
+    <Fact>
+    Public Sub BrisiStariPrateniIKompaktira()
+        Dim Baza = NovaBaza()
+        Sqlite3(Baza, Listi & "UPDATE ePakLista SET ePrenesen = 'D' WHERE Broj_Pak = 903;")
+        Dim Kopija = IO.Path.Combine(PatekaExe, "wTrgBck.sdf")
+        IO.File.Delete(Kopija)
+        Dim Poraki = SoGlavna(Sub(f)
+                                  Clen(f, "TabCel").SelectedIndex = 5
+                                  CType(Clen(Clen(f, "pnlPrati"), "cmdBrisiStari"), Button).PerformClick()
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal("901,903", Lokalno(Baza, "SELECT group_concat(Broj_Pak) FROM (SELECT Broj_Pak FROM ePakLista ORDER BY 1)"))
+        Assert.Equal("901,903", Lokalno(Baza, "SELECT group_concat(Broj_Pak) FROM (SELECT Broj_Pak FROM ePakListaStav ORDER BY 1)"))
+        Assert.True(IO.File.Exists(Kopija))
+    End Sub
+End Class
