@@ -14,6 +14,7 @@ Partial Public Class frmGlavna
     Private WithEvents pnlPrePec As pnlPrePec
     Private WithEvents pnlPrati As pnlPratiBrisi
     Private WithEvents pnlVerzija As pnlVer
+    Private pnlMeni As pnlGlavnoMeni
     Public Shared SkrijMinimize As Boolean = False
     Private Shared DefKopiiPlista As Int32
     Private Shared DefKopiiFakt As Int32
@@ -88,6 +89,10 @@ Partial Public Class frmGlavna
         DodajPanel((pnlPrati), "k-brisi")
         pnlVerzija = New pnlVer(Me)
         DodajPanel((pnlVerzija), "k-i-tek-ver")
+        pnlPrePec = New pnlPrePec(Me)
+        DodajPanel((pnlPrePec), "k-prepecati")
+        pnlMeni = New pnlGlavnoMeni(Me)
+        DodajPanel((pnlMeni), "k-i-meni")
 
         PorakaAzurLok = New JaviPor(JaviPor.OpasNivo.AzurLokalnaBaza, Me, JaviPor.JaviDodOpc.Nisto)
         PorakaAzurServer = New JaviPor(JaviPor.OpasNivo.AzurNaServer, Me, JaviPor.JaviDodOpc.Nisto)
@@ -215,6 +220,9 @@ Partial Public Class frmGlavna
             PotvrdiDokCel()
         End If
     End Sub
+    Private Sub pnlVerzija_BaraIzlez(ByVal IzlStatus As IzlezniStatusi) Handles pnlVerzija.BaraIzlez
+        If IzlStatus = IzlezniStatusi.Kraj Then Me.Close()
+    End Sub
 #End Region
 #Region "== Napolni ..."
     Public Sub NapolniNar(ByVal wStavkiNar() As BazaNaracki.StavkiNar)
@@ -326,6 +334,8 @@ Partial Public Class frmGlavna
             pnlFakt.FokusPrv()
         ElseIf KojPanel = 4 Then
             pnlSpor.FokusPrv()
+        ElseIf KojPanel = 8 Then
+            pnlMeni.FokusPrv()
         Else
 
         End If

@@ -179,7 +179,7 @@ Public Class pnlIzberiDok
         ' The style applies only when MappingName equals the bound table's name. Otherwise the
         ' grid falls back to its default columns.
         stil.MappingName = BazaPakListaCE.ImeTabelaVoDataSet
-        DodajStilKolona("Sifra_Oe", "krt-org-ed", 30, stil)
+        DodajStilKolona("Sifra_Oe", "k-krt-org-ed", 30, stil)
         DodajStilKolona("Broj_Pak", "k-broj", 40, stil)
         DodajStilKolona("Datum", "k-datum", 80, stil)
 
