@@ -103,9 +103,9 @@ Partial Public Class pnlZemiVer
                 If sFile.ToLower.EndsWith(".sql") Then
                     IzvrsiSQL(sFile)
                 Else
-                    Dim sDestFile As String = PatekaKonfig + sFile.Replace("\Temp\", "")
+                    Dim sDestFile As String = PatekaKonfig + Path.GetFileName(sFile)
                     If sFile.ToLower.EndsWith(".xml") Then
-                        sDestFile = PatekaXml + sFile.Replace("\Temp\", "")
+                        sDestFile = PatekaXml + Path.GetFileName(sFile)
                     End If
 
                     Dim FajlovShifnata As FileInfo = New FileInfo(sFile)

@@ -11,7 +11,8 @@ Module Rabota
     Public Function SoGlavna(ByVal Cekor As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
         Dim Glavna As frmGlavna = Nothing
         Dim Zapocnat As Boolean = False
-        Return SoProzorci(AddressOf modPrv.Main,
+        Dim Greska As Exception = Nothing
+        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
                           Sub(f)
                               If TypeOf f Is frmGlavna Then
                                   Glavna = f
@@ -20,7 +21,11 @@ Module Rabota
                                   Zapocnat = True
                                   f.DialogResult = DialogResult.No
                                   Glavna.BeginInvoke(New MethodInvoker(Sub()
-                                                                           Cekor(Glavna)
+                                                                           Try
+                                                                               Cekor(Glavna)
+                                                                           Catch ex As Exception
+                                                                               Greska = ex
+                                                                           End Try
                                                                            Glavna.Close()
                                                                        End Sub))
                               Else
@@ -28,6 +33,8 @@ Module Rabota
                                   If TypeOf f Is MsgKraj AndAlso f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.Yes
                               End If
                           End Sub)
+        If Greska IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Greska).Throw()
+        Return Poraki
     End Function
 
     ''' <summary>A private field or WithEvents member of a screen.</summary>
