@@ -63,6 +63,7 @@ Public Class MeniTest
         Sqlite3(Baza, "INSERT INTO ePakLista VALUES (1, 901, date('now'), 0, 'D'), (1, 902, date('now'), 0, NULL);" &
                 "INSERT INTO ePakListaStav VALUES (1, 901, '000101', 2, '', 1, '', 0, NULL), (1, 902, '000102', 3, '', 1, '', 0, NULL), (1, 902, '000103', 1.5, '', 2, '', 0, NULL);")
         Dim Greska As Exception = Nothing
+        Dim Naslov As String = ""
         Dim Poraki = SoGlavna(Sub(f)
                                   Clen(f, "TabCel").SelectedIndex = 7
                                   Try
@@ -74,12 +75,14 @@ Public Class MeniTest
                               Sub(p)
                                   If TypeOf p Is frmIzberiDok Then
                                       Dim Mreza = CType(Clen(Clen(p, "pnlDok"), "bGridPrik"), DataGrid)
+                                      Naslov = Mreza.TableStyles(0).GridColumnStyles(0).HeaderText
                                       Mreza.CurrentRowIndex = 1
                                       GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Mreza, {New KeyEventArgs(Keys.Enter)})
                                   End If
                               End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
         Assert.Equal({"000101"}, PecDok.StavkiSite.Select(Function(s) s.Sifra_Art.Trim))
-        Assert.True(TypeOf Greska Is DllNotFoundException, Greska.ToString())
+        Assert.Equal("Org.ed.", Naslov)
+        Assert.IsType(Of DllNotFoundException)(Greska)
     End Sub
 End Class
