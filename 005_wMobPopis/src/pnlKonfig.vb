@@ -67,7 +67,7 @@ Partial Public Class pnlKonfig
         Me.Controls.Add(cbKultura)
         imgLst = New ImageList
         ' Image order must match the combo item order and the codes in KojJazik and
-        ' PostaviCombo: 0 = MK, 1 = AN, 2 = AL.
+        ' PostaviCombo: 0 = MK, 1 = EN, 2 = AL.
         Try
             With imgLst
                 .ImageSize = New System.Drawing.Size(16, 11)
@@ -135,7 +135,7 @@ Partial Public Class pnlKonfig
         Select Case Kultura
             Case "MK"
                 cbKultura.SelectedIndex = 0 : PostaviZname(0)
-            Case "AN"
+            Case "EN"
                 cbKultura.SelectedIndex = 1 : PostaviZname(1)
             Case "AL"
                 cbKultura.SelectedIndex = 2 : PostaviZname(2)
@@ -228,7 +228,7 @@ Partial Public Class pnlKonfig
         Dim wJazik As String = "MK"
         Select Case cbKultura.SelectedIndex
             Case 0 : wJazik = "MK"
-            Case 1 : wJazik = "AN"
+            Case 1 : wJazik = "EN"
             Case 2 : wJazik = "AL"
             ' No selection falls back to "MK".
             Case Else : wJazik = "MK"

@@ -1,0 +1,35 @@
+Imports wMobPopis
+
+Public Class StartTest
+    ''' <summary>
+    ''' Sub Main reads the settings from the local database and opens the main screen on the open
+    ''' count list: its number and description in the header, its lines on the items tab, the menu
+    ''' tab; texts from the resource file.
+    ''' </summary>
+    <Fact>
+    Public Sub MainCitaPostavkiIOtvoraOtvorenaLista()
+        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
+        Dim Baza = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql", PatekaExe)
+        Sqlite3(Baza, "INSERT INTO eKatart (Sifra_Art, ImeArt, ImaKomerc) VALUES ('000101', 'Sok jabolko', 1);" &
+                "INSERT INTO ePopis VALUES (1, 7, '2026-01-05', 'Magacin', 0, 'N', 3);" &
+                "INSERT INTO ePopListi VALUES (1, 7, '000101', 4, 3, 1);")
+        Dim Jazicinja As New List(Of String), Lista As String = "", Stavki As DataTable = Nothing
+        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
+                                Sub(f)
+                                    If TypeOf f Is frmGlavna Then
+                                        Dim tc = f.Controls.OfType(Of TabControl)().Single()
+                                        Jazicinja.AddRange(tc.TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
+                                        Dim g As frmGlavna = f
+                                        Lista = g.Broj_Lista & " " & g.Opis
+                                        Stavki = g.tblStavkitePopListi
+                                    End If
+                                End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal(modPrv.KoiUredi.BezBKCitac, modPrv.KojUred)
+        Assert.Equal("1", modPrv.TekovnaOrgEd)
+        Assert.Equal({ResNasi.Daj("krt-pop"), ResNasi.Daj("krt-art"), "File"}, Jazicinja)
+        Assert.Equal("Popis", Jazicinja(0))
+        Assert.Equal("7 Magacin", Lista)
+        Assert.Equal("000101 Sok jabolko 4", Stavki.Rows(0)("Sifra_Art") & " " & Stavki.Rows(0)("ImeArt") & " " & Stavki.Rows(0)("Kolic"))
+    End Sub
+End Class
