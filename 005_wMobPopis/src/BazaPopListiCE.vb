@@ -427,6 +427,30 @@ Public Class BazaPopListiCE
     End Function
 
     ''' <summary>
+    ''' Moves the lines after Rbr up by one, as the grid does when a row is removed.
+    ''' </summary>
+    Public Shared Function PomestiRbr(ByVal Sifra_Oe As String, ByVal Broj_Lista As String, ByVal Rbr As Integer) As Boolean
+        Dim RezultatMetod As Boolean = False
+        Dim cmdPomesti As New SqlCeCommand
+        With cmdPomesti
+            .Connection = cn
+            .CommandType = CommandType.Text
+            .CommandText = "Update ePopListi Set Rbr = Rbr - 1 Where Sifra_Oe = ? and Broj_Lista = ? and Rbr > ?"
+            .Parameters.Add("Sifra_Oe", TxtVoInt(Sifra_Oe))
+            .Parameters.Add("Broj_Lista", TxtVoInt(Broj_Lista))
+            .Parameters.Add("Rbr", Rbr)
+            Try
+                .ExecuteNonQuery()
+                RezultatMetod = True
+            Catch sqlExc As SqlCeException
+                PrikaziCEGreska(sqlExc)
+            End Try
+        End With
+        cmdPomesti.Dispose()
+        Return RezultatMetod
+    End Function
+
+    ''' <summary>
     ''' Empties ePopListi for all units and lists. A new command is made for each call and
     ''' disposed afterwards, so nothing stays cached.
     ''' </summary>

@@ -13,6 +13,7 @@ Public Class BazaSiteCE
         BazaKonfigCE.CmdInicSite()
         BazaBrDokCE.CmdInicSite()
         BazaPopisCE.CmdInicSite()
+        BazaABarKodCE.CmdInicSite()
 
 
     End Sub

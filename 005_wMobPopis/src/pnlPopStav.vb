@@ -391,6 +391,8 @@ Public Class pnlPopStav
                 Tran = cn.BeginTransaction()
                 BazaPopListiCE.BrisiPopListiEdnoOs(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, _
                                                     bTekovnaStavka + 1)
+                ' The lines after it move up one, as their grid rows do, so Rbr stays row + 1.
+                BazaPopListiCE.PomestiRbr(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, bTekovnaStavka + 1)
 
                 Tran.Commit()
             Else

@@ -21,7 +21,7 @@ namespace Microsoft.WindowsCE.Forms
 		public MessageWindow()
 		{
 			sink = new Sink(this);
-			sink.CreateHandle(new CreateParams());
+			sink.CreateHandle(new CreateParams { Caption = "" });
 		}
 
 		public IntPtr Hwnd { get { return sink.Handle; } }
