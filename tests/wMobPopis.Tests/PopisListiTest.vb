@@ -1,0 +1,356 @@
+Imports System.Reflection
+Imports wMobPopis
+
+''' <summary>
+''' The count-list jobs run from the main screen as a user does (typed input where the scanner would
+''' read), and the rules they rest on: barcode forms, list numbering, packages and quantities.
+''' </summary>
+Public Class PopisListiTest
+    Private Const Skrieno As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+    Private Const Katalog As String =
+        "INSERT INTO eKatart (Sifra_Art, ImeArt, ImaKomerc, Nom) VALUES ('000101', 'Sok jabolko', 1, '3870000000017'), " &
+        "('000102', 'Sok portokal', 12, ''), ('012345', 'Sirenje', 1, '');" &
+        "INSERT INTO eABarKod VALUES ('000102', '5310000001018'), ('000101', 'P5310000009999');"
+
+    Private Shared Function NovaBaza(Optional ByVal Sql As String = "") As String
+        Dim Baza = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql",
+                                   IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location))
+        Sqlite3(Baza, Katalog & Sql)
+        Return Baza
+    End Function
+
+    ''' <summary>Rows of a query on the local database, "|" between columns and ";" between rows.</summary>
+    Private Shared Function Citaj(ByVal Baza As String, ByVal Sql As String) As String
+        Dim pi As New ProcessStartInfo("sqlite3", """" & Baza & """ """ & Sql & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(pi)
+            Return p.StandardOutput.ReadToEnd().Trim().Replace(vbLf, ";")
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Sub Main starts; Cekor runs on the main screen once it shows (its own windows go to Odgovor),
+    ''' then the main screen closes.
+    ''' </summary>
+    Private Shared Function SoGlavna(ByVal Cekor As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
+        Return SoProzorci(AddressOf modPrv.Main,
+                          Sub(f)
+                              If TypeOf f Is frmGlavna Then
+                                  Dim Gotovo As Boolean = False
+                                  AddHandler f.FormClosing, Sub(s, e) e.Cancel = Not Gotovo
+                                  f.BeginInvoke(New MethodInvoker(Sub()
+                                                                      Try
+                                                                          Pumpaj()
+                                                                          Cekor(f)
+                                                                      Finally
+                                                                          Gotovo = True
+                                                                          f.Close()
+                                                                      End Try
+                                                                  End Sub))
+                              ElseIf Odgovor IsNot Nothing Then
+                                  Odgovor(f)
+                              End If
+                          End Sub)
+    End Function
+
+    Private Shared Function Pole(ByVal Objekt As Object, ByVal Ime As String) As Object
+        Dim t As Type = Objekt.GetType()
+        Do Until t.GetField(Ime, Skrieno) IsNot Nothing
+            t = t.BaseType
+        Loop
+        Return t.GetField(Ime, Skrieno).GetValue(Objekt)
+    End Function
+
+    ''' <summary>Lets the screen's timers and focus changes run.</summary>
+    Private Shared Sub Pumpaj()
+        For i = 1 To 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Next
+    End Sub
+
+    Private Shared Sub Kluc(ByVal Kontrola As Control, ByVal k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Skrieno).Invoke(Kontrola, {New KeyEventArgs(k)})
+        Pumpaj()
+    End Sub
+
+    Private Shared Sub Znak(ByVal Kontrola As Control, ByVal c As Char)
+        GetType(Control).GetMethod("OnKeyPress", Skrieno).Invoke(Kontrola, {New KeyPressEventArgs(c)})
+        Pumpaj()
+    End Sub
+
+    Private Shared Function Fokus(ByVal Kontrola As Control) As Control
+        If Kontrola.Focused Then Return Kontrola
+        For Each d As Control In Kontrola.Controls
+            Dim f = Fokus(d)
+            If f IsNot Nothing Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Types each text into the box that has the focus and presses Enter, as the user does; "" only
+    ''' presses Enter.
+    ''' </summary>
+    Private Shared Sub Vnesi(ByVal g As frmGlavna, ByVal ParamArray Teksti() As String)
+        For Each t In Teksti
+            Dim f = Fokus(g)
+            If t <> "" Then f.Text = t
+            Kluc(f, Keys.Enter)
+        Next
+    End Sub
+
+    Private Shared Sub Meni(ByVal g As frmGlavna, ByVal Kod As String)
+        For Each mi As MeniMdiOpcija In CType(Pole(Pole(g, "_pnlMeni"), "_MoeMeni"), ContextMenu).MenuItems
+            If mi.KodOpcija = Kod Then mi.PerformClick()
+        Next
+    End Sub
+
+    Private Shared Sub Stavki(ByVal g As frmGlavna)
+        CType(Pole(g, "_TabCel"), TabControl).SelectedIndex = 1
+        Pumpaj()
+    End Sub
+
+    ''' <summary>
+    ''' Job 1: with no open list the header offers list 1 as new; a description and a counted item
+    ''' store it with its line; "new list" then goes on with the same open list.
+    ''' </summary>
+    <Fact>
+    Public Sub NovaListaSeZacuvuvaIProdolzuva()
+        Dim Baza = NovaBaza()
+        Dim Glava As String = "", Ponatamu As String = ""
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Glava = g.Broj_Lista & " " & g.SostMask.ToString
+                                  Dim Opis As Control = Pole(Pole(g, "_pnlGlava"), "_txtIdentifBr")
+                                  Opis.Text = "Magacin A"
+                                  Znak(Opis, "."c)
+                                  Vnesi(g, "101", "3")
+                                  CType(Pole(Pole(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
+                                  Ponatamu = g.Broj_Lista & " " & g.Opis & " " & g.tblStavkitePopListi.Rows(0)("Kolic").ToString
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal("1 DefiniranNov", Glava)
+        Assert.Equal("1|1|Magacin A|0|N", Citaj(Baza, "SELECT Sifra_Oe, Broj_Lista, Opis, Br_Pec, Prenesen FROM ePopis"))
+        Assert.Equal("1|1|000101|3|1", Citaj(Baza, "SELECT Sifra_Oe, Broj_Lista, Sifra_Art, Kolic, Rbr FROM ePopListi"))
+        Assert.Equal("1 Magacin A 3", Ponatamu)
+    End Sub
+
+    ''' <summary>
+    ''' Job 2: "*" opens the lists; 0 and 1 mark the list under the cursor not sent / sent, and
+    ''' choosing one brings its header and lines (a sent list read-only).
+    ''' </summary>
+    <Fact>
+    Public Sub IzberiListaIOznaciPratena()
+        Dim Baza = NovaBaza("INSERT INTO ePopis VALUES (1, 5, '2026-01-05', 'Prva', 0, 'D', 1), (1, 6, '2026-01-06', 'Vtora', 0, 'N', 2);" &
+                            "INSERT INTO ePopListi VALUES (1, 5, '000101', 9, 1, 1), (1, 6, '000102', 4, 2, 1);")
+        Dim Izbrana As String = ""
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Znak(Pole(Pole(g, "_pnlGlava"), "_txtIdentifBr"), "*"c)
+                                  Dim Art As TextBox = Pole(Pole(g, "_pnlStavki"), "_txtBrzArt")
+                                  Izbrana = g.Broj_Lista & " " & g.Opis & " " & g.Prenesen & " " & CType(Pole(g, "_TabCel"), TabControl).SelectedIndex &
+                                            " " & g.tblStavkitePopListi.Rows(0)("Sifra_Art").ToString & " " & Art.ReadOnly
+                              End Sub,
+                              Sub(f)
+                                  If TypeOf f Is frmIzberiDok Then
+                                      Dim Lista As DataGrid = Pole(Pole(f, "_pnlDok"), "_bGridPrik")
+                                      Lista.CurrentRowIndex = 1
+                                      Znak(Lista, "0"c)
+                                      Lista.CurrentRowIndex = 0
+                                      Znak(Lista, "1"c)
+                                      GetType(Control).GetMethod("OnKeyUp", Skrieno).Invoke(Lista, {New KeyEventArgs(Keys.Enter)})
+                                  End If
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal("5|N;6|D", Citaj(Baza, "SELECT Broj_Lista, Prenesen FROM ePopis ORDER BY Broj_Lista"))
+        Assert.Equal("6 Vtora D 1 000102 True", Izbrana)
+    End Sub
+
+    ''' <summary>
+    ''' Job 3: items typed by code, by part of the name, by barcode ("*" + barcode) and by an in-store
+    ''' weight barcode, a package count; an unknown code is not taken.
+    ''' </summary>
+    <Fact>
+    Public Sub StavkiPoSifraImeIBarKod()
+        Dim Baza = NovaBaza()
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Stavki(g)
+                                  Vnesi(g, "101", "3", "*2012345012505", "", "*jab", "2", "*5310000001018", "5",
+                                        "Sok p", "2", "999", "4")
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal("000101|3|1;012345|1.25|2;000101|2|3;000102|5|4;000102|24|5",
+                     Citaj(Baza, "SELECT Sifra_Art, Kolic, Rbr FROM ePopListi ORDER BY Rbr"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 3: quantity 0 or the delete button removes a line; the lines after it keep their order,
+    ''' each stored once, when the user walks back over them.
+    ''' </summary>
+    <Fact>
+    Public Sub Kolicina0IBrisiBrisatStavka()
+        Dim Baza = NovaBaza()
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Stavki(g)
+                                  Vnesi(g, "101", "1", "12345", "2", "101", "3", "102", "4")
+                                  Dim Art As Control = Pole(Pole(g, "_pnlStavki"), "_txtBrzArt")
+                                  Kluc(Art, Keys.Up)
+                                  Kluc(Art, Keys.Up)
+                                  Kluc(Art, Keys.Up)
+                                  Vnesi(g, "", "0")
+                                  Kluc(Art, Keys.Up)
+                                  CType(Pole(Pole(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
+                                  Pumpaj()
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal("000101|3|1;000102|48|2", Citaj(Baza, "SELECT Sifra_Art, Kolic, Rbr FROM ePopListi ORDER BY Rbr"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 7: the unit and the last list number are stored; a new list takes the next number.
+    ''' </summary>
+    <Fact>
+    Public Sub OrgEdinicaIBrojNaLista()
+        Dim Baza = NovaBaza()
+        Dim Ponudeno As Integer
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Meni(g, "m-oe-dok")
+                                  CType(Pole(Pole(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
+                                  Ponudeno = g.Broj_Lista
+                              End Sub,
+                              Sub(f)
+                                  If TypeOf f Is frmTekOeDok Then
+                                      Dim p = Pole(f, "_pnlTekOeDok")
+                                      CType(Pole(p, "txtOrgEd"), TextBox).Text = "2"
+                                      CType(Pole(p, "txtDok"), TextBox())(0).Text = "40"
+                                      CType(Pole(p, "_cmdPotvrdi"), Button).PerformClick()
+                                  End If
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal("2|40|40", Citaj(Baza, "SELECT Sifra_Oe, Poc_Broj, Broj_Dok FROM eBrDok"))
+        Assert.Equal("2", modPrv.TekovnaOrgEd)
+        Assert.Equal(41, Ponudeno)
+    End Sub
+
+    ''' <summary>
+    ''' Job 8: the settings are stored, and English, once chosen, is the language at the next start.
+    ''' </summary>
+    <Fact>
+    Public Sub PostavkiSeZacuvuvaat()
+        Dim Baza = NovaBaza()
+        Dim Poraki = SoGlavna(Sub(g) Meni(g, "m-konfig"),
+                              Sub(f)
+                                  If TypeOf f Is frmKonfig Then
+                                      Dim p = Pole(f, "_pnlTekKonfig")
+                                      CType(Pole(p, "txtKojP"), TextBox).Text = "P"
+                                      CType(Pole(p, "txtMakStrana"), TextBox).Text = "D"
+                                      CType(Pole(p, "_chkKom"), CheckBox).Checked = True
+                                      CType(Pole(p, "_chkDaliPakuv"), CheckBox).Checked = False
+                                      CType(Pole(p, "_cbKultura"), ComboBox).SelectedIndex = 1
+                                      ' Confirming shows the restart notice, a window of its own.
+                                      f.BeginInvoke(New MethodInvoker(AddressOf CType(Pole(p, "_cmdPotvrdi"), Button).PerformClick))
+                                  End If
+                              End Sub)
+        Assert.Equal(1, Poraki.Count)
+        Assert.Equal("P|D|1|N|EN", Citaj(Baza, "SELECT KojP, MakStrana, Kom, Dali_Pakuv, Jazik FROM eKonfig"))
+        SoGlavna(Sub(g)
+                 End Sub)
+        Assert.Equal("EN", modPrv.Kultura)
+    End Sub
+
+    ''' <summary>
+    ''' Job 12: on a Dalsavan or Symbol handheld a scan in the item box brings the item (here one
+    ''' counted in packages of 12), and the count is stored.
+    ''' </summary>
+    <Theory>
+    <InlineData("P", "_bBarKodDalsavan", "_Scanner1")>
+    <InlineData("S", "_bBarKodSymbol", "MyReader")>
+    Public Sub SkenerCitaStavka(ByVal Ured As String, ByVal Citac As String, ByVal Skener As String)
+        Dim Baza = NovaBaza("UPDATE eKonfig SET pocket_pc = '" & Ured & "';")
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Stavki(g)
+                                  Dim s = Pole(Pole(modPrv.MojBarKod, Citac), Skener)
+                                  s.GetType().GetMethod("Scan").Invoke(s, {"5310000001018"})
+                                  Pumpaj()
+                                  Vnesi(g, "3")
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal("000102|36", Citaj(Baza, "SELECT Sifra_Art, Kolic FROM ePopListi"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 12: on a Unitech handheld the main screen needs USI.dll, which can't be had here: Sub
+    ''' Main says so and no main screen opens.
+    ''' </summary>
+    <Fact>
+    Public Sub UnitechBaraUsiDll()
+        NovaBaza("UPDATE eKonfig SET pocket_pc = '';")
+        Dim Glavna As Boolean = False
+        Dim Poraki = SoGlavna(Sub(g) Glavna = True)
+        Assert.False(Glavna)
+        Assert.Contains(Poraki, Function(p) p.Contains("Sub Main: USI.dll"))
+    End Sub
+
+    ''' <summary>
+    ''' What a read code becomes in the item box (pnlPopStav.ProcitanKodArt): a barcode in the
+    ''' catalogue or the barcode table, one stored as "P" + barcode, an item code, an in-store weight
+    ''' barcode ("2", item code, weight in grams) that also fills the quantity; an unknown code is
+    ''' refused, or taken as it is when unknown codes are allowed.
+    ''' </summary>
+    <Theory>
+    <InlineData("N", "3870000000017", "000101 0", "")>
+    <InlineData("N", "5310000001018", "000102 0", "")>
+    <InlineData("N", "5310000009999", "000101 0", "")>
+    <InlineData("N", "012345", "012345 0", "")>
+    <InlineData("N", "2012345012505", "012345 1.25", "")>
+    <InlineData("N", "2999999012505", " 0", "wMobPopis: Artikl so bar-kod 2999999012505 ne postoi")>
+    <InlineData("D", "2999999012505", "\\2999999012505 0", "")>
+    Public Sub ProcitanKodVoStavka(ByVal Nepoznati As String, ByVal Kod As String, ByVal Stavka As String, ByVal Poraka As String)
+        NovaBaza("UPDATE eKonfig SET PrimiNepoznatiSifri = '" & Nepoznati & "';")
+        Dim Procitano As String = ""
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Stavki(g)
+                                  Dim p As pnlPopStav = Pole(g, "_pnlStavki")
+                                  p.ProcitanKodArt(Kod)
+                                  Pumpaj()
+                                  Procitano = CType(Pole(p, "_txtBrzArt"), TextBox).Text & " " & CType(Pole(p, "_txtKolic"), TextBox).Text
+                              End Sub)
+        Assert.Equal(Poraka, String.Join(vbLf, Poraki))
+        Assert.Equal(Stavka, Procitano)
+    End Sub
+
+    ''' <summary>
+    ''' Numbering of a new list: after the highest list kept and after the unit's last number,
+    ''' whichever is higher; an open (not sent) list is taken up instead.
+    ''' </summary>
+    <Theory>
+    <InlineData("", 1)>
+    <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 41, '2026-01-05', '', 0, 'D', 1);", 58)>
+    <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 60, '2026-01-05', '', 0, 'D', 1);", 61)>
+    <InlineData("INSERT INTO ePopis VALUES (1, 8, '2026-01-05', '', 0, 'N', 1), (1, 9, '2026-01-05', '', 0, 'D', 2);", 8)>
+    Public Sub BrojNaNovaLista(ByVal Sql As String, ByVal Broj As Integer)
+        NovaBaza(Sql)
+        Dim Ponudeno As Integer
+        SoGlavna(Sub(g) Ponudeno = g.Broj_Lista)
+        Assert.Equal(Broj, Ponudeno)
+    End Sub
+
+    ''' <summary>
+    ''' Packages and quantities (Dali_Pakuv D: packages for items packed by more than one, P: always,
+    ''' N: never): quantity = packages x pack size; a part package asks for the quantity itself.
+    ''' </summary>
+    <Theory>
+    <InlineData("D", "102", "2", "24")>
+    <InlineData("D", "102", "1.5|20", "20")>
+    <InlineData("D", "101", "7", "7")>
+    <InlineData("N", "102", "7", "7")>
+    <InlineData("P", "101", "3|", "3")>
+    Public Sub PakuvanjeIKolicina(ByVal DaliPakuv As String, ByVal Artikl As String, ByVal Vnes As String, ByVal Kolic As String)
+        Dim Baza = NovaBaza("UPDATE eKonfig SET Dali_Pakuv = '" & DaliPakuv & "';")
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Stavki(g)
+                                  Vnesi(g, Artikl)
+                                  Vnesi(g, Vnes.Split("|"c))
+                              End Sub)
+        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal(Kolic, Citaj(Baza, "SELECT Kolic FROM ePopListi"))
+    End Sub
+End Class
