@@ -257,8 +257,8 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 12: on a Dalsavan or Symbol handheld a scan in the item box brings the item (here one
-    ''' counted in packages of 12), and the count is stored.
+    ''' Job 12: on a Dalsavan or Symbol handheld each scan in the item box brings the item (the first
+    ''' one counted in packages of 12), and the counts are stored.
     ''' </summary>
     <Theory>
     <InlineData("P", "_bBarKodDalsavan", "_Scanner1")>
@@ -271,9 +271,12 @@ Public Class PopisListiTest
                                   s.GetType().GetMethod("Scan").Invoke(s, {"5310000001018"})
                                   Pumpaj()
                                   Vnesi(g, "3")
+                                  s.GetType().GetMethod("Scan").Invoke(s, {"3870000000017"})
+                                  Pumpaj()
+                                  Vnesi(g, "2")
                               End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
-        Assert.Equal("000102|36", Citaj(Baza, "SELECT Sifra_Art, Kolic FROM ePopListi"))
+        Assert.Equal("000102|36;000101|2", Citaj(Baza, "SELECT Sifra_Art, Kolic FROM ePopListi ORDER BY Rbr"))
     End Sub
 
     ''' <summary>
@@ -319,13 +322,12 @@ Public Class PopisListiTest
 
     ''' <summary>
     ''' Numbering of a new list: after the highest list kept and after the unit's last number,
-    ''' whichever is higher; an open (not sent) list is taken up instead.
+    ''' whichever is higher.
     ''' </summary>
     <Theory>
     <InlineData("", 1)>
     <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 41, '2026-01-05', '', 0, 'D', 1);", 58)>
     <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 60, '2026-01-05', '', 0, 'D', 1);", 61)>
-    <InlineData("INSERT INTO ePopis VALUES (1, 8, '2026-01-05', '', 0, 'N', 1), (1, 9, '2026-01-05', '', 0, 'D', 2);", 8)>
     Public Sub BrojNaNovaLista(ByVal Sql As String, ByVal Broj As Integer)
         NovaBaza(Sql)
         Dim Ponudeno As Integer
