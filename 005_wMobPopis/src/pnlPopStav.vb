@@ -1037,6 +1037,8 @@ Public Class pnlPopStav
     Private Sub txtBrzArt_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrzArt.Validated
         Dim BarKodot As String
         If IfcBarKodUnv.ProveriIscistiBarKodTextBox(txtBrzArt.Text, BarKodot) Then
+            ' The item it finds is not loaded yet: the last item's pack size must not place its quantity.
+            txtBrzArt.ImaKomerc = 0
             If Not txtBrzArt.ProcitanKod(BarKodot) Then     'pominuvame  bara kod shop
                 txtBrzArt.Text = ""
                 txtBrzArt.OpisPole = ""

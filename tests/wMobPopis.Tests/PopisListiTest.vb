@@ -173,11 +173,11 @@ Public Class PopisListiTest
         Dim Baza = NovaBaza()
         Dim Poraki = SoGlavna(Sub(g)
                                   Stavki(g)
-                                  Vnesi(g, "101", "3", "*2012345012505", "", "*jab", "2", "*5310000001018", "5",
-                                        "Sok p", "2", "999", "4")
+                                  Vnesi(g, "101", "3", "*jab", "2", "*5310000001018", "5", "Sok p", "2",
+                                        "*2012345012505", "", "999", "4")
                               End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
-        Assert.Equal("000101|3|1;012345|1.25|2;000101|2|3;000102|5|4;000102|24|5",
+        Assert.Equal("000101|3|1;000101|2|2;000102|5|3;000102|24|4;012345|1.25|5",
                      Citaj(Baza, "SELECT Sifra_Art, Kolic, Rbr FROM ePopListi ORDER BY Rbr"))
     End Sub
 
