@@ -391,6 +391,8 @@ Public Class pnlPopStav
                 Tran = cn.BeginTransaction()
                 BazaPopListiCE.BrisiPopListiEdnoOs(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, _
                                                     bTekovnaStavka + 1)
+                ' The lines after it move up one, as their grid rows do, so Rbr stays row + 1.
+                BazaPopListiCE.PomestiRbr(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, bTekovnaStavka + 1)
 
                 Tran.Commit()
             Else
@@ -1035,6 +1037,8 @@ Public Class pnlPopStav
     Private Sub txtBrzArt_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrzArt.Validated
         Dim BarKodot As String
         If IfcBarKodUnv.ProveriIscistiBarKodTextBox(txtBrzArt.Text, BarKodot) Then
+            ' The item it finds is not loaded yet: the last item's pack size must not place its quantity.
+            txtBrzArt.ImaKomerc = 0
             If Not txtBrzArt.ProcitanKod(BarKodot) Then     'pominuvame  bara kod shop
                 txtBrzArt.Text = ""
                 txtBrzArt.OpisPole = ""
