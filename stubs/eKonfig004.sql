@@ -9,3 +9,5 @@ VALUES ('E', 'N', '127.0.0.1,PORT', 'wtrgVIN', '1', '', 'D', '1', '1',
   20, 1, 'wmob', 'wmob', 'X', 'D', 'DOK',
   'D', '1', '2', '30', 'COM1', 'Flex', 'D',
   '21', 3, 6, 8, 5, 'N', 'V', '');
+-- Document types a user may type in the header besides Sifra_Nar_Vo_Nar (document 20 when NarIliDokr is DOK).
+UPDATE eKonfig SET SifNarDozvZaRab = '20';

@@ -22,6 +22,9 @@ CREATE TABLE eKonfig (
   SifNarDozvZaRab nvarchar(100), DaliPovekeOE nvarchar(50), dali_zemi_dok nvarchar(50), ImaTrosPatn nvarchar(50),
   ImaCekovi nvarchar(50), ImaPodelbi nvarchar(50), KojComPortPec nvarchar(50), ImeEtiketa nvarchar(50),
   Mak_Bravo nvarchar(50), pras_ser_br nvarchar(50),
+  -- print header (PecDok)
+  ImePret nvarchar(50), Adresa nvarchar(50), Smetka nvarchar(50), Telefon nvarchar(50), TDolu1 nvarchar(100),
+  TDolu2 nvarchar(100), TDolu3 nvarchar(100), Potpis1 nvarchar(50), Potpis2 nvarchar(50), DanBr nvarchar(50),
   -- scale-barcode layouts 1..5 (IfcMer)
   barvaga_1_prefix nvarchar(10), barvaga_1_poc_sifr int, barvaga_1_dolz_sifr int, barvaga_1_poc_tez int,
   barvaga_1_dolz_tez int, barvaga_1_bar_vo_bar nvarchar(1), barvaga_1_tip_podat nvarchar(1), barvaga_1_prefix_nom nvarchar(10),

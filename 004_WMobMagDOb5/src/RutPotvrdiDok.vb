@@ -61,7 +61,7 @@ Public Class RutPotvrdiDok
                     If TekOpcProv.PecCelDok Then
                         PorakaPec.Javi()
                         System.Windows.Forms.Application.DoEvents()
-
+                        PecDok.PecatiDok(s_sifraOE, sBrPak)
                         PorakaPec.Brisi()
                     End If
                 Catch ex As Exception

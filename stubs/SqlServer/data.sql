@@ -51,3 +51,19 @@ VALUES (1, 1, 'V', '000101', 24, 42, 52, 40, 5, 'A', 0, '', '', 'D', 'D'),
 	(1, 2, 'V', '000102', 20, 26.25, 33, 25, 5, 'A', 0, '', '', 'D', 'D');
 
 INSERT INTO Popis VALUES (1, 1, '2024-03-05 00:00:00', 'Godisen popis', 'D', 'N', 'N', 991, 992, 0, 0, NULL);
+
+-- Open orders of unit 2 for the confirmation jobs (a document, an order, and a return of what is delivered above
+-- the order), so that posting them leaves order 1-1/56 open.
+INSERT INTO Naracki VALUES (2, 2, 1, 1, 'N-2-1', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
+	NULL, 'oper1', '2024-03-06 10:00:00', 'N', 'N'),
+	(3, 2, 1, 2, 'N-2-2', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
+	NULL, 'oper1', '2024-03-06 10:05:00', 'N', 'N'),
+	(4, 2, 1, 3, 'N-2-3', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
+	NULL, 'oper1', '2024-03-06 10:10:00', 'N', 'N');
+INSERT INTO StaNaracki VALUES
+	(2, 1, '000101', 12, 0, 'N', 52, 40, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
+	(2, 2, '000102', 10, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D'),
+	(3, 1, '000101', 6, 0, 'N', 52, 40, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
+	(3, 2, '000102', 4, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D'),
+	(4, 1, '000101', 10, 0, 'N', 52, 40, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
+	(4, 2, '000102', 5, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D');
