@@ -320,7 +320,7 @@ Public Class BazaDokr
                             TekStavr(j).DanDokCena = "N"
                         End If
 
-               TekStavr(j).AltKolic = Konv.ObjVoDec(Konv.ObjVoStr(tblstavkiFakt.Rows(i).Item("AltKolic")))
+               If tblstavkiFakt.Columns.Contains("AltKolic") Then TekStavr(j).AltKolic = Konv.ObjVoDec(Konv.ObjVoStr(tblstavkiFakt.Rows(i).Item("AltKolic")))
 
             End If
          Next

@@ -73,11 +73,9 @@ Public Class NasEditGridMob
         cbEdit.Visible = False
         Me.Controls.Add(cbEdit)
         Me.Controls.Add(txtEdit)
-        ' Private scroll bars read by field name; if a field is absent GetField returns Nothing
-        ' and this line throws. They are needed so scrolling can be disabled while the overlay is
-        ' shown.
-        vsb = DirectCast(Me.GetType().GetField("m_sbVert", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me), VScrollBar)
-        hsb = DirectCast(Me.GetType().GetField("m_sbHorz", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me), HScrollBar)
+        ' The grid's scroll bars, needed so scrolling can be disabled while the overlay is shown.
+        vsb = DirectCast(VertScrollBar, VScrollBar)
+        hsb = DirectCast(HorizScrollBar, HScrollBar)
     End Sub
 #End Region
 

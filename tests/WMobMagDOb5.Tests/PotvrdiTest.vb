@@ -67,6 +67,7 @@ Public Class PotvrdiTest
         Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
         Dim Baza As String = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
         If Postavki <> "" Then Sqlite3(Baza, Postavki)
+        BazaSiteCE.CmdInicSite()
         Dim Rekoa As New List(Of String)
         Dim Gotovo As Boolean = False
         Dim Greska As Exception = Nothing
@@ -115,7 +116,7 @@ Public Class PotvrdiTest
                     m.DialogResult = If(Gotovo OrElse Not m.Poraka.StartsWith("Izlez"), DialogResult.Yes, DialogResult.No)
                 End If
             End Sub))
-        If Greska IsNot Nothing Then Throw New Exception(String.Join(vbLf, Rekoa), Greska)
+        If Greska IsNot Nothing Then Throw New Exception(String.Join(vbLf, Rekoa) & Greska.ToString, Greska)
         Rekoa.Add(Baza)
         Return Rekoa
     End Function
@@ -129,12 +130,42 @@ Public Class PotvrdiTest
     Public Sub PotvrdiDokumentOdGlavna()
         Dim Rekoa = Potvrdi("", 1, "20", "5310000001018=12", "5310000001025=10")
         Dim Dok = Rekoa.Single(Function(s) s.StartsWith("Dokument")).Split("/"c)(1).Trim
-        Console.WriteLine(String.Join(vbLf, Rekoa))
         Assert.Contains("tab 0", Rekoa)
         Assert.Contains(Rekoa, Function(s) s.Contains("coredll"))
         Assert.Equal({"000101|-12.0000", "000102|-10.0000"}, Centralno("SELECT S.Sifra_Art, S.Kolic FROM Stavr S JOIN Dokr D ON D.DokrID = S.DokrID " &
             "WHERE D.Sifra_Oe = 1 AND D.Sifra_Dok = 20 AND D.Broj_Dok = " & Dok & " AND D.Sifra_Kup = '000202' ORDER BY S.RBr"))
         Assert.Equal({"D", "D"}, Centralno("SELECT Realiziran FROM StaNaracki WHERE NarID = 2"))
         Assert.Equal({"D"}, Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 10, order (NarIliDokr NAR): the delivery is posted as a new order of type Sifra_Nar_Vo_Nar with the
+    ''' taken order's reference and the delivered lines; the local packing list is marked sent.
+    ''' </summary>
+    <Fact>
+    Public Sub PotvrdiNarackaOdGlavna()
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET NarIliDokr = 'NAR';", 2, "", "5310000001018=5", "5310000001025=4")
+        Dim Nar = Rekoa.Single(Function(s) s.StartsWith("Naracka")).Split("/"c)(1).Trim
+        Assert.Contains("tab 0", Rekoa)
+        Assert.Equal({"000101|5.0000", "000102|4.0000"}, Centralno("SELECT L.Sifra_Art, L.Kolic FROM StaNaracki L JOIN Naracki N ON N.NarID = L.NarID " &
+            "WHERE N.Sifra_Oe = 1 AND N.Sifra_Nar = 1 AND N.Broj_Nar = " & Nar & " AND N.Sifra_Kup = '000202' ORDER BY L.RBr"))
+        Assert.Equal({"D"}, Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 11: what is delivered above the order (milk 12 of 10) is offered for return on confirmation; with
+    ''' DokSamoSoNarac the over-delivery goes back as an order of type TipNarPovrat (2), and the confirmed
+    ''' return as a document of type TipDokPovrat (30).
+    ''' </summary>
+    <Fact>
+    Public Sub VratiPovekeIsporacanoOdGlavna()
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DokSamoSoNarac = 'D';", 3, "20", "5310000001018=12", "5310000001025=5")
+        Assert.Contains("vrati 000101=-2", Rekoa)
+        Dim Nar = Rekoa.Single(Function(s) s.StartsWith("Naracka")).Split("/"c)(1).Trim
+        Dim Dok = Rekoa.Where(Function(s) s.StartsWith("Dokument")).Select(Function(s) s.Split("/"c)(1).Trim)
+        Assert.Equal({"000101|2.0000"}, Centralno("SELECT L.Sifra_Art, L.Kolic FROM StaNaracki L JOIN Naracki N ON N.NarID = L.NarID " &
+            "WHERE N.Sifra_Oe = 1 AND N.Sifra_Nar = 2 AND N.Broj_Nar = " & Nar))
+        Assert.Equal({"000101|-2.0000"}, Centralno("SELECT S.Sifra_Art, S.Kolic FROM Stavr S JOIN Dokr D ON D.DokrID = S.DokrID " &
+            "WHERE D.Sifra_Oe = 1 AND D.Sifra_Dok = 30 AND D.Broj_Dok = " & Dok.Last))
     End Sub
 End Class
