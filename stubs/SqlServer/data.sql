@@ -52,8 +52,8 @@ VALUES (1, 1, 'V', '000101', 24, 42, 52, 40, 5, 'A', 0, '', '', 'D', 'D'),
 
 INSERT INTO Popis VALUES (1, 1, '2024-03-05 00:00:00', 'Godisen popis', 'D', 'N', 'N', 991, 992, 0, 0, NULL);
 
--- Open orders of unit 2 for the confirmation jobs (a document, an order, and a return of what is delivered above
--- the order), so that posting them leaves order 1-1/56 open.
+-- Open orders of unit 2 for the confirmation jobs (a document, an order, a return of what is delivered above the
+-- order, then 4 to 8 for the server settings and errors), so that posting them leaves order 1-1/56 open.
 INSERT INTO Naracki VALUES (2, 2, 1, 1, 'N-2-1', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
 	NULL, 'oper1', '2024-03-06 10:00:00', 'N', 'N'),
 	(3, 2, 1, 2, 'N-2-2', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
@@ -67,3 +67,9 @@ INSERT INTO StaNaracki VALUES
 	(3, 2, '000102', 4, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D'),
 	(4, 1, '000101', 10, 0, 'N', 52, 40, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
 	(4, 2, '000102', 5, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D');
+INSERT INTO Naracki (NarID, Sifra_Oe, Sifra_Nar, Broj_Nar, Sifra_Kup, Datum_Nar, Realiziran)
+	SELECT Broj + 1, 2, 1, Broj, '000202', '2024-03-07 00:00:00', 'N' FROM (SELECT 4 AS Broj UNION SELECT 5 UNION SELECT 6
+	UNION SELECT 7 UNION SELECT 8);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, Realiz_Kolic, Realiziran, DokCena, MagCena, POsn, PTar, Uces, EdMera,
+	DanDokCena, DanMagCena)
+	SELECT NarID, 1, '000101', 7, 0, 'N', 52, 40, 5, 'A', 0, 'lit', 'D', 'D' FROM Naracki WHERE Sifra_Oe = 2 AND Broj_Nar >= 4;

@@ -168,4 +168,83 @@ Public Class PotvrdiTest
         Assert.Equal({"000101|-2.0000"}, Centralno("SELECT S.Sifra_Art, S.Kolic FROM Stavr S JOIN Dokr D ON D.DokrID = S.DokrID " &
             "WHERE D.Sifra_Oe = 1 AND D.Sifra_Dok = 30 AND D.Broj_Dok = " & Dok.Last))
     End Sub
+
+    ''' <summary>
+    ''' AzServer says what goes to the server (TekOpcProv): P the packing list only, M the document only, any other
+    ''' value nothing; the local packing list ends marked sent in every case.
+    ''' </summary>
+    <Theory>
+    <InlineData("P", 4, 1, "0")>
+    <InlineData("M", 5, 0, "1")>
+    <InlineData("X", 6, 0, "0")>
+    Public Sub AzServerOdreduvaStoOdiNaServer(ByVal AzServer As String, ByVal Broj As Integer, ByVal PakListi As Integer, ByVal Dokumenti As String)
+        Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakLista").Single
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET AzServer = '" & AzServer & "';", Broj, "20", "5310000001018=7")
+        Assert.Equal(Pred + PakListi, CInt(Centralno("SELECT COUNT(*) FROM PakLista").Single))
+        Assert.Equal(Dokumenti, Centralno("SELECT COUNT(*) FROM Dokr WHERE Sifra_OeNar = 2 AND Sifra_Nar = 1 AND Broj_Nar = " & Broj).Single)
+        Assert.Equal({"D"}, Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
+    End Sub
+
+    ''' <summary>
+    ''' A failed save keeps the user on tab 4: a failing local line rolls the local packing list back and sends
+    ''' nothing; a failing document line on the server rolls the document back, leaves the order open and the
+    ''' local packing list unmarked (the server's Stavr table is renamed away meanwhile).
+    ''' </summary>
+    <Theory>
+    <InlineData(7, "DROP TABLE ePakListaStav;", "")>
+    <InlineData(8, "", "Stavr")>
+    Public Sub GreskaVracaSeNazad(ByVal Broj As Integer, ByVal Lokalna As String, ByVal Centralna As String)
+        Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakLista").Single
+        If Centralna <> "" Then Centralno("ALTER TABLE Stavr RENAME TO PotvrdiTestStavr")
+        Dim Rekoa As List(Of String)
+        Try
+            Rekoa = Potvrdi(Lokalna, Broj, "20", "5310000001018=7")
+        Finally
+            If Centralna <> "" Then Centralno("ALTER TABLE PotvrdiTestStavr RENAME TO Stavr")
+        End Try
+        Assert.Contains("tab 4", Rekoa)
+        Assert.Equal("0", Centralno("SELECT COUNT(*) FROM Dokr WHERE Sifra_OeNar = 2 AND Sifra_Nar = 1 AND Broj_Nar = " & Broj).Single)
+        Assert.Equal("N", Centralno("SELECT L.Realiziran FROM StaNaracki L JOIN Naracki N ON N.NarID = L.NarID WHERE N.Sifra_Oe = 2 AND N.Broj_Nar = " & Broj).Single)
+        If Lokalna <> "" Then
+            Assert.Equal(Pred, CInt(Centralno("SELECT COUNT(*) FROM PakLista").Single))
+            Assert.Empty(Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
+        Else
+            Assert.Equal({""}, Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Confirming without a document type field (DozvoliSifraDok N) while MozeFaktBezNarac is not D refuses items
+    ''' that are not on the order: the user stays on tab 4 and nothing is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub SkeniranoNadvorNarackataSeOdbiva()
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DozvoliSifraDok = 'N';", 4, "", "5310000001018=7", "5310000001056=1")
+        Assert.Contains(Rekoa, Function(s) s.StartsWith("Skenirani se artikli"))
+        Assert.Contains("tab 4", Rekoa)
+        Assert.Empty(Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
+    End Sub
+
+    ''' <summary>
+    ''' pnlSporedba's comparison of the order with what was scanned: each scanned code against the first order line
+    ''' of that code (none: ordered 0), then the order lines never scanned; equal quantities, and a code scanned 0 that
+    ''' is not ordered, give no row.
+    ''' </summary>
+    <Theory>
+    <InlineData("000101=5 000102=2", "000101=5 000102=2", "")>
+    <InlineData("000101=5 000102=2", "000101=3 000105=4", "000101=5=3 000105=0=4 000102=2=0")>
+    <InlineData("000101=5", "000101=5 000105=0", "")>
+    Public Sub SporedbaNaNarackaISkenirano(ByVal Naracano As String, ByVal Skenirano As String, ByVal Razliki As String)
+        Dim Tabela = Function(Stavki As String)
+                         Dim t As New DataTable
+                         t.Columns.Add("Sifra_Art") : t.Columns.Add("ImeArt") : t.Columns.Add("Kolic", GetType(Decimal))
+                         For Each s In Stavki.Split(" "c)
+                             t.Rows.Add(s.Split("="c)(0), "", CDec(s.Split("="c)(1)))
+                         Next
+                         Return t
+                     End Function
+        Dim p As New pnlSporedba(Nothing)
+        p.NapolniTabela(Tabela(Naracano), Tabela(Skenirano))
+        Assert.Equal(Razliki, String.Join(" ", p.TabRazliki.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "=" & CDec(r(2)) & "=" & CDec(r(3)))))
+    End Sub
 End Class
