@@ -162,10 +162,10 @@ Public Class NasEditGridMob
     Private Sub EnsureRowVisible(ByVal grd As DataGrid, ByVal Row As Integer)
         ' The scroll bar Value is used as a row index, so an off-screen row ends up as the first
         ' visible row.
-        Dim RowFirst As Integer = CInt(grd.GetType().GetField("m_irowVisibleFirst", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me))
-        Dim RowLast As Integer = CInt(grd.GetType().GetField("m_irowVisibleLast", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me))
+        Dim RowFirst As Integer = vsb.Value
+        Dim RowLast As Integer = vsb.Value + grd.VisibleRowCount - 1
         If Row < RowFirst Or Row > RowLast Then
-            Dim b As VScrollBar = DirectCast(grd.GetType().GetField("m_sbVert", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me), VScrollBar)
+            Dim b As VScrollBar = vsb
             b.Value = Row
         End If
     End Sub

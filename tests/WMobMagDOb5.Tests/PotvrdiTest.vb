@@ -60,10 +60,11 @@ Public Class PotvrdiTest
 
     ''' <summary>
     ''' From Sub Main: takes order 2-1/Broj, types the document type (when given), types each "barcode=quantity"
-    ''' on tab 2, goes on to tab 4 and confirms. Questions are answered Yes (the exit question only at the end),
-    ''' the return window is confirmed as offered. Gives what the windows said, and the tab shown at the end.
+    ''' on tab 2, goes on to tab 4 and confirms. Questions are answered Yes (the exit question only at the end);
+    ''' in the return window Vrati (when given) is typed as the first row's quantity, then it is confirmed.
+    ''' Gives what the windows said, the tab shown at the end and the local database.
     ''' </summary>
-    Private Shared Function Potvrdi(ByVal Postavki As String, ByVal Broj As Integer, ByVal TipDok As String, ByVal ParamArray Skenirani As String()) As List(Of String)
+    Private Shared Function Potvrdi(ByVal Postavki As String, ByVal Broj As Integer, ByVal TipDok As String, ByVal Vrati As String, ByVal ParamArray Skenirani As String()) As List(Of String)
         Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
         Dim Baza As String = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
         If Postavki <> "" Then Sqlite3(Baza, Postavki)
@@ -109,6 +110,16 @@ Public Class PotvrdiTest
                 ElseIf TypeOf f Is frmDokPovrat Then
                     Dim Povrat As DataTable = CType(f, frmDokPovrat).TabelaPovrat
                     Rekoa.Add("vrati " & String.Join(" ", Povrat.Rows.Cast(Of DataRow).Select(Function(r) r("Sifra_Art") & "=" & r("Kolic"))))
+                    Try
+                        If Vrati <> "" Then
+                            Dim g As DataGrid = Pole(Pole(f, "pnlPovr"), "bGridDir")
+                            g.CurrentCell = New DataGridCell(0, 5)
+                            Nastan(g, "OnKeyPress", New KeyPressEventArgs(Vrati(0)))
+                            Vnesi(Pole(g, "txtEdit"), Vrati, "OnKeyDown")
+                        End If
+                    Catch ex As Exception
+                        Rekoa.Add(ex.ToString)
+                    End Try
                     CType(Pole(Pole(f, "pnlPovr"), "cmdNapred"), Button).PerformClick()
                 ElseIf TypeOf f Is MsgKraj Then
                     Dim m As MsgKraj = f
@@ -128,7 +139,7 @@ Public Class PotvrdiTest
     ''' </summary>
     <Fact>
     Public Sub PotvrdiDokumentOdGlavna()
-        Dim Rekoa = Potvrdi("", 1, "20", "5310000001018=12", "5310000001025=10")
+        Dim Rekoa = Potvrdi("", 1, "20", "", "5310000001018=12", "5310000001025=10")
         Dim Dok = Rekoa.Single(Function(s) s.StartsWith("Dokument")).Split("/"c)(1).Trim
         Assert.Contains("tab 0", Rekoa)
         Assert.Contains(Rekoa, Function(s) s.Contains("coredll"))
@@ -139,12 +150,12 @@ Public Class PotvrdiTest
     End Sub
 
     ''' <summary>
-    ''' Job 10, order (NarIliDokr NAR): the delivery is posted as a new order of type Sifra_Nar_Vo_Nar with the
-    ''' taken order's reference and the delivered lines; the local packing list is marked sent.
+    ''' Job 10, order (NarIliDokr NAR): the delivery is posted as a new order of type Sifra_Nar_Vo_Nar for the
+    ''' taken order's customer with the delivered lines; the local packing list is marked sent.
     ''' </summary>
     <Fact>
     Public Sub PotvrdiNarackaOdGlavna()
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET NarIliDokr = 'NAR';", 2, "", "5310000001018=5", "5310000001025=4")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET NarIliDokr = 'NAR';", 2, "", "", "5310000001018=5", "5310000001025=4")
         Dim Nar = Rekoa.Single(Function(s) s.StartsWith("Naracka")).Split("/"c)(1).Trim
         Assert.Contains("tab 0", Rekoa)
         Assert.Equal({"000101|5.0000", "000102|4.0000"}, Centralno("SELECT L.Sifra_Art, L.Kolic FROM StaNaracki L JOIN Naracki N ON N.NarID = L.NarID " &
@@ -154,18 +165,18 @@ Public Class PotvrdiTest
 
     ''' <summary>
     ''' Job 11: what is delivered above the order (milk 12 of 10) is offered for return on confirmation; with
-    ''' DokSamoSoNarac the over-delivery goes back as an order of type TipNarPovrat (2), and the confirmed
-    ''' return as a document of type TipDokPovrat (30).
+    ''' DokSamoSoNarac the over-delivery goes back as an order of type TipNarPovrat (2), and the quantity the user
+    ''' types in the return window (1 of the 2) as a document of type TipDokPovrat (30).
     ''' </summary>
     <Fact>
     Public Sub VratiPovekeIsporacanoOdGlavna()
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DokSamoSoNarac = 'D';", 3, "20", "5310000001018=12", "5310000001025=5")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DokSamoSoNarac = 'D';", 3, "20", "1", "5310000001018=12", "5310000001025=5")
         Assert.Contains("vrati 000101=-2", Rekoa)
         Dim Nar = Rekoa.Single(Function(s) s.StartsWith("Naracka")).Split("/"c)(1).Trim
         Dim Dok = Rekoa.Where(Function(s) s.StartsWith("Dokument")).Select(Function(s) s.Split("/"c)(1).Trim)
         Assert.Equal({"000101|2.0000"}, Centralno("SELECT L.Sifra_Art, L.Kolic FROM StaNaracki L JOIN Naracki N ON N.NarID = L.NarID " &
             "WHERE N.Sifra_Oe = 1 AND N.Sifra_Nar = 2 AND N.Broj_Nar = " & Nar))
-        Assert.Equal({"000101|-2.0000"}, Centralno("SELECT S.Sifra_Art, S.Kolic FROM Stavr S JOIN Dokr D ON D.DokrID = S.DokrID " &
+        Assert.Equal({"000101|-1.0000"}, Centralno("SELECT S.Sifra_Art, S.Kolic FROM Stavr S JOIN Dokr D ON D.DokrID = S.DokrID " &
             "WHERE D.Sifra_Oe = 1 AND D.Sifra_Dok = 30 AND D.Broj_Dok = " & Dok.Last))
     End Sub
 
@@ -179,7 +190,7 @@ Public Class PotvrdiTest
     <InlineData("X", 6, 0, "0")>
     Public Sub AzServerOdreduvaStoOdiNaServer(ByVal AzServer As String, ByVal Broj As Integer, ByVal PakListi As Integer, ByVal Dokumenti As String)
         Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakLista").Single
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET AzServer = '" & AzServer & "';", Broj, "20", "5310000001018=7")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET AzServer = '" & AzServer & "';", Broj, "20", "", "5310000001018=7")
         Assert.Equal(Pred + PakListi, CInt(Centralno("SELECT COUNT(*) FROM PakLista").Single))
         Assert.Equal(Dokumenti, Centralno("SELECT COUNT(*) FROM Dokr WHERE Sifra_OeNar = 2 AND Sifra_Nar = 1 AND Broj_Nar = " & Broj).Single)
         Assert.Equal({"D"}, Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
@@ -198,7 +209,7 @@ Public Class PotvrdiTest
         If Centralna <> "" Then Centralno("ALTER TABLE Stavr RENAME TO PotvrdiTestStavr")
         Dim Rekoa As List(Of String)
         Try
-            Rekoa = Potvrdi(Lokalna, Broj, "20", "5310000001018=7")
+            Rekoa = Potvrdi(Lokalna, Broj, "20", "", "5310000001018=7")
         Finally
             If Centralna <> "" Then Centralno("ALTER TABLE PotvrdiTestStavr RENAME TO Stavr")
         End Try
@@ -219,7 +230,7 @@ Public Class PotvrdiTest
     ''' </summary>
     <Fact>
     Public Sub SkeniranoNadvorNarackataSeOdbiva()
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DozvoliSifraDok = 'N';", 4, "", "5310000001018=7", "5310000001056=1")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DozvoliSifraDok = 'N';", 4, "", "", "5310000001018=7", "5310000001056=1")
         Assert.Contains(Rekoa, Function(s) s.StartsWith("Skenirani se artikli"))
         Assert.Contains("tab 4", Rekoa)
         Assert.Empty(Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
