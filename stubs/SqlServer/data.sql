@@ -73,3 +73,10 @@ INSERT INTO Naracki (NarID, Sifra_Oe, Sifra_Nar, Broj_Nar, Sifra_Kup, Datum_Nar,
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, Realiz_Kolic, Realiziran, DokCena, MagCena, POsn, PTar, Uces, EdMera,
 	DanDokCena, DanMagCena)
 	SELECT NarID, 1, '000101', 7, 0, 'N', 52, 40, 5, 'A', 0, 'lit', 'D', 'D' FROM Naracki WHERE Sifra_Oe = 2 AND Broj_Nar >= 4;
+-- An open receipt of unit 2 (10-1) to be taken and confirmed as an order (NarIliDokr NAR), which links it to the order.
+INSERT INTO Dokr (Sifra_Oe, Sifra_Dok, Broj_Dok, VlIzl, Sifra_Za, Sifra_Nal, Sifra_Kup, Datum_Dok, Kurs, Toc200, DanDokCena,
+	DanMagCena, Sifra_Oper, Datum_Vnes, Realiziran)
+VALUES (2, 10, 1, 'V', '1', 10, '000201', '2024-03-07 09:00:00', 1, 250.2, 'D', 'D', 'oper1', '2024-03-07 09:05:00', 'N');
+INSERT INTO Stavr (DokrID, RBr, VlIzl, Sifra_Art, Kolic, DokCena, MagCena, NabCena, POsn, PTar, Uces, ImeMat, EdMera,
+	DanDokCena, DanMagCena)
+SELECT DokrID, 1, 'V', '000101', 6, 42, 52, 40, 5, 'A', 0, '', '', 'D', 'D' FROM Dokr WHERE Sifra_Oe = 2 AND Sifra_Dok = 10;

@@ -59,12 +59,12 @@ Public Class PotvrdiTest
     End Function
 
     ''' <summary>
-    ''' From Sub Main: takes order 2-1/Broj, types the document type (when given), types each "barcode=quantity"
+    ''' From Sub Main: takes an order or a document (Zemi: "Naracka" or "Dok", unit, type, number), types the document type (when given), types each "barcode=quantity"
     ''' on tab 2, goes on to tab 4 and confirms. Questions are answered Yes (the exit question only at the end);
     ''' in the return window Vrati (when given) is typed as the first row's quantity, then it is confirmed.
     ''' Gives what the windows said, the tab shown at the end and the local database.
     ''' </summary>
-    Private Shared Function Potvrdi(ByVal Postavki As String, ByVal Broj As Integer, ByVal TipDok As String, ByVal Vrati As String, ByVal ParamArray Skenirani As String()) As List(Of String)
+    Private Shared Function Potvrdi(ByVal Postavki As String, ByVal Zemi As String, ByVal TipDok As String, ByVal Vrati As String, ByVal ParamArray Skenirani As String()) As List(Of String)
         Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
         Dim Baza As String = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
         If Postavki <> "" Then Sqlite3(Baza, Postavki)
@@ -80,7 +80,7 @@ Public Class PotvrdiTest
                             Try
                                 Dim tc As TabControl = Pole(f, "TabCel")
                                 Dim Izbor = Pole(f, "pnlIzborNarac")
-                                CType(Pole(Izbor, "cmdZemiNaracka"), Button).PerformClick()
+                                CType(Pole(Izbor, "cmdZemi" & Zemi.Split(" "c)(0)), Button).PerformClick()
                                 If TipDok <> "" Then Vnesi(Pole(Izbor, "txtSifraDok"), TipDok, "OnValidated")
                                 tc.SelectedIndex = 2
                                 For Each s In Skenirani
@@ -97,13 +97,14 @@ Public Class PotvrdiTest
                             Gotovo = True
                             f.Close()
                         End Sub))
-                ElseIf TypeOf f Is frmOeNarBr Then
+                ElseIf TypeOf f Is frmOeNarBr OrElse TypeOf f Is frmOeDokBr Then
                     f.BeginInvoke(New MethodInvoker(
                         Sub()
-                            Dim p = Pole(f, "pnlOeNarBroj")
-                            CType(Pole(p, "txtOrgEd"), TextBox).Text = "2"
-                            CType(Pole(p, "txtSifraNar"), TextBox).Text = "1"
-                            CType(Pole(p, "txtBrojNar"), TextBox).Text = Broj.ToString
+                            Dim Vid = If(TypeOf f Is frmOeNarBr, "Nar", "Dok")
+                            Dim p = Pole(f, "pnlOe" & Vid & "Broj")
+                            CType(Pole(p, "txtOrgEd"), TextBox).Text = Zemi.Split(" "c)(1)
+                            CType(Pole(p, "txtSifra" & Vid), TextBox).Text = Zemi.Split(" "c)(2)
+                            CType(Pole(p, "txtBroj" & Vid), TextBox).Text = Zemi.Split(" "c)(3)
                             CType(Pole(p, "cmdBaraj"), Button).PerformClick()
                             CType(Pole(p, "cmdIzlezi"), Button).PerformClick()
                         End Sub))
@@ -139,7 +140,7 @@ Public Class PotvrdiTest
     ''' </summary>
     <Fact>
     Public Sub PotvrdiDokumentOdGlavna()
-        Dim Rekoa = Potvrdi("", 1, "20", "", "5310000001018=12", "5310000001025=10")
+        Dim Rekoa = Potvrdi("", "Naracka 2 1 1", "20", "", "5310000001018=12", "5310000001025=10")
         Dim Dok = Rekoa.Single(Function(s) s.StartsWith("Dokument")).Split("/"c)(1).Trim
         Assert.Contains("tab 0", Rekoa)
         Assert.Contains(Rekoa, Function(s) s.Contains("coredll"))
@@ -150,16 +151,18 @@ Public Class PotvrdiTest
     End Sub
 
     ''' <summary>
-    ''' Job 10, order (NarIliDokr NAR): the delivery is posted as a new order of type Sifra_Nar_Vo_Nar for the
-    ''' taken order's customer with the delivered lines; the local packing list is marked sent.
+    ''' Job 10, order (NarIliDokr NAR) for a taken document (receipt 2-10/1): the delivery is posted as a new order
+    ''' of type Sifra_Nar_Vo_Nar with the delivered lines, linked to the document, which is then realised; the local
+    ''' packing list is marked sent.
     ''' </summary>
     <Fact>
     Public Sub PotvrdiNarackaOdGlavna()
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET NarIliDokr = 'NAR';", 2, "", "", "5310000001018=5", "5310000001025=4")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET NarIliDokr = 'NAR';", "Dok 2 10 1", "", "", "5310000001018=6", "5310000001025=4")
         Dim Nar = Rekoa.Single(Function(s) s.StartsWith("Naracka")).Split("/"c)(1).Trim
         Assert.Contains("tab 0", Rekoa)
-        Assert.Equal({"000101|5.0000", "000102|4.0000"}, Centralno("SELECT L.Sifra_Art, L.Kolic FROM StaNaracki L JOIN Naracki N ON N.NarID = L.NarID " &
-            "WHERE N.Sifra_Oe = 1 AND N.Sifra_Nar = 1 AND N.Broj_Nar = " & Nar & " AND N.Sifra_Kup = '000202' ORDER BY L.RBr"))
+        Assert.Equal({"000101|6.0000|D", "000102|4.0000|D"}, Centralno("SELECT L.Sifra_Art, L.Kolic, D.Realiziran FROM StaNaracki L " &
+            "JOIN Naracki N ON N.NarID = L.NarID JOIN DokNarVrski V ON V.NarID = N.NarID JOIN Dokr D ON D.DokrID = V.DokrID " &
+            "WHERE N.Sifra_Oe = 1 AND N.Sifra_Nar = 1 AND N.Broj_Nar = " & Nar & " AND D.Sifra_Oe = 2 AND D.Sifra_Dok = 10 ORDER BY L.RBr"))
         Assert.Equal({"D"}, Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
     End Sub
 
@@ -170,7 +173,7 @@ Public Class PotvrdiTest
     ''' </summary>
     <Fact>
     Public Sub VratiPovekeIsporacanoOdGlavna()
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DokSamoSoNarac = 'D';", 3, "20", "1", "5310000001018=12", "5310000001025=5")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DokSamoSoNarac = 'D';", "Naracka 2 1 3", "20", "1", "5310000001018=12", "5310000001025=5")
         Assert.Contains("vrati 000101=-2", Rekoa)
         Dim Nar = Rekoa.Single(Function(s) s.StartsWith("Naracka")).Split("/"c)(1).Trim
         Dim Dok = Rekoa.Where(Function(s) s.StartsWith("Dokument")).Select(Function(s) s.Split("/"c)(1).Trim)
@@ -190,7 +193,7 @@ Public Class PotvrdiTest
     <InlineData("X", 6, 0, "0")>
     Public Sub AzServerOdreduvaStoOdiNaServer(ByVal AzServer As String, ByVal Broj As Integer, ByVal PakListi As Integer, ByVal Dokumenti As String)
         Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakLista").Single
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET AzServer = '" & AzServer & "';", Broj, "20", "", "5310000001018=7")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET AzServer = '" & AzServer & "';", "Naracka 2 1 " & Broj, "20", "", "5310000001018=7")
         Assert.Equal(Pred + PakListi, CInt(Centralno("SELECT COUNT(*) FROM PakLista").Single))
         Assert.Equal(Dokumenti, Centralno("SELECT COUNT(*) FROM Dokr WHERE Sifra_OeNar = 2 AND Sifra_Nar = 1 AND Broj_Nar = " & Broj).Single)
         Assert.Equal({"D"}, Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
@@ -209,7 +212,7 @@ Public Class PotvrdiTest
         If Centralna <> "" Then Centralno("ALTER TABLE Stavr RENAME TO PotvrdiTestStavr")
         Dim Rekoa As List(Of String)
         Try
-            Rekoa = Potvrdi(Lokalna, Broj, "20", "", "5310000001018=7")
+            Rekoa = Potvrdi(Lokalna, "Naracka 2 1 " & Broj, "20", "", "5310000001018=7")
         Finally
             If Centralna <> "" Then Centralno("ALTER TABLE PotvrdiTestStavr RENAME TO Stavr")
         End Try
@@ -230,7 +233,7 @@ Public Class PotvrdiTest
     ''' </summary>
     <Fact>
     Public Sub SkeniranoNadvorNarackataSeOdbiva()
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DozvoliSifraDok = 'N';", 4, "", "", "5310000001018=7", "5310000001056=1")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET DozvoliSifraDok = 'N';", "Naracka 2 1 4", "", "", "5310000001018=7", "5310000001056=1")
         Assert.Contains(Rekoa, Function(s) s.StartsWith("Skenirani se artikli"))
         Assert.Contains("tab 4", Rekoa)
         Assert.Empty(Lokalno(Rekoa.Last, "SELECT ePrenesen FROM ePakLista"))
