@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports WMobMagDOb5
 
 ''' <summary>
-''' Jobs 10 and 11 of WMobMagDOb5 run from the main screen as a user does: take an open order of unit 2
+''' Jobs 10 and 11 of WMobMagDOb5 run from the main screen as a user does: take an open order or document of unit 2
 ''' (try data), type the delivered items where the scanner would read, compare and confirm on tab 4.
 ''' </summary>
 Public Class PotvrdiTest
@@ -205,16 +205,16 @@ Public Class PotvrdiTest
     ''' local packing list unmarked (the server's Stavr table is renamed away meanwhile).
     ''' </summary>
     <Theory>
-    <InlineData(7, "DROP TABLE ePakListaStav;", "")>
-    <InlineData(8, "", "Stavr")>
-    Public Sub GreskaVracaSeNazad(ByVal Broj As Integer, ByVal Lokalna As String, ByVal Centralna As String)
+    <InlineData(7, "DROP TABLE ePakListaStav;")>
+    <InlineData(8, "")>
+    Public Sub GreskaVracaSeNazad(ByVal Broj As Integer, ByVal Lokalna As String)
         Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakLista").Single
-        If Centralna <> "" Then Centralno("ALTER TABLE Stavr RENAME TO PotvrdiTestStavr")
+        If Lokalna = "" Then Centralno("ALTER TABLE Stavr RENAME TO PotvrdiTestStavr")
         Dim Rekoa As List(Of String)
         Try
             Rekoa = Potvrdi(Lokalna, "Naracka 2 1 " & Broj, "20", "", "5310000001018=7")
         Finally
-            If Centralna <> "" Then Centralno("ALTER TABLE PotvrdiTestStavr RENAME TO Stavr")
+            If Lokalna = "" Then Centralno("ALTER TABLE PotvrdiTestStavr RENAME TO Stavr")
         End Try
         Assert.Contains("tab 4", Rekoa)
         Assert.Equal("0", Centralno("SELECT COUNT(*) FROM Dokr WHERE Sifra_OeNar = 2 AND Sifra_Nar = 1 AND Broj_Nar = " & Broj).Single)
