@@ -70,3 +70,31 @@ VALUES (901, 1, 10, 13, 'V', '1', 10, 'F-2024-131', 'pak.l. 0', '000201', date('
 INSERT INTO Stavr (DokrID, RBr, VlIzl, Sifra_Art, Kolic, DokCena, MagCena, NabCena, POsn, PTar, Uces, ImeMat, EdMera,
 	DanDokCena, DanMagCena)
 VALUES (901, 1, 'V', '000105', 60, 110, 135, 95, 18, 'B', 0, '', '', 'D', 'D');
+-- Open orders of unit 2 for the confirmation jobs (a document, an order, a return of what is delivered above the
+-- order, then 4 to 8 for the server settings and errors), so that posting them leaves order 1-1/56 open.
+INSERT INTO Naracki VALUES (2, 2, 1, 1, 'N-2-1', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
+	NULL, 'oper1', '2024-03-06 10:00:00', 'N', 'N'),
+	(3, 2, 1, 2, 'N-2-2', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
+	NULL, 'oper1', '2024-03-06 10:05:00', 'N', 'N'),
+	(4, 2, 1, 3, 'N-2-3', '000202', NULL, '2024-03-06 00:00:00', 0, 0, 0, 0, NULL, 1, 'D', 'D',
+	NULL, 'oper1', '2024-03-06 10:10:00', 'N', 'N');
+INSERT INTO StaNaracki VALUES
+	(2, 1, '000101', 12, 0, 'N', 52, 40, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
+	(2, 2, '000102', 10, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D'),
+	(3, 1, '000101', 6, 0, 'N', 52, 40, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
+	(3, 2, '000102', 4, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D'),
+	(4, 1, '000101', 10, 0, 'N', 52, 40, 5, 'A', 0, '', 'lit', NULL, 'D', 'D'),
+	(4, 2, '000102', 5, 0, 'N', 33, 25, 5, 'A', 0, '', 'kom', NULL, 'D', 'D');
+INSERT INTO Naracki (NarID, Sifra_Oe, Sifra_Nar, Broj_Nar, Sifra_Kup, Datum_Nar, Realiziran)
+	SELECT Broj + 1, 2, 1, Broj, '000202', '2024-03-07 00:00:00', 'N' FROM (SELECT 4 AS Broj UNION SELECT 5 UNION SELECT 6
+	UNION SELECT 7 UNION SELECT 8);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, Realiz_Kolic, Realiziran, DokCena, MagCena, POsn, PTar, Uces, EdMera,
+	DanDokCena, DanMagCena)
+	SELECT NarID, 1, '000101', 7, 0, 'N', 52, 40, 5, 'A', 0, 'lit', 'D', 'D' FROM Naracki WHERE Sifra_Oe = 2 AND Broj_Nar >= 4;
+-- An open receipt of unit 2 (10-1) to be taken and confirmed as an order (NarIliDokr NAR), which links it to the order.
+INSERT INTO Dokr (Sifra_Oe, Sifra_Dok, Broj_Dok, VlIzl, Sifra_Za, Sifra_Nal, Sifra_Kup, Datum_Dok, Kurs, Toc200, DanDokCena,
+	DanMagCena, Sifra_Oper, Datum_Vnes, Realiziran)
+VALUES (2, 10, 1, 'V', '1', 10, '000201', '2024-03-07 09:00:00', 1, 250.2, 'D', 'D', 'oper1', '2024-03-07 09:05:00', 'N');
+INSERT INTO Stavr (DokrID, RBr, VlIzl, Sifra_Art, Kolic, DokCena, MagCena, NabCena, POsn, PTar, Uces, ImeMat, EdMera,
+	DanDokCena, DanMagCena)
+SELECT DokrID, 1, 'V', '000101', 6, 42, 52, 40, 5, 'A', 0, '', '', 'D', 'D' FROM Dokr WHERE Sifra_Oe = 2 AND Sifra_Dok = 10;
