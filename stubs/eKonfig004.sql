@@ -1,5 +1,6 @@
 -- Try settings of WMobMagDOb5's local database (eKonfig): the central SQL Server stand-in on
--- 127.0.0.1,PORT (PORT is put in by the start), unit 1, no scanner (pocket_pc X: typed input).
+-- 127.0.0.1,PORT (PORT is put in by the start), unit 1, no scanner (pocket_pc X: typed input),
+-- scale labels '21' + item code (5 digits) + weight in grams (5 digits).
 INSERT INTO eKonfig (KojP, MakStrana, IPAdr, ImeBaza, Lib_Pecat, PecKade, AzServer, Sifra_Oe_Pak, Mesto_Pak,
   Sifra_Dok_Vo_Dokr, Sifra_Nar_Vo_Nar, ImeKor, password, pocket_pc, PovrziPriAppStart, NarIliDokr,
   DozvoliSifraDok, ListaTipNar, TipNarPovrat, TipDokPovrat, KojComPortPec, ImeEtiketa, dali_zemi_dok,
@@ -8,4 +9,4 @@ INSERT INTO eKonfig (KojP, MakStrana, IPAdr, ImeBaza, Lib_Pecat, PecKade, AzServ
 VALUES ('E', 'N', '127.0.0.1,PORT', 'wtrgVIN', '1', '', 'D', '1', '1',
   20, 1, 'wmob', 'wmob', 'X', 'D', 'DOK',
   'D', '1', '2', '30', 'COM1', 'Flex', 'D',
-  '21', 3, 6, 8, 5, 'N', 'V', '');
+  '21', 3, 5, 8, 5, 'N', 'K', '');

@@ -98,8 +98,8 @@ Public Class Tmf
     End Function
 
     ''' <summary>
-    ''' Replaces the caller's dataset with one listing every snapshot file whose time can be read,
-    ''' up to KolkuFilesVer * 2 rows.
+    ''' Replaces the caller's dataset with one listing every snapshot file that exists, up to
+    ''' KolkuFilesVer * 2 rows.
     ''' </summary>
     Public Shared Function NajdiSpisokZapameteno(ByRef dsPamti As DataSet) As Boolean
         Dim tbPamti As DataTable
@@ -113,6 +113,7 @@ Public Class Tmf
             For wBrSuf = 0 To 1
                 wFileMoj = OdrediIme(j, wBrSuf)
                 Try  'Dali postoi
+                    If Not File.Exists(wFileMoj) Then Continue For
                     Dim Datum As DateTime = File.GetLastWriteTime(wFileMoj)
                     Dim rP As DataRow = tbPamti.NewRow()
                     rP("ImeFile") = wFileMoj

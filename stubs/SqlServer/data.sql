@@ -1,5 +1,6 @@
 -- Try data of the SQL Server stand-in: units 1 and 2, five items with barcodes, package barcodes,
--- prices and stock in both units (000104 inactive and not allowed, 000105 changed two days ago), three
+-- prices and stock in both units (000104 inactive and not allowed, 000105 changed two days ago), a sixth
+-- item sold by weight on scale labels only (000106), three
 -- customers (000203 blocked), document and order types with their number
 -- counters, an open order with lines, an open receipt with lines, an open stock count and the Konfig row.
 INSERT INTO Konfig VALUES (2, '6', 'N', 'Proba Trgovija DOO');
@@ -11,11 +12,12 @@ INSERT INTO Katart VALUES
 	('000103', 'Jabolka', 'kg', '5310000001032', 'B', 18, 1, 1, 1, 30.5, 45.75, 49, 'D', '000202', 'D', '2024-03-02 09:30:00', NULL),
 	('000104', 'Sok portokal 1L', 'lit', '5310000001049', 'A', 5, 6, 1, 1, 48, 62, 65, 'N', '000201', 'N', '2023-11-20 14:00:00', NULL),
 	('000105', 'Kafe mleano 200g', 'kom', '5310000001056', 'B', 18, 20, 1, 0.2, 95, 135, 139, 'D', '000201', 'D',
-		datetime('now', 'localtime', '-2 days'), 'TK-105');
+		datetime('now', 'localtime', '-2 days'), 'TK-105'),
+	('000106', 'Sirenje kravjo', 'kg', NULL, 'B', 18, 0, 1, 1, 260, 350, 370, 'D', '000202', 'D', '2024-03-02 09:30:00', NULL);
 INSERT INTO Soart VALUES
 	(1, '000101', 52, 40, 240, 96, 12), (1, '000102', 33, 25, 100, 60, 10), (1, '000103', 45.75, 30.5, 80.5, 12.25, NULL),
 	(2, '000101', 54, 40, 48, 12, 12), (2, '000102', 35, 25, 30, 30, NULL), (1, '000104', 62, 48, 12, 12, NULL),
-	(1, '000105', 135, 95, 100, 35, 40);
+	(1, '000105', 135, 95, 100, 35, 40), (1, '000106', 350, 260, 40, 12.5, NULL);
 INSERT INTO ABarKod VALUES ('5310000001018', '000101'), ('2800000001013', '000101'), ('5310000001025', '000102'), ('5310000001049', '000104'),
 	('5310000001056', '000105');
 INSERT INTO PakBarKod VALUES ('5310000011017', '000101', 12), ('5310000011024', '000102', 10), ('5310000011055', '000105', 20);

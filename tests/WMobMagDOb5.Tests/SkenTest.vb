@@ -1,0 +1,210 @@
+Imports System.Reflection
+Imports WMobMagDOb5
+
+''' <summary>
+''' Jobs 5, 6, 7, 9 and 12 of WMobMagDOb5 from its main screen: scanning or typing items on tab 2,
+''' finding one by name, editing and deleting a line, the priced summary on tab 3 and recovering the
+''' auto-saved list; then the rules they rest on.
+''' </summary>
+Public Class SkenTest
+    Private Const Skrieno As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+
+    ''' <summary>A part a screen keeps to itself (one declared WithEvents is kept as _Ime).</summary>
+    Private Shared Function Pole(ByVal Objekt As Object, ByVal Ime As String) As Object
+        Dim t As Type = Objekt.GetType()
+        Do Until t.GetField("_" & Ime, Skrieno) IsNot Nothing OrElse t.GetField(Ime, Skrieno) IsNot Nothing
+            t = t.BaseType
+        Loop
+        Return If(t.GetField("_" & Ime, Skrieno), t.GetField(Ime, Skrieno)).GetValue(Objekt)
+    End Function
+
+    ''' <summary>Types Tekst into a box and presses Enter, as the user does where the scanner would read.</summary>
+    Private Shared Sub Vnesi(ByVal Kutija As Control, ByVal Tekst As String)
+        Kutija.Text = Tekst
+        GetType(Control).GetMethod("OnKeyDown", Skrieno).Invoke(Kutija, {New KeyEventArgs(Keys.Enter)})
+    End Sub
+
+    Private Shared Sub Kopce(ByVal Kontrola As Control, ByVal Metod As String, ByVal Argument As EventArgs)
+        GetType(Control).GetMethod(Metod, Skrieno).Invoke(Kontrola, {Argument})
+    End Sub
+
+    ''' <summary>
+    ''' Runs Sub Main with the try settings changed by Postavki (SQL on the local database) and, once the
+    ''' main screen shows, Vozi on it, after the window opener has let go, so the windows Vozi opens go to
+    ''' Odgovor; questions before the end are answered No, then the exit is confirmed. Returns the message boxes.
+    ''' </summary>
+    Private Shared Function SoGlavna(ByVal Vozi As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing,
+                                     Optional ByVal Postavki As String = "") As List(Of String)
+        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
+        Dim Baza As String = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
+        If Postavki <> "" Then Sqlite3(Baza, "UPDATE eKonfig SET " & Postavki & ";")
+        IO.Directory.CreateDirectory("/wmob")
+        Dim Gotovo As Boolean = False
+        Dim Greska As Exception = Nothing
+        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
+                                Sub(f)
+                                    If TypeOf f Is frmGlavna Then
+                                        f.BeginInvoke(New MethodInvoker(Sub()
+                                                                            Try
+                                                                                Vozi(CType(f, frmGlavna))
+                                                                            Catch ex As Exception
+                                                                                Greska = ex
+                                                                            End Try
+                                                                            Gotovo = True
+                                                                            f.Close()
+                                                                        End Sub))
+                                    ElseIf TypeOf f Is MsgKraj Then
+                                        If Gotovo Then f.DialogResult = DialogResult.Yes
+                                    ElseIf Odgovor IsNot Nothing Then
+                                        Odgovor(f)
+                                    End If
+                                End Sub)
+        If Greska IsNot Nothing Then Throw New Exception("Vozi: " & Greska.Message, Greska)
+        Return Poraki
+    End Function
+
+    ''' <summary>Goes to tab 2 and types each code into the scan box; returns the scan panel.</summary>
+    Private Shared Function Skeniraj(ByVal f As frmGlavna, ByVal ParamArray Kodovi() As String) As pnlArtStav
+        f.Controls.OfType(Of TabControl)().Single().SelectedIndex = 2
+        Dim pnl As pnlArtStav = Pole(f, "pnlStavki")
+        For Each Kod As String In Kodovi
+            Vnesi(Pole(pnl, "txtFokus"), Kod)
+        Next
+        Return pnl
+    End Function
+
+    Private Shared Function Redovi(ByVal Tabela As DataTable, ByVal ParamArray Koloni() As String) As String()
+        Return Tabela.Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", Koloni.Select(Function(k) r(k).ToString()))).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Job 5: a barcode and its quantity typed after it, a package barcode, a typed code, a scale label
+    ''' and an unknown code make a line each, and the list is saved to \wmob\t1x.xml.
+    ''' </summary>
+    <Fact>
+    Public Sub SkeniraniKodoviDavaatStavki()
+        Dim Stavki As DataTable = Nothing
+        Dim Poraki = SoGlavna(Sub(f)
+                                  Dim pnl = Skeniraj(f, "5310000001018")
+                                  Vnesi(Pole(pnl, "txtKolic"), "3")
+                                  Skeniraj(f, "5310000011017", "#102", "2100106012502", "9999999999999")
+                                  Stavki = pnl.TabStavki.Copy()
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 5310000001018 000101 3 ", "2 5310000011017 000101 12 P", "3  000102 1 ",
+                      "4 2100106012502 000106 1.25 I", "5 9999999999999  1 "}, Redovi(Stavki, "Rbr", "Nom", "Sifra_Art", "Tezina", "SpecBarKod"))
+        Assert.Equal({"D", "D", "D", "D", "N"}, Redovi(Stavki, "Rascisten"))
+        Dim Zacuvano As New DataSet
+        Zacuvano.ReadXml("\wmob\t1" & Tmf.ToggleSuffix & ".xml")
+        Assert.Equal(5, Zacuvano.Tables(0).Rows.Count)
+    End Sub
+
+    ''' <summary>
+    ''' Job 6: "*" in the scan box opens the search by name; a name typed there lists the items, Enter on
+    ''' the list takes one and confirming adds it as a line.
+    ''' </summary>
+    <Fact>
+    Public Sub PoImeDodavaStavka()
+        Dim Lista As String() = Nothing
+        Dim Stavki As DataTable = Nothing
+        SoGlavna(Sub(f)
+                     Dim pnl = Skeniraj(f)
+                     Kopce(Pole(pnl, "txtFokus"), "OnKeyPress", New KeyPressEventArgs("*"c))
+                     Stavki = pnl.TabStavki.Copy()
+                 End Sub,
+                 Sub(f)
+                     Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                     Dim Ime As Control = Pole(pnl, "txtArt")
+                     Ime.Text = "sir "
+                     Dim Mreza As DataGrid = Pole(Ime, "bMojGrid")
+                     Lista = Redovi(Mreza.DataSource, "Sifra_Art", "ImeArtMali", "Sostojba")
+                     Kopce(Mreza, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                     CType(Pole(pnl, "cmdNaKraj"), Button).PerformClick()
+                 End Sub)
+        Assert.Equal({"000106 sirenje kravjo 27.5"}, Lista)
+        Assert.Equal({"000106 sirenje kravjo 1 350.00"}, Redovi(Stavki, "Sifra_Art", "KratkaImeArt", "Tezina", "MagCena"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 7: Enter on a scanned line opens it; a changed quantity is confirmed into the line and its
+    ''' value, and a deleted line goes and the others are numbered again.
+    ''' </summary>
+    <Fact>
+    Public Sub IzmenaIBrisenjeStavka()
+        Dim Stavki As DataTable = Nothing
+        SoGlavna(Sub(f)
+                     Dim pnl = Skeniraj(f, "5310000001018", "5310000001025", "5310000001056")
+                     Dim Mreza As DataGrid = Pole(pnl, "bGridPrik")
+                     For Each Red As Integer In {0, 1}
+                         Mreza.CurrentRowIndex = Red
+                         Kopce(Mreza, "OnKeyUp", New KeyEventArgs(Keys.Enter))
+                     Next
+                     Stavki = pnl.TabStavki.Copy()
+                 End Sub,
+                 Sub(f)
+                     Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                     If CType(Pole(pnl, "txtSifArt"), Control).Text = "000101" Then
+                         CType(Pole(pnl, "txtTezina"), Control).Text = "4"
+                         CType(Pole(pnl, "cmdNaKraj"), Button).PerformClick()
+                     Else
+                         CType(Pole(pnl, "cmdBrisi"), Button).PerformClick()
+                     End If
+                 End Sub)
+        Assert.Equal({"1 000101 4 160.00", "2 000105 1 95.00"}, Redovi(Stavki, "Rbr", "Sifra_Art", "Tezina", "DokVredn"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 9: tab 3 prices the scanned lines, one per item, with the total; the code nobody knows is
+    ''' shown in frmNerascisteni.
+    ''' </summary>
+    <Fact>
+    Public Sub FakturaSoNerascisteni()
+        Dim Faktura As DataTable = Nothing
+        Dim Suma As String = ""
+        Dim Nerascisteni As String() = Nothing
+        SoGlavna(Sub(f)
+                     Skeniraj(f, "5310000001018", "5310000011017", "2100106012502", "9999999999999")
+                     f.Controls.OfType(Of TabControl)().Single().SelectedIndex = 3
+                     Dim pnl As pnlFaktura = Pole(f, "pnlFakt")
+                     Faktura = pnl.TabFakt.Copy()
+                     Suma = pnl.lblSuma.Text
+                 End Sub,
+                 Sub(f)
+                     If TypeOf f Is frmNerascisteni Then
+                         Dim Mreza As DataGrid = Pole(f.Controls.OfType(Of TabControl)().Single().TabPages(0), "bGridPrik")
+                         Nerascisteni = Redovi(Mreza.DataSource, "Nom", "Tezina")
+                     End If
+                 End Sub)
+        Assert.Equal({"9999999999999 1"}, Nerascisteni)
+        Assert.Equal({"000101 13 520.00", "000106 1.25 325.00", " 1 0"}, Redovi(Faktura, "Sifra_Art", "Kolic", "DokVredn"))
+        Assert.Equal("845.00", Suma)
+    End Sub
+
+    ''' <summary>
+    ''' Job 12: after a start that scanned two items and ended, "k-recover" on tab 0 lists the saved
+    ''' files and the chosen one brings the lines back.
+    ''' </summary>
+    <Fact>
+    Public Sub RecoverVrakjaSkeniranaLista()
+        SoGlavna(Sub(f) Skeniraj(f, "5310000001025", "5310000011055"))
+        Dim Fajl As String = "\wmob\t1" & Tmf.ToggleSuffix & ".xml"
+        Dim Fajlovi As String() = Nothing
+        Dim Stavki As DataTable = Nothing
+        SoGlavna(Sub(f)
+                     CType(Pole(Pole(f, "pnlIzborNarac"), "cmdRecover"), Button).PerformClick()
+                     Stavki = CType(Pole(f, "pnlStavki"), pnlArtStav).TabStavki.Copy()
+                 End Sub,
+                 Sub(f)
+                     If TypeOf f Is frmFileIzbor Then
+                         Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                         Dim Mreza As DataGrid = Pole(pnl, "bGridPrik")
+                         Dim Pogled As DataView = CType(Mreza.DataSource, DataTable).DefaultView
+                         Fajlovi = Pogled.Cast(Of DataRowView).Select(Function(r) r("ImeFile").ToString()).ToArray()
+                         Mreza.CurrentRowIndex = Array.IndexOf(Fajlovi, Fajl)
+                         CType(Pole(pnl, "cmdPotvrdiPoPredlog"), Button).PerformClick()
+                     End If
+                 End Sub)
+        Assert.All(Fajlovi, Sub(Ime) Assert.True(IO.File.Exists(Ime), Ime))
+        Assert.Equal({"000102 1", "000105 20"}, Redovi(Stavki, "Sifra_Art", "Tezina"))
+    End Sub
+End Class
