@@ -207,4 +207,58 @@ Public Class SkenTest
         Assert.All(Fajlovi, Sub(Ime) Assert.True(IO.File.Exists(Ime), Ime))
         Assert.Equal({"000102 1", "000105 20"}, Redovi(Stavki, "Sifra_Art", "Tezina"))
     End Sub
+
+    ''' <summary>
+    ''' The rules a scanned or typed code goes through (pnlArtStav.NapolniPolinja, BazaKatArt): without a
+    ''' scale layout a "2" barcode is an in-store weight label, a forbidden item is refused when ProvDozvArt
+    ''' is on, an unknown typed code goes under def_art, and with ProvOptZal on a quantity above the stock
+    ''' (000101: 144) is refused.
+    ''' </summary>
+    <Theory>
+    <InlineData("barvaga_1_prefix = NULL", "2000106012502", "", "2000106012502 000106 1.25 I")>
+    <InlineData("ProvDozvArt = 'D'", "5310000001049", "", "")>
+    <InlineData("def_art = '999999'", "#999", "", "#000999 999999 1 ")>
+    <InlineData("ProvOptZal = 'D'", "5310000001018", "200", "5310000001018 000101 1 ")>
+    <InlineData("ProvOptZal = 'D'", "5310000001018", "100", "5310000001018 000101 100 ")>
+    Public Sub PraviliZaSkeniranje(ByVal Postavki As String, ByVal Kod As String, ByVal Kolic As String, ByVal Stavka As String)
+        Dim Stavki As DataTable = Nothing
+        SoGlavna(Sub(f)
+                     Dim pnl = Skeniraj(f, Kod)
+                     If Kolic <> "" Then Vnesi(Pole(pnl, "txtKolic"), Kolic)
+                     Stavki = pnl.TabStavki.Copy()
+                 End Sub, Nothing, Postavki)
+        Assert.Equal(If(Stavka = "", {}, {Stavka}), Redovi(Stavki, "Nom", "Sifra_Art", "Tezina", "SpecBarKod"))
+    End Sub
+
+    ''' <summary>
+    ''' Scale labels by layout type (IfcMer): "V" carries an amount in hundredths, "C" a price with quantity
+    ''' 1, any other a quantity in thousandths; the code is taken at Poc_Sifr, Dolz_Sifr long.
+    ''' </summary>
+    <Theory>
+    <InlineData("K", 1.25, 0, False)>
+    <InlineData("V", 0, 12.5, True)>
+    <InlineData("C", 1, 12.5, False)>
+    Public Sub VagaEtiketaPoTip(ByVal Tip As String, ByVal Kolic As Decimal, ByVal Iznos As Decimal, ByVal DaliIznos As Boolean)
+        Dim Raspored As New IfcMer.BarVaga With {.BarKonfigAktiven = True, .Prefix = "21", .Poc_Sifr = 3, .Dolz_Sifr = 5,
+                                                 .Poc_Tez = 8, .Dolz_Tez = 5, .Tip_Podat = Tip}
+        Dim Sifra As String = "", Kol As Decimal, DaliIzn, DaliCena, Prefiks As Boolean, Izn As Decimal
+        Assert.True(IfcMer.MerenArtiklLiE_1_FlexN(False, False, Raspored, "2100106012502", Sifra, Kol, DaliIzn, Izn, DaliCena, Prefiks))
+        Assert.Equal({"00106", Kolic.ToString(), Iznos.ToString(), DaliIznos.ToString()}, {Sifra, Kol.ToString(), Izn.ToString(), DaliIzn.ToString()})
+        Assert.False(IfcMer.MerenArtiklLiE_1_FlexN(False, False, Raspored, "2000106012502", Sifra, Kol, DaliIzn, Izn, DaliCena, Prefiks))
+    End Sub
+
+    ''' <summary>
+    ''' Konv: empty, DBNull and text that is no number give 0 or ""; numbers come through as given.
+    ''' </summary>
+    <Theory>
+    <InlineData("12.5", 12.5, 12)>
+    <InlineData("", 0, 0)>
+    <InlineData("abc", 0, 0)>
+    <InlineData(Nothing, 0, 0)>
+    Public Sub KonvPretvoraTekst(ByVal Tekst As String, ByVal Broj As Decimal, ByVal CelBroj As Integer)
+        Assert.Equal(Broj, Konv.TxtVoDec(Tekst))
+        Assert.Equal(Broj, Konv.ObjVoDec(If(Tekst, CObj(DBNull.Value))))
+        Assert.Equal(CelBroj, Konv.TxtVoInt(Tekst))
+        Assert.Equal(If(Tekst, ""), Konv.ObjVoStr(If(Tekst, CObj(DBNull.Value))))
+    End Sub
 End Class
