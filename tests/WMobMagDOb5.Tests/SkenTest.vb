@@ -21,9 +21,10 @@ Public Class SkenTest
     ''' <summary>Types Tekst into a box and presses Enter, as the user does where the scanner would read.</summary>
     Private Shared Sub Vnesi(ByVal Kutija As Control, ByVal Tekst As String)
         Kutija.Text = Tekst
-        GetType(Control).GetMethod("OnKeyDown", Skrieno).Invoke(Kutija, {New KeyEventArgs(Keys.Enter)})
+        Kopce(Kutija, "OnKeyDown", New KeyEventArgs(Keys.Enter))
     End Sub
 
+    ''' <summary>Raises a key or other event on a control as the user's input does.</summary>
     Private Shared Sub Kopce(ByVal Kontrola As Control, ByVal Metod As String, ByVal Argument As EventArgs)
         GetType(Control).GetMethod(Metod, Skrieno).Invoke(Kontrola, {Argument})
     End Sub
