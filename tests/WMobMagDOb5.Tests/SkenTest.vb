@@ -32,7 +32,8 @@ Public Class SkenTest
     ''' <summary>
     ''' Runs Sub Main with the try settings changed by Postavki (SQL on the local database) and, once the
     ''' main screen shows, Vozi on it, after the window opener has let go, so the windows Vozi opens go to
-    ''' Odgovor; questions before the end are answered No, then the exit is confirmed. Returns the message boxes.
+    ''' Odgovor; questions before the end are answered No, then the exit is confirmed. Returns the message boxes
+    ''' and the questions (? text).
     ''' </summary>
     Private Shared Function SoGlavna(ByVal Vozi As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing,
                                      Optional ByVal Postavki As String = "") As List(Of String)
@@ -42,6 +43,7 @@ Public Class SkenTest
         IO.Directory.CreateDirectory("/wmob")
         Dim Gotovo As Boolean = False
         Dim Greska As Exception = Nothing
+        Dim Pitanja As New List(Of String)
         Dim Poraki = SoProzorci(AddressOf modPrv.Main,
                                 Sub(f)
                                     If TypeOf f Is frmGlavna Then
@@ -55,12 +57,13 @@ Public Class SkenTest
                                                                             f.Close()
                                                                         End Sub))
                                     ElseIf TypeOf f Is MsgKraj Then
-                                        If Gotovo Then f.DialogResult = DialogResult.Yes
+                                        If Gotovo Then f.DialogResult = DialogResult.Yes Else Pitanja.Add("? " & CType(f, MsgKraj).lblPoraka.Text)
                                     ElseIf Odgovor IsNot Nothing Then
                                         Odgovor(f)
                                     End If
                                 End Sub)
         If Greska IsNot Nothing Then Throw New Exception("Vozi: " & Greska.Message, Greska)
+        Poraki.AddRange(Pitanja)
         Return Poraki
     End Function
 
@@ -85,13 +88,12 @@ Public Class SkenTest
     <Fact>
     Public Sub SkeniraniKodoviDavaatStavki()
         Dim Stavki As DataTable = Nothing
-        Dim Poraki = SoGlavna(Sub(f)
-                                  Dim pnl = Skeniraj(f, "5310000001018")
-                                  Vnesi(Pole(pnl, "txtKolic"), "3")
-                                  Skeniraj(f, "5310000011017", "#102", "2100106012502", "9999999999999")
-                                  Stavki = pnl.TabStavki.Copy()
-                              End Sub)
-        Assert.Empty(Poraki)
+        SoGlavna(Sub(f)
+                     Dim pnl = Skeniraj(f, "5310000001018")
+                     Vnesi(Pole(pnl, "txtKolic"), "3")
+                     Skeniraj(f, "5310000011017", "#102", "2100106012502", "9999999999999")
+                     Stavki = pnl.TabStavki.Copy()
+                 End Sub)
         Assert.Equal({"1 5310000001018 000101 3 ", "2 5310000011017 000101 12 P", "3  000102 1 ",
                       "4 2100106012502 000106 1.25 I", "5 9999999999999  1 "}, Redovi(Stavki, "Rbr", "Nom", "Sifra_Art", "Tezina", "SpecBarKod"))
         Assert.Equal({"D", "D", "D", "D", "N"}, Redovi(Stavki, "Rascisten"))
@@ -207,6 +209,29 @@ Public Class SkenTest
                  End Sub)
         Assert.All(Fajlovi, Sub(Ime) Assert.True(IO.File.Exists(Ime), Ime))
         Assert.Equal({"000102 1", "000105 20"}, Redovi(Stavki, "Sifra_Art", "Tezina"))
+    End Sub
+
+    ''' <summary>
+    ''' Job 7 with ProvOptZal on: the line's dialog gets the item's stock (000101: 144) and refuses to
+    ''' confirm a quantity above it.
+    ''' </summary>
+    <Theory>
+    <InlineData("200", True)>
+    <InlineData("100", False)>
+    Public Sub IzmenaStavkaProveruvaZaliha(ByVal Kolic As String, ByVal Odbieno As Boolean)
+        Dim Poraki = SoGlavna(Sub(f)
+                                  Dim pnl = Skeniraj(f, "5310000001018")
+                                  Kopce(Pole(pnl, "bGridPrik"), "OnKeyUp", New KeyEventArgs(Keys.Enter))
+                              End Sub,
+                              Sub(f)
+                                  Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                                  CType(Pole(pnl, "txtTezina"), Control).Text = Kolic
+                                  f.BeginInvoke(New MethodInvoker(Sub()
+                                                                      CType(Pole(pnl, "cmdNaKraj"), Button).PerformClick()
+                                                                      If f.Visible Then f.Close()
+                                                                  End Sub))
+                              End Sub, "ProvOptZal = 'D'")
+        Assert.True(Odbieno = Poraki.Contains("? Nedozvolena kolicina."), String.Join("|", Poraki))
     End Sub
 
     ''' <summary>
