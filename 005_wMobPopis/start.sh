@@ -9,7 +9,6 @@ cd "$(dirname "$0")/.."
 port=${WMOB_SQL_PORT:-14330}
 export WMOB_WEB_PORT=${WMOB_WEB_PORT:-$((port + 1))}
 dotnet build WMobSuite.slnx -nologo -v q -clp:ErrorsOnly
-dotnet build stubs/wMobService/wMobService.csproj -nologo -v q -clp:ErrorsOnly
 bin=$PWD/005_wMobPopis/src/bin/Debug/net48
 run=$(mktemp -d)
 bash stubs/start.sh "$port" "$run/stand-ins.pid" "$run/central.db"
