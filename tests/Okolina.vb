@@ -54,12 +54,12 @@ Public Module Okolina
     ''' <summary>
     ''' Runs a program's step that opens modal windows; each window that shows is handed to
     ''' Odgovor (which may read it, answer it or close it), then closed if still open (a question closed
-    ''' so is answered No).
+    ''' so is answered No). Windows already open are left alone, so an answer may run a step of its own.
     ''' Returns the captions and texts of the message boxes that showed.
     ''' </summary>
     Public Function SoProzorci(ByVal Cekor As Action, Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
         Dim Poraki As New List(Of String)
-        Dim Videni As New HashSet(Of Form)
+        Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()

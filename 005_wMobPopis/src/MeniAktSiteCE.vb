@@ -43,6 +43,10 @@ Public Class MeniAktSiteCE
             ElseIf AktMoznost = "m-brisidok" Then
                 Dim FBDok As New frmBrisiDok(Naslov)
                 FBDok.ShowDialog()
+
+            ElseIf AktMoznost = "m-pdok" Then
+                Dim FPregled As New frmIzberiDok(Naslov)
+                FPregled.ShowDialog()
             End If
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -74,7 +74,7 @@ Public Class frmGlavna
 
         pnlGlava = New pnlGlavaDok(Me)
         ' Panels are added in this order, which gives the tab indices used throughout: 0 header, 1
-        ' items, 2 menu.
+        ' items, 2 menu, 3 reports.
         DodajPanel(pnlGlava, "k-krt-pop")
 
         pnlStavki = New pnlPopStav(Me)
@@ -82,6 +82,9 @@ Public Class frmGlavna
 
         pnlMeni = New pnlGlavnoMeni(Me)
         DodajPanel(pnlMeni, "File")
+
+        pnlIzv = New pnlIzvestai(Me)
+        DodajPanel(pnlIzv, "i-izvestai")
 
         PorakaAzur = New JaviPor(JaviPor.OpasNivo.Azuriranje, Me, JaviPor.JaviDodOpc.Nisto)
         PorakaPec = New JaviPor(JaviPor.OpasNivo.Pecatenje, Me, JaviPor.JaviDodOpc.Nisto)
@@ -180,6 +183,7 @@ Public Class frmGlavna
     Private WithEvents pnlGlava As pnlGlavaDok
     Private WithEvents pnlStavki As pnlPopStav
     Private WithEvents pnlMeni As pnlGlavnoMeni
+    Private WithEvents pnlIzv As pnlIzvestai
 
     Private PorakaAzur As JaviPor
     Private PorakaPec As JaviPor
@@ -696,7 +700,7 @@ Public Class frmGlavna
         Return Brisi
     End Function
 
-    Private Sub pnlMeni_BaraIzlez(ByVal IzlStatus As IzlezniStatusi) Handles pnlMeni.BaraIzlez
+    Private Sub pnlMeni_BaraIzlez(ByVal IzlStatus As IzlezniStatusi) Handles pnlMeni.BaraIzlez, pnlIzv.BaraIzlez
         If IzlStatus = IzlezniStatusi.Kraj Then
             BaraKraj()
         Else
@@ -713,12 +717,14 @@ Public Class frmGlavna
 
 
     ''' <summary>
-    ''' Puts focus on the first field of the page just selected: 0 header, 1 items, 2 menu.
+    ''' Puts focus on the first field of the page just selected: 0 header, 1 items, 2 menu, 3 reports.
     ''' </summary>
     Private Sub TabCel_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabCel.SelectedIndexChanged
 
         If TabCel.SelectedIndex = 2 Then
             pnlMeni.FokusPrv()
+        ElseIf TabCel.SelectedIndex = 3 Then
+            pnlIzv.FokusPrv()
         ElseIf TabCel.SelectedIndex = 0 Then
             pnlGlava.FokusPrvPrekuTab()
         ElseIf TabCel.SelectedIndex = 1 Then
