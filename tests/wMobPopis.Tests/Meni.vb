@@ -20,6 +20,44 @@ Public Module Meni
     End Function
 
     ''' <summary>
+    ''' Presses the button Ime of a screen; returns the message boxes it shows.
+    ''' </summary>
+    Public Function Klikni(ByVal Ekran As Object, ByVal Ime As String) As List(Of String)
+        Return SoProzorci(AddressOf CType(Del(Ekran, Ime), Button).PerformClick)
+    End Function
+
+    ''' <summary>
+    ''' Runs a step that asks: each window that shows (a message box, an input box) takes the next of
+    ''' Odgovori, "Kopce" or "Tekst=Kopce": Tekst typed in its text box, then its button Kopce pressed.
+    ''' Returns the captions and texts of the message boxes that showed.
+    ''' </summary>
+    Public Function SoPrasanja(ByVal Cekor As Action, ByVal ParamArray Odgovori() As String) As List(Of String)
+        Dim Red As New Queue(Of String)(Odgovori)
+        Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
+        Dim Poraki As New List(Of String)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If Not f.Visible OrElse Not Videni.Add(f) Then Continue For
+                                   Dim Tekst = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                   If Tekst IsNot Nothing Then Poraki.Add(f.Text & ": " & CStr(Tekst.GetValue(f)))
+                                   Dim Odgovor = Red.Dequeue().Split("="c)
+                                   For Each Pole In f.Controls.OfType(Of TextBox)()
+                                       Pole.Text = Odgovor(0)
+                                   Next
+                                   f.Controls.OfType(Of Button)().Single(Function(k) k.Text.Replace("&", "") = Odgovor.Last()).PerformClick()
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Cekor()
+        Finally
+            t.Dispose()
+        End Try
+        Return Poraki
+    End Function
+
+    ''' <summary>
     ''' Starts the program on a local database made from its schema, the try settings and Podatoci (SQL),
     ''' opens the main screen's tab Jazice and picks its option Kod; the windows the option opens go to
     ''' Odgovor. Returns the local database and, in Poraki, the message boxes that showed.
@@ -57,6 +95,21 @@ Public Module Meni
             Dim r = New System.Data.SqlServerCe.SqlCeCommand With {.Connection = c, .CommandText = Sql}.ExecuteReader()
             r.Read()
             Return r(0)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The rows the SQL gives on the central stand-in, each as its values joined by spaces.
+    ''' </summary>
+    Public Function Centralno(ByVal Sql As String) As List(Of String)
+        Using c As New SqlClient.SqlConnection("server=127.0.0.1," & PortServer() & ";database=wtrgVIN;user ID=wmob;password=wmob")
+            c.Open()
+            Dim r = New SqlClient.SqlCommand(Sql, c).ExecuteReader()
+            Dim Redovi As New List(Of String)
+            While r.Read()
+                Redovi.Add(String.Join(" ", Enumerable.Range(0, r.FieldCount).Select(Function(i) r(i).ToString())))
+            End While
+            Return Redovi
         End Using
     End Function
 

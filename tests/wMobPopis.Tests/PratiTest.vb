@@ -1,0 +1,44 @@
+Imports wMobPopis
+
+Public Class PratiTest
+    ''' <summary>
+    ''' "Prati": after signing in to the centre, the lists not yet sent go as a new sheet of the unit's
+    ''' latest count, are marked sent, and the second press compacts the local database.
+    ''' </summary>
+    <Fact>
+    Public Sub PratiNeprateniListiVoPopisot()
+        Dim Rez As New List(Of String)
+        Dim Poraki As List(Of String) = Nothing
+        Dim Kopija As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location), "wTrgBck.sdf")
+        IO.File.Delete(Kopija)
+        Dim Baza = OdGlavna(2, "m-daj-g", Sub(f)
+                                                 Dim p = Del(f, "pnlPrati")
+                                                 CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
+                                                 CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
+                                                 CType(Del(p, "cmdPocni"), Button).PerformClick()
+                                                 Rez.AddRange(CType(Del(p, "dsPopRez"), DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
+                                                 CType(Del(p, "cmdPocni"), Button).PerformClick()
+                                             End Sub, Poraki, DveListi)
+        Assert.Empty(Poraki)
+        Dim Broj As String = Assert.Single(Rez).Replace("1 1 D vns.vo lst.", "")
+        Assert.Equal({"1 000101 12.5000 W", "2 000103 3.0000 W"}, Centralno("SELECT Rbr, Sifra_art, Popis, TipUred FROM LPopis WHERE IDPopis = 1 AND Broj = " & CInt(Broj) & " ORDER BY Rbr"))
+        Assert.Equal("D D", Lokalno(Baza, "SELECT group_concat(Prenesen, ' ') FROM ePopis"))
+        Assert.True(IO.File.Exists(Kopija))
+    End Sub
+
+    ''' <summary>
+    ''' A unit with no count on the centre sends nothing and its lists stay unsent.
+    ''' </summary>
+    <Fact>
+    Public Sub BezPopisVoCentralaNePrakja()
+        Dim Poraki, Poraki2 As List(Of String)
+        Dim Baza = OdGlavna(2, "m-daj-g", Sub(f)
+                                                 Dim p = Del(f, "pnlPrati")
+                                                 CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
+                                                 CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
+                                                 Poraki2 = Klikni(p, "cmdPocni")
+                                             End Sub, Poraki, DveListi & "UPDATE eBrDok SET Sifra_Oe = 3; UPDATE ePopis SET Sifra_Oe = 3;")
+        Assert.Equal({": Nema vakov popis"}, Poraki2)
+        Assert.Equal("N D", Lokalno(Baza, "SELECT group_concat(Prenesen, ' ') FROM ePopis"))
+    End Sub
+End Class
