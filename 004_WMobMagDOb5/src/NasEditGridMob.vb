@@ -73,11 +73,9 @@ Public Class NasEditGridMob
         cbEdit.Visible = False
         Me.Controls.Add(cbEdit)
         Me.Controls.Add(txtEdit)
-        ' Private scroll bars read by field name; if a field is absent GetField returns Nothing
-        ' and this line throws. They are needed so scrolling can be disabled while the overlay is
-        ' shown.
-        vsb = DirectCast(Me.GetType().GetField("m_sbVert", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me), VScrollBar)
-        hsb = DirectCast(Me.GetType().GetField("m_sbHorz", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me), HScrollBar)
+        ' The grid's scroll bars, needed so scrolling can be disabled while the overlay is shown.
+        vsb = DirectCast(VertScrollBar, VScrollBar)
+        hsb = DirectCast(HorizScrollBar, HScrollBar)
     End Sub
 #End Region
 
@@ -164,10 +162,10 @@ Public Class NasEditGridMob
     Private Sub EnsureRowVisible(ByVal grd As DataGrid, ByVal Row As Integer)
         ' The scroll bar Value is used as a row index, so an off-screen row ends up as the first
         ' visible row.
-        Dim RowFirst As Integer = CInt(grd.GetType().GetField("m_irowVisibleFirst", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me))
-        Dim RowLast As Integer = CInt(grd.GetType().GetField("m_irowVisibleLast", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me))
+        Dim RowFirst As Integer = vsb.Value
+        Dim RowLast As Integer = vsb.Value + grd.VisibleRowCount - 1
         If Row < RowFirst Or Row > RowLast Then
-            Dim b As VScrollBar = DirectCast(grd.GetType().GetField("m_sbVert", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.NonPublic).GetValue(Me), VScrollBar)
+            Dim b As VScrollBar = vsb
             b.Value = Row
         End If
     End Sub
