@@ -84,7 +84,7 @@ Public Class frmGlavna
         DodajPanel(pnlMeni, "File")
 
         pnlIzv = New pnlIzvestai(Me)
-        DodajPanel(pnlIzv, "i-izvestai")
+        DodajPanel(pnlIzv, ResNasi.Daj("i-izvestai"))
 
         PorakaAzur = New JaviPor(JaviPor.OpasNivo.Azuriranje, Me, JaviPor.JaviDodOpc.Nisto)
         PorakaPec = New JaviPor(JaviPor.OpasNivo.Pecatenje, Me, JaviPor.JaviDodOpc.Nisto)

@@ -7,9 +7,9 @@ Public Class PrevzemiTest
     ''' last days otherwise, only the active ones when "Aktiv." is ticked.
     ''' </summary>
     <Theory>
-    <InlineData("0", False, "000101 52 000102 33 000103 45.75 000104 62 000105 135", "2800000001013 5310000001018 5310000001025 5310000001049 5310000001056")>
+    <InlineData("0", False, "000101 52 000102 33 000103 45.75 000104 62 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001049 5310000001056")>
     <InlineData("7", False, "000101  000105 135", "5310000001018 5310000001056")>
-    <InlineData("0", True, "000101 52 000102 33 000103 45.75 000105 135", "2800000001013 5310000001018 5310000001025 5310000001056")>
+    <InlineData("0", True, "000101 52 000102 33 000103 45.75 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001056")>
     Public Sub PrevzemiArtikliIBarKodovi(ByVal Dena As String, ByVal Aktivni As Boolean, ByVal Artikli As String, ByVal BarKodovi As String)
         Dim Poraki As List(Of String) = Nothing
         Dim Baza = OdGlavna(2, "m-zem", Sub(f)

@@ -4,7 +4,7 @@ Public Class StartTest
     ''' <summary>
     ''' Sub Main reads the settings from the local database and opens the main screen on the open
     ''' count list: its number and description in the header, its lines on the items tab, the menu
-    ''' tab; texts from the resource file.
+    ''' tab and the reports tab; texts from the resource file.
     ''' </summary>
     <Fact>
     Public Sub MainCitaPostavkiIOtvoraOtvorenaLista()
@@ -27,7 +27,7 @@ Public Class StartTest
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
         Assert.Equal(modPrv.KoiUredi.BezBKCitac, modPrv.KojUred)
         Assert.Equal("1", modPrv.TekovnaOrgEd)
-        Assert.Equal({ResNasi.Daj("krt-pop"), ResNasi.Daj("krt-art"), "File"}, Jazicinja)
+        Assert.Equal({ResNasi.Daj("krt-pop"), ResNasi.Daj("krt-art"), "File", ResNasi.Daj("i-izvestai")}, Jazicinja)
         Assert.Equal("Popis", Jazicinja(0))
         Assert.Equal("7 Magacin", Lista)
         Assert.Equal("000101 Sok jabolko 4", Stavki.Rows(0)("Sifra_Art") & " " & Stavki.Rows(0)("ImeArt") & " " & Stavki.Rows(0)("Kolic"))
