@@ -59,13 +59,15 @@ Public Module Meni
 
     ''' <summary>
     ''' Starts the program on a local database made from its schema, the try settings and Podatoci (SQL),
-    ''' opens the main screen's tab Jazice and picks its option Kod; the windows the option opens go to
+    ''' with the web service stand-in (WMOB_WEB_PORT) in WebServiceUrl.ini beside it as the start does; opens the main screen's tab Jazice and picks its option Kod; the windows the option opens go to
     ''' Odgovor. Returns the local database and, in Poraki, the message boxes that showed.
     ''' </summary>
     Public Function OdGlavna(ByVal Jazice As Integer, ByVal Kod As String, ByVal Odgovor As Action(Of Form), _
                              ByRef Poraki As List(Of String), Optional ByVal Podatoci As String = "") As String
-        Dim Baza As String = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql", _
-                                             IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location))
+        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
+        Dim Baza As String = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql", PatekaExe)
+        IO.File.WriteAllText(IO.Path.Combine(PatekaExe, "WebServiceUrl.ini"), "<Konfig><WebServiceUrl>http://127.0.0.1:" & _
+                             Environment.GetEnvironmentVariable("WMOB_WEB_PORT") & "/wmobsrv/wMobService.asmx</WebServiceUrl></Konfig>")
         If Podatoci <> "" Then Sqlite3(Baza, Podatoci)
         Dim Vnatre As New List(Of String)
         Poraki = SoProzorci(AddressOf modPrv.Main,

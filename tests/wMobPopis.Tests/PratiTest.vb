@@ -2,17 +2,21 @@ Imports wMobPopis
 
 Public Class PratiTest
     ''' <summary>
-    ''' "Prati": after signing in to the centre, the lists not yet sent go as a new sheet of the unit's
-    ''' latest count, are marked sent, and the second press compacts the local database.
+    ''' "Prati": after signing in to the centre, directly or through the web service, the lists not yet
+    ''' sent go as a new sheet of the unit's latest count, are marked sent, and the second press
+    ''' compacts the local database.
     ''' </summary>
-    <Fact>
-    Public Sub PratiNeprateniListiVoPopisot()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub PratiNeprateniListiVoPopisot(ByVal PrekuWeb As Boolean)
         Dim Rez As New List(Of String)
         Dim Poraki As List(Of String) = Nothing
         Dim Kopija As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location), "wTrgBck.sdf")
         IO.File.Delete(Kopija)
         Dim Baza = OdGlavna(2, "m-daj-g", Sub(f)
                                                  Dim p = Del(f, "pnlPrati")
+                                                 CType(Del(p, "chkTipPrak"), CheckBox).Checked = PrekuWeb
                                                  CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
                                                  CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
                                                  CType(Del(p, "cmdPocni"), Button).PerformClick()

@@ -3,17 +3,20 @@ Imports wMobPopis
 Public Class PrevzemiTest
     ''' <summary>
     ''' "Prevzemi" brings the centre's items (with the unit's prices) and their barcodes into the local
-    ''' database: all of them with 0 days (the old barcodes deleted first), only those changed in the
-    ''' last days otherwise, only the active ones when "Aktiv." is ticked.
+    ''' database, directly or through the web service: all of them with 0 days (old barcodes deleted
+    ''' first on the direct path), only those changed in the last days otherwise, only the active ones
+    ''' when "Aktiv." is ticked.
     ''' </summary>
     <Theory>
-    <InlineData("0", False, "000101 52 000102 33 000103 45.75 000104 62 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001049 5310000001056")>
-    <InlineData("7", False, "000101  000105 135", "5310000001018 5310000001056")>
-    <InlineData("0", True, "000101 52 000102 33 000103 45.75 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001056")>
-    Public Sub PrevzemiArtikliIBarKodovi(ByVal Dena As String, ByVal Aktivni As Boolean, ByVal Artikli As String, ByVal BarKodovi As String)
+    <InlineData(False, "0", False, "000101 52 000102 33 000103 45.75 000104 62 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001049 5310000001056")>
+    <InlineData(False, "7", False, "000101  000105 135", "5310000001018 5310000001056")>
+    <InlineData(False, "0", True, "000101 52 000102 33 000103 45.75 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001056")>
+    <InlineData(True, "7", False, "000101  000105 135", "5310000001018 5310000001056")>
+    Public Sub PrevzemiArtikliIBarKodovi(ByVal PrekuWeb As Boolean, ByVal Dena As String, ByVal Aktivni As Boolean, ByVal Artikli As String, ByVal BarKodovi As String)
         Dim Poraki As List(Of String) = Nothing
         Dim Baza = OdGlavna(2, "m-zem", Sub(f)
                                             Dim p = Del(f, "pnlZemi")
+                                            CType(Del(p, "chkTipPrevz"), CheckBox).Checked = PrekuWeb
                                             CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
                                             CType(Del(p, "txtKolkuDena"), TextBox).Text = Dena
                                             CType(Del(p, "chAktiven"), CheckBox).Checked = Aktivni
