@@ -9,6 +9,7 @@ port=${WMOB_SQL_PORT:-14330}
 dotnet build WMobSuite.slnx -nologo -v q -clp:ErrorsOnly
 bin=$PWD/004_WMobMagDOb5/src/bin/Debug/net48
 run=$(mktemp -d)
+mkdir -p /wmob /wIzves   # the handheld's folders (\wmob\ autosave, \wIzves\ label layouts)
 bash stubs/start.sh "$port" "$run/stand-ins.pid" "$run/central.db"
 trap 'kill $(cat "$run/stand-ins.pid") 2>/dev/null || true' EXIT
 sed "s/PORT/$port/" stubs/eKonfig004.sql | cat 004_WMobMagDOb5/src/LokalnaBaza.sql - | sqlite3 "$run/wMobMagDob.sdf"
