@@ -83,4 +83,96 @@ Public Module Okolina
         End Try
         Return Poraki
     End Function
+
+    ''' <summary>
+    ''' Runs a step on the windows already open (they are left alone); each window the step opens is
+    ''' handed to Odgovor, and the windows that opens in turn the same way, then closed if still open.
+    ''' An error in Odgovor is thrown when the step ends. Returns the message boxes as SoProzorci does.
+    ''' </summary>
+    Public Function SoNoviProzorci(ByVal Cekor As Action, ByVal Odgovor As Action(Of Form)) As List(Of String)
+        Dim Poraki As New List(Of String)
+        Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
+        Dim Greska As Exception = Nothing
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If Not f.Visible OrElse Not Videni.Add(f) Then Continue For
+                                   If f.GetType().Name.Contains("MessageBox") Then
+                                       Poraki.Add(f.Text & ": " & CStr(Clen(f, "msgbox_text")))
+                                   Else
+                                       Try
+                                           Poraki.AddRange(SoNoviProzorci(Sub() Odgovor(f), Odgovor))
+                                       Catch ex As Exception
+                                           If Greska Is Nothing Then Greska = ex
+                                       End Try
+                                   End If
+                                   If Not f.IsDisposed AndAlso f.Visible Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Cekor()
+        Finally
+            t.Dispose()
+        End Try
+        If Greska IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Greska).Throw()
+        Return Poraki
+    End Function
+
+    ''' <summary>A member a screen keeps to itself: a field or property (WithEvents), its own or a base class's.</summary>
+    Public Function Clen(ByVal Objekt As Object, ByVal Ime As String) As Object
+        Const Vid = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly
+        Dim t As Type = Objekt.GetType()
+        Do
+            Dim p = t.GetProperty(Ime, Vid)
+            If p IsNot Nothing Then Return p.GetValue(Objekt)
+            Dim f = t.GetField(Ime, Vid)
+            If f IsNot Nothing Then Return f.GetValue(Objekt)
+            t = t.BaseType
+        Loop
+    End Function
+
+    ''' <summary>
+    ''' Raises a control's event through its protected On... method, as the user's input does: OnKeyDown and
+    ''' OnKeyUp get Enter, OnKeyPress the character Znak, any other plain EventArgs.
+    ''' </summary>
+    Public Sub Nastan(ByVal Kontrola As Control, Optional ByVal Metod As String = "OnKeyDown", Optional ByVal Znak As Char = Nothing)
+        Dim Argument As EventArgs = EventArgs.Empty
+        If Metod = "OnKeyPress" Then Argument = New KeyPressEventArgs(Znak) Else If Metod.StartsWith("OnKey") Then Argument = New KeyEventArgs(Keys.Enter)
+        GetType(Control).GetMethod(Metod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Kontrola, {Argument})
+    End Sub
+
+    ''' <summary>Types Tekst into a box, then Enter (OnKeyDown) or the event Metod names (e.g. OnValidated, leaving it).</summary>
+    Public Sub Vnesi(ByVal Kutija As Control, ByVal Tekst As String, Optional ByVal Metod As String = "OnKeyDown")
+        Kutija.Text = Tekst
+        Nastan(Kutija, Metod)
+    End Sub
+
+    ''' <summary>Rows of a query on the central SQL Server stand-in, "value|value" each.</summary>
+    Public Function Centralno(ByVal Sql As String) As String()
+        Dim Redovi As New List(Of String)
+        Using cn As New SqlClient.SqlConnection("Data Source=127.0.0.1," & PortServer() & ";Initial Catalog=wtrgVIN;User ID=wmob;Password=wmob")
+            cn.Open()
+            Using r = New SqlClient.SqlCommand(Sql, cn).ExecuteReader()
+                Do While r.Read()
+                    Redovi.Add(String.Join("|", Enumerable.Range(0, r.FieldCount).Select(Function(i) Convert.ToString(r(i), Globalization.CultureInfo.InvariantCulture))))
+                Loop
+            End Using
+        End Using
+        Return Redovi.ToArray()
+    End Function
+
+    ''' <summary>The first column of a query on a program's local database (its .sdf), row by row.</summary>
+    Public Function Lokalno(ByVal Baza As String, ByVal Sql As String) As String()
+        Dim Redovi As New List(Of String)
+        Using cn As New SqlServerCe.SqlCeConnection("Data Source=" & Baza)
+            cn.Open()
+            Dim r = New SqlServerCe.SqlCeCommand With {.Connection = cn, .CommandText = Sql}.ExecuteReader()
+            Do While r.Read()
+                Redovi.Add(Convert.ToString(r(0), Globalization.CultureInfo.InvariantCulture))
+            Loop
+            r.Close()
+        End Using
+        Return Redovi.ToArray()
+    End Function
 End Module

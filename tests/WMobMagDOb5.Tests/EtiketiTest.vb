@@ -56,8 +56,7 @@ Public Class EtiketiTest
     <Fact>
     Public Sub SkeniranArtiklPecatiEtiketaNaSeriskiPort()
         Using Pec As New Pecatar()
-            Dim Baza = NovaBaza()
-            Sqlite3(Baza, "UPDATE eKonfig SET KojComPortPec = '" & Pec.Port & "', ImeEtiketa = 'Flex';")
+            NovaBaza("UPDATE eKonfig SET KojComPortPec = '" & Pec.Port & "', ImeEtiketa = 'Flex';")
             Directory.CreateDirectory("/wIzves")
             File.WriteAllText("/wIzves/EtiketaBelnotra.xml", "<Etiketa><Param><ETIK_VISINA>240</ETIK_VISINA>" &
                 "<IMEART_X>10</IMEART_X><IMEART_Y>10</IMEART_Y><IMEART_SIRINA>300</IMEART_SIRINA><IMEART_VISINA>40</IMEART_VISINA>" &
@@ -71,12 +70,10 @@ Public Class EtiketiTest
                                       Clen(f, "TabCel").SelectedIndex = 1
                                       CType(Clen(Clen(f, "pnlNaracki"), "OptLabeli"), RadioButton).Checked = True
                                       Clen(f, "TabCel").SelectedIndex = 2
-                                      Dim txt As TextBox = Clen(Clen(f, "pnlStavki"), "txtFokus")
-                                      txt.Text = "5310000001018"
-                                      Enter(txt)
+                                      Vnesi(Clen(Clen(f, "pnlStavki"), "txtFokus"), "5310000001018")
                                   End Sub)
             Dim Etiketa = Pec.Procitano()
-            Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+            Assert.Empty(Poraki)
             Assert.StartsWith("! 0 200 200 240 1", Etiketa)
             Assert.Contains(vbLf & "EG 38 32 10 10 ", Etiketa)
             Assert.Contains("B 128  1 2 50 20 120 5310000001018", Etiketa)

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports WMobMagDOb5
 
 ''' <summary>
@@ -7,110 +6,34 @@ Imports WMobMagDOb5
 ''' document and leaving the program; each runs from Sub Main against the central stand-in.
 ''' </summary>
 Public Class GlavaNarackaTest
-    Private Const Sv As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly
-
-    ''' <summary>A screen's field, or a property, by name (its own or its base class's).</summary>
-    Private Shared Function Del(ByVal o As Object, ByVal Ime As String) As Object
-        Dim t As Type = o.GetType()
-        Do Until t.GetProperty(Ime, Sv) IsNot Nothing OrElse t.GetField(Ime, Sv) IsNot Nothing
-            t = t.BaseType
-        Loop
-        If t.GetProperty(Ime, Sv) IsNot Nothing Then Return t.GetProperty(Ime, Sv).GetValue(o, Nothing)
-        Return t.GetField(Ime, Sv).GetValue(o)
-    End Function
-
-    ''' <summary>Types a value into a field and leaves it (Validated), as a user does.</summary>
-    Private Shared Sub Vnesi(ByVal Panel As Object, ByVal Pole As String, ByVal Tekst As String)
-        Dim t As TextBox = Del(Panel, Pole)
-        t.Text = Tekst
-        GetType(Control).GetMethod("OnValidated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(t, New Object() {EventArgs.Empty})
-    End Sub
-
-    Private Shared Sub Pritisni(ByVal Panel As Object, ByVal Kopce As String)
-        CType(Del(Panel, Kopce), Button).PerformClick()
-    End Sub
-
     ''' <summary>
-    ''' Runs a step on an open screen; each window the step opens is handed to Odgovor, then closed if
-    ''' still open. Windows open before the step are left alone. Returns the message boxes' texts.
+    ''' Sub Main with the try settings changed by Postavki (SQL on eKonfig); Akcija runs on the main screen and
+    ''' its first panel, the windows it opens go to Odgovor. Returns the messages and questions.
     ''' </summary>
-    Private Shared Function Cekor(ByVal Akcija As Action, Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
-        Dim Poraki As New List(Of String)
-        Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If Not f.Visible OrElse Not Videni.Add(f) Then Continue For
-                                   If f.GetType().Name.Contains("MessageBox") Then
-                                       Poraki.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                   ElseIf TypeOf f Is MsgKraj Then
-                                       Poraki.Add(CType(f, MsgKraj).Poraka)
-                                   End If
-                                   If Odgovor IsNot Nothing Then Odgovor(f)
-                                   If Not f.IsDisposed AndAlso f.Visible Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            Akcija()
-        Finally
-            t.Dispose()
-        End Try
-        Return Poraki
+    Private Shared Function VoGlavna(ByVal Postavki As String, ByVal Akcija As Action(Of frmGlavna, Object), Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
+        NovaBaza(Postavki)
+        Return SoGlavna(Sub(g) Akcija(g, Clen(g, "pnlIzborNarac")), Odgovor)
     End Function
 
     ''' <summary>
-    ''' Starts the program with the try settings (changed by Postavki, SQL on eKonfig) and runs Akcija on
-    ''' the main screen and its first panel; the question on leaving is answered Yes.
+    ''' k-prevz-nar's window (frmOeNarBr): the order by type and number, then k-natamu.
     ''' </summary>
-    Private Shared Sub VoGlavna(ByVal Postavki As String, ByVal Akcija As Action(Of frmGlavna, Object))
-        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
-        Dim Baza As String = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
-        If Postavki <> "" Then Sqlite3(Baza, Postavki)
-        Dim Greski As New List(Of Exception)
-        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
-                                Sub(f)
-                                    If TypeOf f Is frmGlavna Then
-                                        Try
-                                            Akcija(CType(f, frmGlavna), Del(f, "pnlIzborNarac"))
-                                        Catch ex As Exception
-                                            Greski.Add(ex)
-                                        End Try
-                                    ElseIf TypeOf f Is MsgKraj Then
-                                        f.DialogResult = DialogResult.Yes
-                                    End If
-                                End Sub)
-        If Greski.Count > 0 Then Throw New Exception(Greski(0).Message, Greski(0))
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+    Private Shared Sub Naracka(ByVal f As Form, ByVal SifraNar As String, ByVal BrojNar As String)
+        If Not TypeOf f Is frmOeNarBr Then Exit Sub
+        Dim p = Clen(f, "pnlOeNarBroj")
+        Clen(p, "txtSifraNar").Text = SifraNar
+        Clen(p, "txtBrojNar").Text = BrojNar
+        Clen(p, "cmdBaraj").PerformClick()
+        Clen(p, "cmdIzlezi").PerformClick()
     End Sub
 
     ''' <summary>
-    ''' k-prevz-nar: the order by unit, type and number in frmOeNarBr, then k-natamu. Returns the messages.
+    ''' On the scan tab, types the milk's barcode and Enter.
     ''' </summary>
-    Private Shared Function ZemiNaracka(ByVal Panel As Object, ByVal SifraNar As String, ByVal BrojNar As String) As List(Of String)
-        Dim Poraki As New List(Of String)
-        Poraki.AddRange(Cekor(Sub() Pritisni(Panel, "cmdZemiNaracka"),
-                              Sub(f)
-                                  If Not TypeOf f Is frmOeNarBr Then Exit Sub
-                                  Dim p = Del(f, "pnlOeNarBroj")
-                                  CType(Del(p, "txtSifraNar"), TextBox).Text = SifraNar
-                                  CType(Del(p, "txtBrojNar"), TextBox).Text = BrojNar
-                                  Poraki.AddRange(Cekor(Sub() Pritisni(p, "cmdBaraj")))
-                                  Pritisni(p, "cmdIzlezi")
-                              End Sub))
-        Return Poraki
-    End Function
-
-    ''' <summary>
-    ''' On the scan tab, types the milk's barcode and Enter; a question is answered No. Returns the messages.
-    ''' </summary>
-    Private Shared Function Skeniraj(ByVal g As frmGlavna) As List(Of String)
-        CType(Del(g, "TabCel"), TabControl).SelectedIndex = 2
-        Dim sken As TextBox = Del(Del(g, "pnlStavki"), "txtFokus")
-        sken.Text = "5310000001018"
-        Return Cekor(Sub() GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(sken, New Object() {New KeyEventArgs(Keys.Enter)}),
-                     Sub(f) f.DialogResult = DialogResult.No)
-    End Function
+    Private Shared Sub Skeniraj(ByVal g As frmGlavna)
+        Clen(g, "TabCel").SelectedIndex = 2
+        Vnesi(Clen(Clen(g, "pnlStavki"), "txtFokus"), "5310000001018")
+    End Sub
 
     Private Shared Function Stavki(ByVal g As frmGlavna) As String
         Return String.Join(" ", g.TabelaNar.Rows.Cast(Of DataRow).Select(Function(r) r("Sifra_Art") & "x" & r("Kolic") & "/" & r("Paketi")))
@@ -122,16 +45,16 @@ Public Class GlavaNarackaTest
     ''' </summary>
     <Fact>
     Public Sub GlavaKomintEdinicaTipDok()
-        VoGlavna("UPDATE eKonfig SET DaliPovekeOE = 'D', SifNarDozvZaRab = '2, 3';",
+        Assert.Empty(VoGlavna("UPDATE eKonfig SET DaliPovekeOE = 'D', SifNarDozvZaRab = '2, 3';",
                  Sub(g, p)
-                     Vnesi(p, "txtKomint", "201")
-                     Vnesi(p, "txtTekOE", "2")
-                     Vnesi(p, "txtSifraDok", "3")
+                     Vnesi(Clen(p, "txtKomint"), "201", "OnValidated")
+                     Vnesi(Clen(p, "txtTekOE"), "2", "OnValidated")
+                     Vnesi(Clen(p, "txtSifraDok"), "3", "OnValidated")
                      Assert.Equal("000201 Mlekara Bitola 30", g.Sifra_Dob & " " & g.ImeDob & " " & g.Rok_Dobav)
                      Assert.Equal("000201", modPrv.TekKomint)
                      Assert.Equal("2", BazaKonfigCE.TekOpcii.Sifra_OE_Pak)
                      Assert.Equal("3", g.RabotamSoSifraDok)
-                 End Sub)
+                 End Sub))
     End Sub
 
     ''' <summary>
@@ -140,16 +63,16 @@ Public Class GlavaNarackaTest
     ''' </summary>
     <Fact>
     Public Sub KomintPoIme()
-        VoGlavna("",
+        Assert.Empty(VoGlavna("",
                  Sub(g, p)
-                     Dim k As TextBox = Del(p, "txtKomint")
+                     Dim k As TextBox = Clen(p, "txtKomint")
                      k.Text = "mar "
-                     Dim Grid As DataGrid = Del(k, "bMojGrid")
+                     Dim Grid As DataGrid = Clen(k, "bMojGrid")
                      Assert.Equal(2, CType(Grid.DataSource, DataTable).Rows.Count)
                      Grid.CurrentRowIndex = 1
-                     GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Grid, New Object() {New KeyEventArgs(Keys.Enter)})
+                     Nastan(Grid)
                      Assert.Equal("000202 Marko Markovski", g.Sifra_Dob & " " & g.ImeDob)
-                 End Sub)
+                 End Sub))
     End Sub
 
     ''' <summary>
@@ -160,39 +83,29 @@ Public Class GlavaNarackaTest
     <InlineData("txtKomint", "203", "", "Zabrana: Komintentot e zapren.")>
     <InlineData("txtSifraDok", "7", "1", "WMobMagDOb5: Invalid Document Type!!")>
     Public Sub GlavaOdbivaNedozvoleno(ByVal Pole As String, ByVal Vnes As String, ByVal Ostanuva As String, ByVal Poraka As String)
-        VoGlavna("UPDATE eKonfig SET ProvDozvKomint = 'D', SifNarDozvZaRab = '2, 3';",
+        Assert.Equal({Poraka}, VoGlavna("UPDATE eKonfig SET ProvDozvKomint = 'D', SifNarDozvZaRab = '2, 3';",
                  Sub(g, p)
-                     Assert.Equal({Poraka}, Cekor(Sub() Vnesi(p, Pole, Vnes)))
-                     Assert.Equal(Ostanuva, CType(Del(p, Pole), TextBox).Text)
-                 End Sub)
+                     Vnesi(Clen(p, Pole), Vnes, "OnValidated")
+                     Assert.Equal(Ostanuva, Clen(p, Pole).Text)
+                 End Sub))
     End Sub
 
     ''' <summary>
     ''' Job 2: the open order 1-2/8 by its number; its lines go to tab 1 and its customer to the header.
-    ''' </summary>
-    <Fact>
-    Public Sub ZemaNarackaPoBroj()
-        VoGlavna("",
-                 Sub(g, p)
-                     Assert.Empty(ZemiNaracka(p, "2", "8"))
-                     Assert.Equal("000101x36/3 000105x40/2", Stavki(g))
-                     Assert.Equal("000201 Mlekara Bitola 2", g.Sifra_Dob & " " & g.ImeDob & " " & g.Sifra_Nar)
-                 End Sub)
-    End Sub
-
-    ''' <summary>
     ''' An order already realised, or one that doesn't exist, is not taken.
     ''' </summary>
     <Theory>
-    <InlineData("55", "WMobMagDOb5: Narackata e veke realizirana")>
-    <InlineData("99", "WMobMagDOb5: Nema takva naracka")>
-    Public Sub NeZemaRealiziranaIliNepostoeckaNaracka(ByVal Broj As String, ByVal Poraka As String)
-        VoGlavna("",
+    <InlineData("2", "8", "", "000101x36/3 000105x40/2")>
+    <InlineData("1", "55", "WMobMagDOb5: Narackata e veke realizirana", "")>
+    <InlineData("1", "99", "WMobMagDOb5: Nema takva naracka", "")>
+    Public Sub ZemaNarackaPoBroj(ByVal Sifra As String, ByVal Broj As String, ByVal Poraka As String, ByVal Ostanuva As String)
+        Assert.Equal(If(Poraka = "", {}, {Poraka}), VoGlavna("",
                  Sub(g, p)
-                     Assert.Equal({Poraka}, ZemiNaracka(p, "1", Broj))
-                     Assert.Equal(0, g.TabelaNar.Rows.Count)
-                     Assert.False(CBool(Del(p, "ImaNaracka")))
-                 End Sub)
+                     Clen(p, "cmdZemiNaracka").PerformClick()
+                     Assert.Equal(Ostanuva, Stavki(g))
+                     Assert.Equal(Ostanuva <> "", CBool(Clen(p, "ImaNaracka")))
+                     If Ostanuva <> "" Then Assert.Equal("000201 Mlekara Bitola 2", g.Sifra_Dob & " " & g.ImeDob & " " & g.Sifra_Nar)
+                 End Sub, Sub(f) Naracka(f, Sifra, Broj)))
     End Sub
 
     ''' <summary>
@@ -203,27 +116,27 @@ Public Class GlavaNarackaTest
     <InlineData("1")>
     <InlineData("")>
     Public Sub ZemaNarackaOdLista(ByVal OrgEd As String)
-        VoGlavna("",
+        Dim Lista As New List(Of String)
+        Assert.Empty(VoGlavna("",
                  Sub(g, p)
-                     Vnesi(p, "txtKomint", "201")
-                     Dim Lista As New List(Of String)
-                     Cekor(Sub() Pritisni(p, "cmdZemiNaracka"),
-                           Sub(f)
-                               If Not TypeOf f Is frmOeNarBr Then Exit Sub
-                               Dim pn = Del(f, "pnlOeNarBroj")
-                               CType(Del(pn, "txtOrgEd"), TextBox).Text = OrgEd
-                               Cekor(Sub() Pritisni(pn, "cmdPrikaziNaracki"),
-                                     Sub(l)
-                                         Dim pl = Del(l, "pnlSiteNar")
-                                         Lista.AddRange(CType(Del(pl, "dtPrik"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("TipNar"))))
-                                         Pritisni(pl, "cmdPotvrdi")
-                                     End Sub)
-                               Pritisni(pn, "cmdIzlezi")
-                           End Sub)
+                     Vnesi(Clen(p, "txtKomint"), "201", "OnValidated")
+                     Clen(p, "cmdZemiNaracka").PerformClick()
                      Assert.Equal("1-2/8", Lista(0))
                      Assert.Equal("000101x36/3 000105x40/2", Stavki(g))
-                     Assert.True(CBool(Del(p, "ImaNaracka")))
-                 End Sub)
+                     Assert.True(CBool(Clen(p, "ImaNaracka")))
+                 End Sub,
+                 Sub(f)
+                     If TypeOf f Is frmOeNarBr Then
+                         Dim pn = Clen(f, "pnlOeNarBroj")
+                         Clen(pn, "txtOrgEd").Text = OrgEd
+                         Clen(pn, "cmdPrikaziNaracki").PerformClick()
+                         Clen(pn, "cmdIzlezi").PerformClick()
+                     ElseIf TypeOf f Is frmSiteNaracki Then
+                         Dim pl = Clen(f, "pnlSiteNar")
+                         Lista.AddRange(CType(Clen(pl, "dtPrik"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("TipNar"))))
+                         Clen(pl, "cmdPotvrdi").PerformClick()
+                     End If
+                 End Sub))
     End Sub
 
     ''' <summary>
@@ -234,45 +147,42 @@ Public Class GlavaNarackaTest
     <InlineData("1", "13")>
     <InlineData("", "")>
     Public Sub ZemaDokument(ByVal OrgEd As String, ByVal Broj As String)
-        VoGlavna("",
+        Assert.Empty(VoGlavna("",
                  Sub(g, p)
-                     Vnesi(p, "txtKomint", "201")
-                     Cekor(Sub() Pritisni(p, "cmdZemiDok"),
-                           Sub(f)
-                               If Not TypeOf f Is frmOeDokBr Then Exit Sub
-                               Dim pd = Del(f, "pnlOeDokBroj")
-                               CType(Del(pd, "txtOrgEd"), TextBox).Text = OrgEd
-                               CType(Del(pd, "txtSifraDok"), TextBox).Text = "10"
-                               CType(Del(pd, "txtBrojDok"), TextBox).Text = Broj
-                               If Broj = "" Then
-                                   Cekor(Sub() Pritisni(pd, "cmdPrikaziDok"), Sub(l) Pritisni(Del(l, "pnlSiteDok"), "cmdPotvrdi"))
-                               Else
-                                   Pritisni(pd, "cmdBaraj")
-                               End If
-                               Pritisni(pd, "cmdIzlezi")
-                           End Sub)
+                     Vnesi(Clen(p, "txtKomint"), "201", "OnValidated")
+                     Clen(p, "cmdZemiDok").PerformClick()
                      Assert.Equal("000105x60/3", Stavki(g))
-                     Assert.True(CBool(Del(p, "ImaDok")))
+                     Assert.True(CBool(Clen(p, "ImaDok")))
                      Assert.Equal("000201 Mlekara Bitola", g.Sifra_Dob & " " & g.ImeDob)
-                 End Sub)
+                 End Sub,
+                 Sub(f)
+                     If TypeOf f Is frmSiteDok Then Clen(Clen(f, "pnlSiteDok"), "cmdPotvrdi").PerformClick()
+                     If Not TypeOf f Is frmOeDokBr Then Exit Sub
+                     Dim pd = Clen(f, "pnlOeDokBroj")
+                     Clen(pd, "txtOrgEd").Text = OrgEd
+                     Clen(pd, "txtSifraDok").Text = "10"
+                     Clen(pd, "txtBrojDok").Text = Broj
+                     Clen(pd, If(Broj = "", "cmdPrikaziDok", "cmdBaraj")).PerformClick()
+                     Clen(pd, "cmdIzlezi").PerformClick()
+                 End Sub))
     End Sub
 
     ''' <summary>
     ''' Job 4: the mode chosen on tab 1 decides what scanning an item does: Pras.lab. asks whether to
-    ''' print its label, Priem (the default) just adds it.
+    ''' print its label (answered No), Priem (the default) just adds it.
     ''' </summary>
     <Theory>
-    <InlineData("OptPrasLabeli", "Da se pecati etiketa ? ")>
+    <InlineData("OptPrasLabeli", "? Da se pecati etiketa ?")>
     <InlineData("OptPriem", "")>
     Public Sub NacinNaracka(ByVal Opcija As String, ByVal Prasanje As String)
-        VoGlavna("",
+        Assert.Equal(If(Prasanje = "", {}, {Prasanje}), VoGlavna("",
                  Sub(g, p)
-                     ZemiNaracka(p, "2", "8")
-                     CType(Del(g, "TabCel"), TabControl).SelectedIndex = 1
-                     CType(Del(Del(g, "pnlNaracki"), Opcija), RadioButton).PerformClick()
-                     Assert.Equal(If(Prasanje = "", New String() {}, {Prasanje}), Skeniraj(g))
-                     Assert.Equal(1, CType(Del(Del(g, "pnlStavki"), "TabStavki"), DataTable).Rows.Count)
-                 End Sub)
+                     Clen(p, "cmdZemiNaracka").PerformClick()
+                     Clen(g, "TabCel").SelectedIndex = 1
+                     Clen(Clen(g, "pnlNaracki"), Opcija).PerformClick()
+                     Skeniraj(g)
+                     Assert.Equal(1, CType(Clen(Clen(g, "pnlStavki"), "TabStavki"), DataTable).Rows.Count)
+                 End Sub, Sub(f) Naracka(f, "2", "8")))
     End Sub
 
     ''' <summary>
@@ -283,16 +193,20 @@ Public Class GlavaNarackaTest
     <InlineData(DialogResult.Yes, "")>
     <InlineData(DialogResult.No, "000101x36/3 000105x40/2")>
     Public Sub BrisiDokument(ByVal Odgovor As DialogResult, ByVal Ostanuva As String)
-        VoGlavna("",
+        Assert.Equal({"? Da se ponistat site"}, VoGlavna("",
                  Sub(g, p)
-                     ZemiNaracka(p, "2", "8")
+                     Clen(p, "cmdZemiNaracka").PerformClick()
                      Skeniraj(g)
-                     CType(Del(g, "TabCel"), TabControl).SelectedIndex = 0
-                     Assert.Equal({"Da se ponistat site"}, Cekor(Sub() Pritisni(p, "cmdBrisiDok"), Sub(f) f.DialogResult = Odgovor))
+                     Clen(g, "TabCel").SelectedIndex = 0
+                     Clen(p, "cmdBrisiDok").PerformClick()
                      Assert.Equal(Ostanuva, Stavki(g))
                      Assert.Equal(Ostanuva <> "", g.ImaNestoSkenirano)
-                     Assert.Equal(Ostanuva <> "", CBool(Del(p, "ImaNaracka")) OrElse g.Sifra_Dob <> "")
-                 End Sub)
+                     Assert.Equal(Ostanuva <> "", CBool(Clen(p, "ImaNaracka")) OrElse g.Sifra_Dob <> "")
+                 End Sub,
+                 Sub(f)
+                     If TypeOf f Is MsgKraj Then f.DialogResult = Odgovor
+                     Naracka(f, "2", "8")
+                 End Sub))
     End Sub
 
     ''' <summary>
@@ -302,10 +216,10 @@ Public Class GlavaNarackaTest
     <InlineData(DialogResult.No, True)>
     <InlineData(DialogResult.Yes, False)>
     Public Sub Izlez(ByVal Odgovor As DialogResult, ByVal OstanuvaOtvoren As Boolean)
-        VoGlavna("",
+        Assert.Equal({"? Izlez od programata?"}, VoGlavna("",
                  Sub(g, p)
-                     Assert.Equal({"Izlez od programata?"}, Cekor(Sub() CType(Del(p, "cmdIzlez"), Button).PerformClick(), Sub(f) f.DialogResult = Odgovor))
+                     Clen(p, "cmdIzlez").PerformClick()
                      Assert.Equal(OstanuvaOtvoren, g.Visible)
-                 End Sub)
+                 End Sub, Sub(f) f.DialogResult = Odgovor))
     End Sub
 End Class

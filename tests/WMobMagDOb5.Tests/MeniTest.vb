@@ -39,17 +39,17 @@ Public Class MeniTest
                                   Prozorci.Add(p.GetType().Name)
                                   If TypeOf p Is frmKonfig Then
                                       Dim pnl = CType(Clen(p, "pnlTekKonfig"), pnlKonfig)
-                                      CType(Clen(pnl, "txtKojP"), TextBox).Text = "P"
-                                      CType(Clen(pnl, "txtMakStrana"), TextBox).Text = "D"
-                                      CType(Clen(pnl, "txtLibPecat"), TextBox).Text = "2"
-                                      CType(Clen(pnl, "cmdPotvrdi"), Button).PerformClick()
+                                      Clen(pnl, "txtKojP").Text = "P"
+                                      Clen(pnl, "txtMakStrana").Text = "D"
+                                      Clen(pnl, "txtLibPecat").Text = "2"
+                                      Clen(pnl, "cmdPotvrdi").PerformClick()
                                   ElseIf TypeOf p Is frmVer Then
-                                      CType(Clen(Clen(p, "pnlTekVer"), "cmdIzlez"), Button).PerformClick()
+                                      Clen(Clen(p, "pnlTekVer"), "cmdIzlez").PerformClick()
                                   End If
                               End Sub)
         Assert.Equal({"frmKonfig", "frmVer"}, Prozorci)
         Assert.Equal({": BAZATA E SNIMENA"}, Poraki)
-        Assert.Equal("P|D|2", Lokalno(Baza, "SELECT KojP || '|' || MakStrana || '|' || Lib_Pecat FROM eKonfig"))
+        Assert.Equal({"P|D|2"}, Lokalno(Baza, "SELECT KojP || '|' || MakStrana || '|' || Lib_Pecat FROM eKonfig"))
         Assert.True(IO.File.Exists(Kopija))
     End Sub
 
@@ -59,8 +59,7 @@ Public Class MeniTest
     ''' </summary>
     <Fact>
     Public Sub PrepecatiIzbranaLista()
-        Dim Baza = NovaBaza()
-        Sqlite3(Baza, "INSERT INTO ePakLista VALUES (1, 901, date('now'), 0, 'D'), (1, 902, date('now'), 0, NULL);" &
+        NovaBaza("INSERT INTO ePakLista VALUES (1, 901, date('now'), 0, 'D'), (1, 902, date('now'), 0, NULL);" &
                 "INSERT INTO ePakListaStav VALUES (1, 901, '000101', 2, '', 1, '', 0, NULL), (1, 902, '000102', 3, '', 1, '', 0, NULL), (1, 902, '000103', 1.5, '', 2, '', 0, NULL);")
         Dim Greska As Exception = Nothing
         Dim Naslov As String = ""
@@ -77,10 +76,10 @@ Public Class MeniTest
                                       Dim Mreza = CType(Clen(Clen(p, "pnlDok"), "bGridPrik"), DataGrid)
                                       Naslov = Mreza.TableStyles(0).GridColumnStyles(0).HeaderText
                                       Mreza.CurrentRowIndex = 1
-                                      GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Mreza, {New KeyEventArgs(Keys.Enter)})
+                                      Nastan(Mreza, "OnKeyUp")
                                   End If
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal({"000101"}, PecDok.StavkiSite.Select(Function(s) s.Sifra_Art.Trim))
         Assert.Equal("Org.ed.", Naslov)
         Assert.IsType(Of DllNotFoundException)(Greska)

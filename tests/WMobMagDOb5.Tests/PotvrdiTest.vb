@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Reflection
 Imports WMobMagDOb5
 
 ''' <summary>
@@ -7,128 +5,57 @@ Imports WMobMagDOb5
 ''' (try data), type the delivered items where the scanner would read, compare and confirm on tab 4.
 ''' </summary>
 Public Class PotvrdiTest
-    Private Const Site As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
-
-    Private Shared Function Pole(ByVal o As Object, ByVal Ime As String) As Object
-        Dim t As Type = o.GetType()
-        Do Until t.GetField(Ime, Site) IsNot Nothing OrElse t.GetField("_" & Ime, Site) IsNot Nothing
-            t = t.BaseType
-        Loop
-        Return If(t.GetField("_" & Ime, Site), t.GetField(Ime, Site)).GetValue(o)
-    End Function
-
-    Private Shared Sub Nastan(ByVal Kontrola As Control, ByVal Metod As String, ByVal Arg As EventArgs)
-        GetType(Control).GetMethod(Metod, Site).Invoke(Kontrola, {Arg})
-    End Sub
-
-    Private Shared Sub Vnesi(ByVal Kontrola As Control, ByVal Tekst As String, ByVal Metod As String)
-        Kontrola.Text = Tekst
-        Nastan(Kontrola, Metod, If(Metod = "OnKeyDown", New KeyEventArgs(Keys.Enter), EventArgs.Empty))
-    End Sub
-
-    ''' <summary>
-    ''' Rows of the central stand-in's tables as "value|value".
-    ''' </summary>
-    Private Shared Function Centralno(ByVal Sql As String) As List(Of String)
-        Dim Redovi As New List(Of String)
-        Using cn As New SqlConnection("server=127.0.0.1," & PortServer() & ";database=wtrgVIN;user ID=wmob;password=wmob")
-            cn.Open()
-            Using r = New SqlCommand(Sql, cn).ExecuteReader()
-                Do While r.Read()
-                    Redovi.Add(String.Join("|", Enumerable.Range(0, r.FieldCount).Select(Function(i) Convert.ToString(r(i), Globalization.CultureInfo.InvariantCulture))))
-                Loop
-            End Using
-        End Using
-        Return Redovi
-    End Function
-
-    ''' <summary>
-    ''' The first column of a query on the local database.
-    ''' </summary>
-    Private Shared Function Lokalno(ByVal Baza As String, ByVal Sql As String) As List(Of String)
-        Dim Redovi As New List(Of String)
-        Dim cn As New SqlServerCe.SqlCeConnection("Data Source=" & Baza)
-        cn.Open()
-        Dim r = New SqlServerCe.SqlCeCommand With {.Connection = cn, .CommandText = Sql}.ExecuteReader()
-        Do While r.Read()
-            Redovi.Add(Convert.ToString(r(0)))
-        Loop
-        r.Close()
-        cn.Close()
-        Return Redovi
-    End Function
-
     ''' <summary>
     ''' From Sub Main: takes an order or a document (Zemi: "Naracka" or "Dok", unit, type, number), types the document type (when given), types each "barcode=quantity"
-    ''' on tab 2, goes on to tab 4 and confirms. Questions are answered Yes (the exit question only at the end);
+    ''' on tab 2, goes on to tab 4 and confirms. Questions are answered Yes;
     ''' in the return window Vrati (when given) is typed as the first row's quantity, then it is confirmed.
     ''' Gives what the windows said, the tab shown at the end and the local database.
     ''' </summary>
     Private Shared Function Potvrdi(ByVal Postavki As String, ByVal Zemi As String, ByVal TipDok As String, ByVal Vrati As String, ByVal ParamArray Skenirani As String()) As List(Of String)
-        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
-        Dim Baza As String = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
-        If Postavki <> "" Then Sqlite3(Baza, Postavki)
+        Dim Baza As String = NovaBaza(Postavki)
         BazaSiteCE.CmdInicSite()
         Dim Rekoa As New List(Of String)
-        Dim Gotovo As Boolean = False
-        Dim Greska As Exception = Nothing
-        Rekoa.AddRange(SoProzorci(AddressOf modPrv.Main,
+        Rekoa.AddRange(SoGlavna(
             Sub(f)
-                If TypeOf f Is frmGlavna Then
-                    f.BeginInvoke(New MethodInvoker(
-                        Sub()
-                            Try
-                                Dim tc As TabControl = Pole(f, "TabCel")
-                                Dim Izbor = Pole(f, "pnlIzborNarac")
-                                CType(Pole(Izbor, "cmdZemi" & Zemi.Split(" "c)(0)), Button).PerformClick()
-                                If TipDok <> "" Then Vnesi(Pole(Izbor, "txtSifraDok"), TipDok, "OnValidated")
-                                tc.SelectedIndex = 2
-                                For Each s In Skenirani
-                                    Vnesi(Pole(Pole(f, "pnlStavki"), "txtFokus"), s.Split("="c)(0), "OnKeyDown")
-                                    Vnesi(Pole(Pole(f, "pnlStavki"), "txtKolic"), s.Split("="c)(1), "OnValidated")
-                                Next
-                                tc.SelectedIndex = 3
-                                tc.SelectedIndex = 4
-                                CType(Pole(Pole(f, "pnlSpor"), "cmdNapred"), Button).PerformClick()
-                                Rekoa.Add("tab " & tc.SelectedIndex)
-                            Catch ex As Exception
-                                Greska = ex
-                            End Try
-                            Gotovo = True
-                            f.Close()
-                        End Sub))
-                ElseIf TypeOf f Is frmOeNarBr OrElse TypeOf f Is frmOeDokBr Then
-                    f.BeginInvoke(New MethodInvoker(
-                        Sub()
-                            Dim Vid = If(TypeOf f Is frmOeNarBr, "Nar", "Dok")
-                            Dim p = Pole(f, "pnlOe" & Vid & "Broj")
-                            CType(Pole(p, "txtOrgEd"), TextBox).Text = Zemi.Split(" "c)(1)
-                            CType(Pole(p, "txtSifra" & Vid), TextBox).Text = Zemi.Split(" "c)(2)
-                            CType(Pole(p, "txtBroj" & Vid), TextBox).Text = Zemi.Split(" "c)(3)
-                            CType(Pole(p, "cmdBaraj"), Button).PerformClick()
-                            CType(Pole(p, "cmdIzlezi"), Button).PerformClick()
-                        End Sub))
+                Dim tc As TabControl = Clen(f, "TabCel")
+                Dim Izbor = Clen(f, "pnlIzborNarac")
+                Clen(Izbor, "cmdZemi" & Zemi.Split(" "c)(0)).PerformClick()
+                If TipDok <> "" Then Vnesi(Clen(Izbor, "txtSifraDok"), TipDok, "OnValidated")
+                tc.SelectedIndex = 2
+                For Each s In Skenirani
+                    Vnesi(Clen(Clen(f, "pnlStavki"), "txtFokus"), s.Split("="c)(0))
+                    Vnesi(Clen(Clen(f, "pnlStavki"), "txtKolic"), s.Split("="c)(1), "OnValidated")
+                Next
+                tc.SelectedIndex = 3
+                tc.SelectedIndex = 4
+                Clen(Clen(f, "pnlSpor"), "cmdNapred").PerformClick()
+                Rekoa.Add("tab " & tc.SelectedIndex)
+            End Sub,
+            Sub(f)
+                If TypeOf f Is MsgKraj Then
+                    Rekoa.Add(CType(f, MsgKraj).Poraka & " " & CType(f, MsgKraj).Poraka2)
+                    f.DialogResult = DialogResult.Yes
+                End If
+                If TypeOf f Is frmOeNarBr OrElse TypeOf f Is frmOeDokBr Then
+                    Dim Vid = If(TypeOf f Is frmOeNarBr, "Nar", "Dok")
+                    Dim p = Clen(f, "pnlOe" & Vid & "Broj")
+                    Clen(p, "txtOrgEd").Text = Zemi.Split(" "c)(1)
+                    Clen(p, "txtSifra" & Vid).Text = Zemi.Split(" "c)(2)
+                    Clen(p, "txtBroj" & Vid).Text = Zemi.Split(" "c)(3)
+                    Clen(p, "cmdBaraj").PerformClick()
+                    Clen(p, "cmdIzlezi").PerformClick()
                 ElseIf TypeOf f Is frmDokPovrat Then
                     Dim Povrat As DataTable = CType(f, frmDokPovrat).TabelaPovrat
                     Rekoa.Add("vrati " & String.Join(" ", Povrat.Rows.Cast(Of DataRow).Select(Function(r) r("Sifra_Art") & "=" & r("Kolic"))))
-                    Try
-                        If Vrati <> "" Then
-                            Dim g As DataGrid = Pole(Pole(f, "pnlPovr"), "bGridDir")
-                            g.CurrentCell = New DataGridCell(0, 5)
-                            Nastan(g, "OnKeyPress", New KeyPressEventArgs(Vrati(0)))
-                            Vnesi(Pole(g, "txtEdit"), Vrati, "OnKeyDown")
-                        End If
-                    Catch ex As Exception
-                        Rekoa.Add(ex.ToString)
-                    End Try
-                    CType(Pole(Pole(f, "pnlPovr"), "cmdNapred"), Button).PerformClick()
-                ElseIf TypeOf f Is MsgKraj Then
-                    Dim m As MsgKraj = f
-                    Rekoa.Add(m.Poraka & " " & m.Poraka2)
-                    m.DialogResult = If(Gotovo OrElse Not m.Poraka.StartsWith("Izlez"), DialogResult.Yes, DialogResult.No)
+                    If Vrati <> "" Then
+                        Dim g As DataGrid = Clen(Clen(f, "pnlPovr"), "bGridDir")
+                        g.CurrentCell = New DataGridCell(0, 5)
+                        Nastan(g, "OnKeyPress", Vrati(0))
+                        Vnesi(Clen(g, "txtEdit"), Vrati)
+                    End If
+                    Clen(Clen(f, "pnlPovr"), "cmdNapred").PerformClick()
                 End If
             End Sub))
-        If Greska IsNot Nothing Then Throw New Exception(String.Join(vbLf, Rekoa) & Greska.ToString, Greska)
         Rekoa.Add(Baza)
         Return Rekoa
     End Function

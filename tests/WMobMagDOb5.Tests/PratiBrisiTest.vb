@@ -12,18 +12,16 @@ Public Class PratiBrisiTest
     ''' </summary>
     <Fact>
     Public Sub PratiGiNeprateniteListi()
-        Dim Baza = NovaBaza()
-        Sqlite3(Baza, Listi)
-        Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakListaStav WHERE Sifra_Art = '000103' AND Kolicina = 1.5")
-        Dim PredListi As Integer = Centralno("SELECT COUNT(*) FROM PakLista")
-        Dim Poraki = SoGlavna(Sub(f)
-                                  Clen(f, "TabCel").SelectedIndex = 5
-                                  CType(Clen(Clen(f, "pnlPrati"), "cmdPrenesi"), Button).PerformClick()
-                              End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
-        Assert.Equal(0L, Lokalno(Baza, "SELECT COUNT(*) FROM ePakLista WHERE ePrenesen IS NULL"))
-        Assert.Equal(PredListi + 2, Centralno("SELECT COUNT(*) FROM PakLista"))
-        Assert.Equal(Pred + 1, Centralno("SELECT COUNT(*) FROM PakListaStav WHERE Sifra_Art = '000103' AND Kolicina = 1.5"))
+        Dim Baza = NovaBaza(Listi)
+        Dim Pred As Integer = Centralno("SELECT COUNT(*) FROM PakListaStav WHERE Sifra_Art = '000103' AND Kolicina = 1.5").Single
+        Dim PredListi As Integer = Centralno("SELECT COUNT(*) FROM PakLista").Single
+        Assert.Equal({"? Dokument :", "? Dokument :"}, SoGlavna(Sub(f)
+                                                                 Clen(f, "TabCel").SelectedIndex = 5
+                                                                 Clen(Clen(f, "pnlPrati"), "cmdPrenesi").PerformClick()
+                                                             End Sub))
+        Assert.Equal({"0"}, Lokalno(Baza, "SELECT COUNT(*) FROM ePakLista WHERE ePrenesen IS NULL"))
+        Assert.Equal({PredListi + 2 & ""}, Centralno("SELECT COUNT(*) FROM PakLista"))
+        Assert.Equal({Pred + 1 & ""}, Centralno("SELECT COUNT(*) FROM PakListaStav WHERE Sifra_Art = '000103' AND Kolicina = 1.5"))
     End Sub
 
     ''' <summary>
@@ -32,17 +30,15 @@ Public Class PratiBrisiTest
     ''' </summary>
     <Fact>
     Public Sub BrisiStariPrateniIKompaktira()
-        Dim Baza = NovaBaza()
-        Sqlite3(Baza, Listi & "UPDATE ePakLista SET ePrenesen = 'D' WHERE Broj_Pak = 903;")
+        Dim Baza = NovaBaza(Listi & "UPDATE ePakLista SET ePrenesen = 'D' WHERE Broj_Pak = 903;")
         Dim Kopija = IO.Path.Combine(PatekaExe, "wTrgBck.sdf")
         IO.File.Delete(Kopija)
-        Dim Poraki = SoGlavna(Sub(f)
+        Assert.Empty(SoGlavna(Sub(f)
                                   Clen(f, "TabCel").SelectedIndex = 5
-                                  CType(Clen(Clen(f, "pnlPrati"), "cmdBrisiStari"), Button).PerformClick()
-                              End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
-        Assert.Equal("901,903", Lokalno(Baza, "SELECT group_concat(Broj_Pak) FROM (SELECT Broj_Pak FROM ePakLista ORDER BY 1)"))
-        Assert.Equal("901,903", Lokalno(Baza, "SELECT group_concat(Broj_Pak) FROM (SELECT Broj_Pak FROM ePakListaStav ORDER BY 1)"))
+                                  Clen(Clen(f, "pnlPrati"), "cmdBrisiStari").PerformClick()
+                              End Sub))
+        Assert.Equal({"901", "903"}, Lokalno(Baza, "SELECT Broj_Pak FROM ePakLista ORDER BY 1"))
+        Assert.Equal({"901", "903"}, Lokalno(Baza, "SELECT Broj_Pak FROM ePakListaStav ORDER BY 1"))
         Assert.True(IO.File.Exists(Kopija))
     End Sub
 End Class

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports WMobMagDOb5
 
 ''' <summary>
@@ -7,72 +6,12 @@ Imports WMobMagDOb5
 ''' auto-saved list; then the rules they rest on.
 ''' </summary>
 Public Class SkenTest
-    Private Const Skrieno As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-
-    ''' <summary>A part a screen keeps to itself (one declared WithEvents is kept as _Ime).</summary>
-    Private Shared Function Pole(ByVal Objekt As Object, ByVal Ime As String) As Object
-        Dim t As Type = Objekt.GetType()
-        Do Until t.GetField("_" & Ime, Skrieno) IsNot Nothing OrElse t.GetField(Ime, Skrieno) IsNot Nothing
-            t = t.BaseType
-        Loop
-        Return If(t.GetField("_" & Ime, Skrieno), t.GetField(Ime, Skrieno)).GetValue(Objekt)
-    End Function
-
-    ''' <summary>Types Tekst into a box and presses Enter, as the user does where the scanner would read.</summary>
-    Private Shared Sub Vnesi(ByVal Kutija As Control, ByVal Tekst As String)
-        Kutija.Text = Tekst
-        Kopce(Kutija, "OnKeyDown", New KeyEventArgs(Keys.Enter))
-    End Sub
-
-    ''' <summary>Raises a key or other event on a control as the user's input does.</summary>
-    Private Shared Sub Kopce(ByVal Kontrola As Control, ByVal Metod As String, ByVal Argument As EventArgs)
-        GetType(Control).GetMethod(Metod, Skrieno).Invoke(Kontrola, {Argument})
-    End Sub
-
-    ''' <summary>
-    ''' Runs Sub Main with the try settings changed by Postavki (SQL on the local database) and, once the
-    ''' main screen shows, Vozi on it, after the window opener has let go, so the windows Vozi opens go to
-    ''' Odgovor; questions before the end are answered No, then the exit is confirmed. Returns the message boxes
-    ''' and the questions (? text).
-    ''' </summary>
-    Private Shared Function SoGlavna(ByVal Vozi As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing,
-                                     Optional ByVal Postavki As String = "") As List(Of String)
-        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
-        Dim Baza As String = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
-        If Postavki <> "" Then Sqlite3(Baza, "UPDATE eKonfig SET " & Postavki & ";")
-        IO.Directory.CreateDirectory("/wmob")
-        Dim Gotovo As Boolean = False
-        Dim Greska As Exception = Nothing
-        Dim Pitanja As New List(Of String)
-        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
-                                Sub(f)
-                                    If TypeOf f Is frmGlavna Then
-                                        f.BeginInvoke(New MethodInvoker(Sub()
-                                                                            Try
-                                                                                Vozi(CType(f, frmGlavna))
-                                                                            Catch ex As Exception
-                                                                                Greska = ex
-                                                                            End Try
-                                                                            Gotovo = True
-                                                                            f.Close()
-                                                                        End Sub))
-                                    ElseIf TypeOf f Is MsgKraj Then
-                                        If Gotovo Then f.DialogResult = DialogResult.Yes Else Pitanja.Add("? " & CType(f, MsgKraj).lblPoraka.Text)
-                                    ElseIf Odgovor IsNot Nothing Then
-                                        Odgovor(f)
-                                    End If
-                                End Sub)
-        If Greska IsNot Nothing Then Throw New Exception("Vozi: " & Greska.Message, Greska)
-        Poraki.AddRange(Pitanja)
-        Return Poraki
-    End Function
-
     ''' <summary>Goes to tab 2 and types each code into the scan box; returns the scan panel.</summary>
     Private Shared Function Skeniraj(ByVal f As frmGlavna, ByVal ParamArray Kodovi() As String) As pnlArtStav
         f.Controls.OfType(Of TabControl)().Single().SelectedIndex = 2
-        Dim pnl As pnlArtStav = Pole(f, "pnlStavki")
+        Dim pnl As pnlArtStav = Clen(f, "pnlStavki")
         For Each Kod As String In Kodovi
-            Vnesi(Pole(pnl, "txtFokus"), Kod)
+            Vnesi(Clen(pnl, "txtFokus"), Kod)
         Next
         Return pnl
     End Function
@@ -88,9 +27,10 @@ Public Class SkenTest
     <Fact>
     Public Sub SkeniraniKodoviDavaatStavki()
         Dim Stavki As DataTable = Nothing
+        NovaBaza()
         SoGlavna(Sub(f)
                      Dim pnl = Skeniraj(f, "5310000001018")
-                     Vnesi(Pole(pnl, "txtKolic"), "3")
+                     Vnesi(Clen(pnl, "txtKolic"), "3")
                      Skeniraj(f, "5310000011017", "#102", "2100106012502", "9999999999999")
                      Stavki = pnl.TabStavki.Copy()
                  End Sub)
@@ -110,19 +50,21 @@ Public Class SkenTest
     Public Sub PoImeDodavaStavka()
         Dim Lista As String() = Nothing
         Dim Stavki As DataTable = Nothing
+        NovaBaza()
         SoGlavna(Sub(f)
                      Dim pnl = Skeniraj(f)
-                     Kopce(Pole(pnl, "txtFokus"), "OnKeyPress", New KeyPressEventArgs("*"c))
+                     Nastan(Clen(pnl, "txtFokus"), "OnKeyPress", "*"c)
                      Stavki = pnl.TabStavki.Copy()
                  End Sub,
                  Sub(f)
+                     If Not TypeOf f Is frmPoIme Then Exit Sub
                      Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
-                     Dim Ime As Control = Pole(pnl, "txtArt")
+                     Dim Ime As Control = Clen(pnl, "txtArt")
                      Ime.Text = "sir "
-                     Dim Mreza As DataGrid = Pole(Ime, "bMojGrid")
+                     Dim Mreza As DataGrid = Clen(Ime, "bMojGrid")
                      Lista = Redovi(Mreza.DataSource, "Sifra_Art", "ImeArtMali", "Sostojba")
-                     Kopce(Mreza, "OnKeyDown", New KeyEventArgs(Keys.Enter))
-                     CType(Pole(pnl, "cmdNaKraj"), Button).PerformClick()
+                     Nastan(Mreza)
+                     Clen(pnl, "cmdNaKraj").PerformClick()
                  End Sub)
         Assert.Equal({"000106 sirenje kravjo 27.5"}, Lista)
         Assert.Equal({"000106 sirenje kravjo 1 350.00"}, Redovi(Stavki, "Sifra_Art", "KratkaImeArt", "Tezina", "MagCena"))
@@ -135,22 +77,24 @@ Public Class SkenTest
     <Fact>
     Public Sub IzmenaIBrisenjeStavka()
         Dim Stavki As DataTable = Nothing
+        NovaBaza()
         SoGlavna(Sub(f)
                      Dim pnl = Skeniraj(f, "5310000001018", "5310000001025", "5310000001056")
-                     Dim Mreza As DataGrid = Pole(pnl, "bGridPrik")
+                     Dim Mreza As DataGrid = Clen(pnl, "bGridPrik")
                      For Each Red As Integer In {0, 1}
                          Mreza.CurrentRowIndex = Red
-                         Kopce(Mreza, "OnKeyUp", New KeyEventArgs(Keys.Enter))
+                         Nastan(Mreza, "OnKeyUp")
                      Next
                      Stavki = pnl.TabStavki.Copy()
                  End Sub,
                  Sub(f)
+                     If Not TypeOf f Is frmVidiBrisiStav Then Exit Sub
                      Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
-                     If CType(Pole(pnl, "txtSifArt"), Control).Text = "000101" Then
-                         CType(Pole(pnl, "txtTezina"), Control).Text = "4"
-                         CType(Pole(pnl, "cmdNaKraj"), Button).PerformClick()
+                     If Clen(pnl, "txtSifArt").Text = "000101" Then
+                         Clen(pnl, "txtTezina").Text = "4"
+                         Clen(pnl, "cmdNaKraj").PerformClick()
                      Else
-                         CType(Pole(pnl, "cmdBrisi"), Button).PerformClick()
+                         Clen(pnl, "cmdBrisi").PerformClick()
                      End If
                  End Sub)
         Assert.Equal({"1 000101 4 160.00", "2 000105 1 95.00"}, Redovi(Stavki, "Rbr", "Sifra_Art", "Tezina", "DokVredn"))
@@ -165,16 +109,17 @@ Public Class SkenTest
         Dim Faktura As DataTable = Nothing
         Dim Suma As String = ""
         Dim Nerascisteni As String() = Nothing
+        NovaBaza()
         SoGlavna(Sub(f)
                      Skeniraj(f, "5310000001018", "5310000011017", "2100106012502", "9999999999999")
                      f.Controls.OfType(Of TabControl)().Single().SelectedIndex = 3
-                     Dim pnl As pnlFaktura = Pole(f, "pnlFakt")
+                     Dim pnl As pnlFaktura = Clen(f, "pnlFakt")
                      Faktura = pnl.TabFakt.Copy()
                      Suma = pnl.lblSuma.Text
                  End Sub,
                  Sub(f)
                      If TypeOf f Is frmNerascisteni Then
-                         Dim Mreza As DataGrid = Pole(f.Controls.OfType(Of TabControl)().Single().TabPages(0), "bGridPrik")
+                         Dim Mreza As DataGrid = Clen(f.Controls.OfType(Of TabControl)().Single().TabPages(0), "bGridPrik")
                          Nerascisteni = Redovi(Mreza.DataSource, "Nom", "Tezina")
                      End If
                  End Sub)
@@ -189,22 +134,24 @@ Public Class SkenTest
     ''' </summary>
     <Fact>
     Public Sub RecoverVrakjaSkeniranaLista()
+        NovaBaza()
         SoGlavna(Sub(f) Skeniraj(f, "5310000001025", "5310000011055"))
+        NovaBaza()
         Dim Fajl As String = "\wmob\t1" & Tmf.ToggleSuffix & ".xml"
         Dim Fajlovi As String() = Nothing
         Dim Stavki As DataTable = Nothing
         SoGlavna(Sub(f)
-                     CType(Pole(Pole(f, "pnlIzborNarac"), "cmdRecover"), Button).PerformClick()
-                     Stavki = CType(Pole(f, "pnlStavki"), pnlArtStav).TabStavki.Copy()
+                     Clen(Clen(f, "pnlIzborNarac"), "cmdRecover").PerformClick()
+                     Stavki = CType(Clen(f, "pnlStavki"), pnlArtStav).TabStavki.Copy()
                  End Sub,
                  Sub(f)
                      If TypeOf f Is frmFileIzbor Then
                          Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
-                         Dim Mreza As DataGrid = Pole(pnl, "bGridPrik")
+                         Dim Mreza As DataGrid = Clen(pnl, "bGridPrik")
                          Dim Pogled As DataView = CType(Mreza.DataSource, DataTable).DefaultView
                          Fajlovi = Pogled.Cast(Of DataRowView).Select(Function(r) r("ImeFile").ToString()).ToArray()
                          Mreza.CurrentRowIndex = Array.IndexOf(Fajlovi, Fajl)
-                         CType(Pole(pnl, "cmdPotvrdiPoPredlog"), Button).PerformClick()
+                         Clen(pnl, "cmdPotvrdiPoPredlog").PerformClick()
                      End If
                  End Sub)
         Assert.All(Fajlovi, Sub(Ime) Assert.True(IO.File.Exists(Ime), Ime))
@@ -219,18 +166,14 @@ Public Class SkenTest
     <InlineData("200", True)>
     <InlineData("100", False)>
     Public Sub IzmenaStavkaProveruvaZaliha(ByVal Kolic As String, ByVal Odbieno As Boolean)
-        Dim Poraki = SoGlavna(Sub(f)
-                                  Dim pnl = Skeniraj(f, "5310000001018")
-                                  Kopce(Pole(pnl, "bGridPrik"), "OnKeyUp", New KeyEventArgs(Keys.Enter))
-                              End Sub,
+        NovaBaza("UPDATE eKonfig SET ProvOptZal = 'D';")
+        Dim Poraki = SoGlavna(Sub(f) Nastan(Clen(Skeniraj(f, "5310000001018"), "bGridPrik"), "OnKeyUp"),
                               Sub(f)
+                                  If Not TypeOf f Is frmVidiBrisiStav Then Exit Sub
                                   Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
-                                  CType(Pole(pnl, "txtTezina"), Control).Text = Kolic
-                                  f.BeginInvoke(New MethodInvoker(Sub()
-                                                                      CType(Pole(pnl, "cmdNaKraj"), Button).PerformClick()
-                                                                      If f.Visible Then f.Close()
-                                                                  End Sub))
-                              End Sub, "ProvOptZal = 'D'")
+                                  Clen(pnl, "txtTezina").Text = Kolic
+                                  Clen(pnl, "cmdNaKraj").PerformClick()
+                              End Sub)
         Assert.True(Odbieno = Poraki.Contains("? Nedozvolena kolicina."), String.Join("|", Poraki))
     End Sub
 
@@ -248,11 +191,12 @@ Public Class SkenTest
     <InlineData("ProvOptZal = 'D'", "5310000001018", "100", "5310000001018 000101 100 ")>
     Public Sub PraviliZaSkeniranje(ByVal Postavki As String, ByVal Kod As String, ByVal Kolic As String, ByVal Stavka As String)
         Dim Stavki As DataTable = Nothing
+        NovaBaza("UPDATE eKonfig SET " & Postavki & ";")
         SoGlavna(Sub(f)
                      Dim pnl = Skeniraj(f, Kod)
-                     If Kolic <> "" Then Vnesi(Pole(pnl, "txtKolic"), Kolic)
+                     If Kolic <> "" Then Vnesi(Clen(pnl, "txtKolic"), Kolic)
                      Stavki = pnl.TabStavki.Copy()
-                 End Sub, Nothing, Postavki)
+                 End Sub)
         Assert.Equal(If(Stavka = "", {}, {Stavka}), Redovi(Stavki, "Nom", "Sifra_Art", "Tezina", "SpecBarKod"))
     End Sub
 

@@ -9,8 +9,7 @@ Public Class SkenerTest
     <InlineData("P")>
     <InlineData("S")>
     Public Sub SkeniranKodStanuvaStavka(ByVal Ured As String)
-        Dim Baza = NovaBaza()
-        Sqlite3(Baza, "UPDATE eKonfig SET pocket_pc = '" & Ured & "';")
+        NovaBaza("UPDATE eKonfig SET pocket_pc = '" & Ured & "';")
         Dim Stavki As New List(Of String)
         Dim Poraki = SoGlavna(Sub(f)
                                   Clen(f, "TabCel").SelectedIndex = 2
@@ -21,7 +20,7 @@ Public Class SkenerTest
                                   End If
                                   Stavki.AddRange(CType(Clen(f, "pnlStavki"), pnlArtStav).TabStavki.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Nom")) & " " & CStr(r("Sifra_Art"))))
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal({"5310000001025 000102"}, Stavki)
     End Sub
 
@@ -37,8 +36,7 @@ Public Class SkenerTest
     <InlineData("D", "")>
     <InlineData("", "WMobMagDOb5: Sub Main: USI.dll assembly:<unknown assembly> type:<unknown type> member:(null)")>
     Public Sub UredIzbiraCitac(ByVal Ured As String, ByVal Citac As String)
-        Dim Baza = NovaBaza()
-        Sqlite3(Baza, "UPDATE eKonfig SET pocket_pc = '" & Ured & "';")
+        NovaBaza("UPDATE eKonfig SET pocket_pc = '" & Ured & "';")
         Dim Sozdadeni As String = Nothing
         Dim Poraki = SoGlavna(Sub(f)
                                   Sozdadeni = String.Join(",", {"bBarKodUnitech", "bBarKodDalsavan", "bBarKodSymbol"}.Where(Function(c) Clen(f.MojBarKodLok, c) IsNot Nothing))

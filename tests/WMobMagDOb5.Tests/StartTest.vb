@@ -7,19 +7,9 @@ Public Class StartTest
     ''' </summary>
     <Fact>
     Public Sub MainCitaPostavkiIOtvoraGlavna()
-        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
-        NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
+        NovaBaza()
         Dim Jazicinja As New List(Of String)
-        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
-                                Sub(f)
-                                    If TypeOf f Is frmGlavna Then
-                                        Dim tc = f.Controls.OfType(Of TabControl)().Single()
-                                        Jazicinja.AddRange(tc.TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
-                                    ElseIf TypeOf f Is MsgKraj Then
-                                        f.DialogResult = DialogResult.Yes
-                                    End If
-                                End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(SoGlavna(Sub(f) Jazicinja.AddRange(f.Controls.OfType(Of TabControl)().Single().TabPages.Cast(Of TabPage).Select(Function(t) t.Text))))
         Assert.Equal(2, modPrv.ZaokrFra)
         Assert.Equal(modPrv.KoiUredi.BezBKCitac, modPrv.KojUred)
         Assert.Equal("127.0.0.1," & PortServer(), BazaKonfigCE.TekOpcii.IPAdr)

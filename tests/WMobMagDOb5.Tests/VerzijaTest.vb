@@ -2,10 +2,6 @@ Imports System.IO
 Imports WMobMagDOb5
 
 Public Class VerzijaTest
-    Private Shared Function Kopce(ByVal Panel As Object, ByVal Ime As String) As Button
-        Return CType(Clen(Panel, Ime), Button)
-    End Function
-
     ''' <summary>
     ''' Tab 6: "k-zemiver" opens the download screen, whose FTP (wininet, which can't be had) ends in
     ''' its message; its exit closes it; the tab's own exit asks and leaves the program.
@@ -19,20 +15,22 @@ Public Class VerzijaTest
         Dim Zatvorena As Boolean
         Dim Poraki = SoGlavna(Sub(f)
                                   Clen(f, "TabCel").SelectedIndex = 6
-                                  Kopce(Clen(f, "pnlVerzija"), "cmdZemiVer").PerformClick()
-                                  Kopce(Clen(f, "pnlVerzija"), "cmdIzlez").PerformClick()
+                                  Clen(Clen(f, "pnlVerzija"), "cmdZemiVer").PerformClick()
+                                  Clen(Clen(f, "pnlVerzija"), "cmdIzlez").PerformClick()
                                   Zatvorena = Not f.Visible
                               End Sub,
                               Sub(p)
                                   If TypeOf p Is frmZemiVer Then
                                       Dim pnl = Clen(p, "pnlNovaVer")
-                                      Kopce(pnl, "cmdZemiVer").PerformClick()
-                                      Poraka = CType(Clen(pnl, "txtPoraki"), TextBox).Text
-                                      Kopce(pnl, "cmdIzlez").PerformClick()
+                                      Clen(pnl, "cmdZemiVer").PerformClick()
+                                      Poraka = Clen(pnl, "txtPoraki").Text
+                                      Clen(pnl, "cmdIzlez").PerformClick()
+                                  Else
+                                      p.DialogResult = DialogResult.Yes
                                   End If
                               End Sub)
         File.Delete(Path.Combine(PatekaExe, "WebServiceUrl.ini"))
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Equal({"? Izlez od programata?"}, Poraki)
         Assert.StartsWith("Downloading FileList.txt....." & vbCrLf & "Error:", Poraka)
         Assert.True(Zatvorena)
     End Sub
@@ -58,11 +56,11 @@ Public Class VerzijaTest
         SoGlavna(Sub(f)
                      Dim pnl As New pnlZemiVer(f)
                      Uspeh = GetType(pnlZemiVer).GetMethod("KopirajOdTemp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pnl, Nothing)
-                     Poraka = CType(Clen(pnl, "txtPoraki"), TextBox).Text
+                     Poraka = Clen(pnl, "txtPoraki").Text
                  End Sub)
         Assert.True(Uspeh, Poraka)
-        Assert.Equal("MZ320", Lokalno(Baza, "SELECT ImeEtiketa FROM eKonfig"))
-        Assert.Equal(0L, Lokalno(Baza, "SELECT COUNT(*) FROM eNova"))
+        Assert.Equal({"MZ320"}, Lokalno(Baza, "SELECT ImeEtiketa FROM eKonfig"))
+        Assert.Equal({"0"}, Lokalno(Baza, "SELECT COUNT(*) FROM eNova"))
         Assert.Contains("INSERT INTO nepostoi VALUES (1)ERROR : ", Poraka)
         Assert.True(File.Exists("/wIzves/NovaEtiketa.xml"))
         Assert.True(File.Exists(Path.Combine(PatekaExe, "nova.txt")))
