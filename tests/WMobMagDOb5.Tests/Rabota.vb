@@ -20,7 +20,7 @@ Module Rabota
 
     ''' <summary>
     ''' Sub Main starts, Cekor runs on frmGlavna once it shows, then the program is left (the exit question
-    ''' answered Yes). The windows Cekor opens go to Odgovor; a question (MsgKraj) is kept as "? " and its first line and,
+    ''' answered Yes). The windows Cekor opens go to Odgovor; a question (MsgKraj) is kept as "? Poraka" and,
     ''' unless Odgovor answers it, answered No. Returns the message boxes, then the questions.
     ''' </summary>
     Public Function SoGlavna(ByVal Cekor As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)

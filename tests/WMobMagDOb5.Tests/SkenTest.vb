@@ -8,7 +8,7 @@ Imports WMobMagDOb5
 Public Class SkenTest
     ''' <summary>Goes to tab 2 and types each code into the scan box; returns the scan panel.</summary>
     Private Shared Function Skeniraj(ByVal f As frmGlavna, ByVal ParamArray Kodovi() As String) As pnlArtStav
-        f.Controls.OfType(Of TabControl)().Single().SelectedIndex = 2
+        Clen(f, "TabCel").SelectedIndex = 2
         Dim pnl As pnlArtStav = Clen(f, "pnlStavki")
         For Each Kod As String In Kodovi
             Vnesi(Clen(pnl, "txtFokus"), Kod)
@@ -58,7 +58,7 @@ Public Class SkenTest
                  End Sub,
                  Sub(f)
                      If Not TypeOf f Is frmPoIme Then Exit Sub
-                     Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                     Dim pnl = Clen(f, "TabCel").TabPages(0)
                      Dim Ime As Control = Clen(pnl, "txtArt")
                      Ime.Text = "sir "
                      Dim Mreza As DataGrid = Clen(Ime, "bMojGrid")
@@ -89,7 +89,7 @@ Public Class SkenTest
                  End Sub,
                  Sub(f)
                      If Not TypeOf f Is frmVidiBrisiStav Then Exit Sub
-                     Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                     Dim pnl = Clen(f, "TabCel").TabPages(0)
                      If Clen(pnl, "txtSifArt").Text = "000101" Then
                          Clen(pnl, "txtTezina").Text = "4"
                          Clen(pnl, "cmdNaKraj").PerformClick()
@@ -112,14 +112,14 @@ Public Class SkenTest
         NovaBaza()
         SoGlavna(Sub(f)
                      Skeniraj(f, "5310000001018", "5310000011017", "2100106012502", "9999999999999")
-                     f.Controls.OfType(Of TabControl)().Single().SelectedIndex = 3
+                     Clen(f, "TabCel").SelectedIndex = 3
                      Dim pnl As pnlFaktura = Clen(f, "pnlFakt")
                      Faktura = pnl.TabFakt.Copy()
                      Suma = pnl.lblSuma.Text
                  End Sub,
                  Sub(f)
                      If TypeOf f Is frmNerascisteni Then
-                         Dim Mreza As DataGrid = Clen(f.Controls.OfType(Of TabControl)().Single().TabPages(0), "bGridPrik")
+                         Dim Mreza As DataGrid = Clen(Clen(f, "TabCel").TabPages(0), "bGridPrik")
                          Nerascisteni = Redovi(Mreza.DataSource, "Nom", "Tezina")
                      End If
                  End Sub)
@@ -146,7 +146,7 @@ Public Class SkenTest
                  End Sub,
                  Sub(f)
                      If TypeOf f Is frmFileIzbor Then
-                         Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                         Dim pnl = Clen(f, "TabCel").TabPages(0)
                          Dim Mreza As DataGrid = Clen(pnl, "bGridPrik")
                          Dim Pogled As DataView = CType(Mreza.DataSource, DataTable).DefaultView
                          Fajlovi = Pogled.Cast(Of DataRowView).Select(Function(r) r("ImeFile").ToString()).ToArray()
@@ -170,7 +170,7 @@ Public Class SkenTest
         Dim Poraki = SoGlavna(Sub(f) Nastan(Clen(Skeniraj(f, "5310000001018"), "bGridPrik"), "OnKeyUp"),
                               Sub(f)
                                   If Not TypeOf f Is frmVidiBrisiStav Then Exit Sub
-                                  Dim pnl = f.Controls.OfType(Of TabControl)().Single().TabPages(0)
+                                  Dim pnl = Clen(f, "TabCel").TabPages(0)
                                   Clen(pnl, "txtTezina").Text = Kolic
                                   Clen(pnl, "cmdNaKraj").PerformClick()
                               End Sub)
