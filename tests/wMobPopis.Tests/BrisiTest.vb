@@ -6,15 +6,12 @@ Public Class BrisiTest
     ''' catalogue and barcodes too.
     ''' </summary>
     <Theory>
-    <InlineData("m-brisidok", 1)>
-    <InlineData("m-brisi", 0)>
-    Public Sub BrisiGiBrise(ByVal Kod As String, ByVal OstanatiArtikli As Integer)
-        Dim Poraki As List(Of String) = Nothing
-        Dim Baza = OdGlavna(2, Kod, Sub(f) CType(Del(Del(f, "pnlBrisi"), "cmdPocni"), Button).PerformClick(), Poraki, DveListi)
-        Assert.Empty(Poraki)
-        Assert.Equal(0L, Lokalno(Baza, "SELECT COUNT(*) FROM ePopis"))
-        Assert.Equal(0L, Lokalno(Baza, "SELECT COUNT(*) FROM ePopListi"))
-        Assert.Equal(CLng(OstanatiArtikli), Lokalno(Baza, "SELECT COUNT(*) FROM eKatart"))
-        Assert.Equal(CLng(OstanatiArtikli), Lokalno(Baza, "SELECT COUNT(*) FROM eABarKod"))
+    <InlineData("m-brisidok", "0|0|3|2")>
+    <InlineData("m-brisi", "0|0|0|0")>
+    Public Sub BrisiGiBrise(ByVal Kod As String, ByVal Ostanati As String)
+        Dim Baza = NovaBaza(DveListi)
+        Assert.Empty(SoGlavna(Sub(g) Opcija(g, 2, Kod), Sub(f) CType(Del(Del(f, "pnlBrisi"), "cmdPocni"), Button).PerformClick()))
+        Assert.Equal(Ostanati, Citaj(Baza, "SELECT (SELECT COUNT(*) FROM ePopis), (SELECT COUNT(*) FROM ePopListi), " &
+                                           "(SELECT COUNT(*) FROM eKatart), (SELECT COUNT(*) FROM eABarKod)"))
     End Sub
 End Class

@@ -7,12 +7,12 @@ Public Class IzvestaiTest
     <Fact>
     Public Sub PregledListiGiPokazuvaListite()
         Dim Listi As New List(Of String)
-        Dim Poraki As List(Of String) = Nothing
-        OdGlavna(3, "m-pdok", Sub(f)
-                                   Dim Tabela = CType(Del(Del(f, "pnlDok"), "dsDokStav"), DataSet).Tables(0)
-                                   Listi.AddRange(Tabela.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Broj_Lista") & " " & r("Opis"))))
-                               End Sub, Poraki, DveListi)
-        Assert.Empty(Poraki)
+        NovaBaza(DveListi)
+        Assert.Empty(SoGlavna(Sub(g) Opcija(g, 3, "m-pdok"),
+                              Sub(f)
+                                  Dim Tabela = CType(Del(Del(f, "pnlDok"), "dsDokStav"), DataSet).Tables(0)
+                                  Listi.AddRange(Tabela.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Broj_Lista") & " " & r("Opis"))))
+                              End Sub))
         Assert.Equal({"2 Regal B", "1 Regal A"}, Listi)
     End Sub
 End Class

@@ -3,9 +3,80 @@ Imports wMobPopis
 
 ''' <summary>
 ''' The stock count program run as a user runs it: Sub Main on a fresh local database with the try
-''' settings, then on the main screen a tab and an option of its menu.
+''' settings and catalogue, then steps on its main screen, typed where the scanner would read.
 ''' </summary>
 Public Module Meni
+    Private Const Skrieno As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+
+    ''' <summary>
+    ''' Three items, one with its barcode in the catalogue, one packed by 12 with a barcode in the
+    ''' barcode table, one with a barcode stored as "P" + barcode.
+    ''' </summary>
+    Public Const Katalog As String =
+        "INSERT INTO eKatart (Sifra_Art, ImeArt, ImaKomerc, Nom) VALUES ('000101', 'Sok jabolko', 1, '3870000000017'), " &
+        "('000102', 'Sok portokal', 12, ''), ('012345', 'Sirenje', 1, '');" &
+        "INSERT INTO eABarKod VALUES ('000102', '5310000001018'), ('000101', 'P5310000009999');"
+
+    ''' <summary>
+    ''' Two counted lists of unit 1 (the second already sent) with their lines.
+    ''' </summary>
+    Public Const DveListi As String = _
+        "INSERT INTO ePopis VALUES (1, 1, '2024-03-05', 'Regal A', 0, 'N', 1), (1, 2, '2024-03-05', 'Regal B', 0, 'D', 2);" & _
+        "INSERT INTO ePopListi VALUES (1, 1, '000101', 12.5, 1, 1), (1, 1, '000103', 3, 1, 2), (1, 2, '000102', 7, 2, 1);"
+
+    ''' <summary>
+    ''' A fresh local database from the program's schema, the try settings, Katalog and Sql, with the
+    ''' web service stand-in (WMOB_WEB_PORT) in WebServiceUrl.ini beside the program as the start does.
+    ''' </summary>
+    Public Function NovaBaza(Optional ByVal Sql As String = "") As String
+        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
+        Dim Baza As String = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql", PatekaExe)
+        IO.File.WriteAllText(IO.Path.Combine(PatekaExe, "WebServiceUrl.ini"), "<Konfig><WebServiceUrl>http://127.0.0.1:" & _
+                             Environment.GetEnvironmentVariable("WMOB_WEB_PORT") & "/wmobsrv/wMobService.asmx</WebServiceUrl></Konfig>")
+        Sqlite3(Baza, Katalog & Sql)
+        Return Baza
+    End Function
+
+    ''' <summary>
+    ''' Sub Main starts; Cekor runs on the main screen once it shows (the windows it opens go to
+    ''' Odgovor, a question MsgKraj is answered Yes), then the main screen closes. Returns the captions
+    ''' and texts of the message boxes that showed.
+    ''' </summary>
+    Public Function SoGlavna(ByVal Cekor As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
+        Return SoProzorci(AddressOf modPrv.Main,
+                          Sub(f)
+                              If TypeOf f Is frmGlavna Then
+                                  Dim Gotovo As Boolean = False
+                                  AddHandler f.FormClosing, Sub(s, e) e.Cancel = Not Gotovo
+                                  f.BeginInvoke(New MethodInvoker(Sub()
+                                                                      Try
+                                                                          Pumpaj()
+                                                                          Cekor(f)
+                                                                      Finally
+                                                                          Gotovo = True
+                                                                          f.Close()
+                                                                      End Try
+                                                                  End Sub))
+                              ElseIf TypeOf f Is MsgKraj Then
+                                  f.DialogResult = DialogResult.Yes
+                              ElseIf Odgovor IsNot Nothing Then
+                                  Odgovor(f)
+                              End If
+                          End Sub)
+    End Function
+
+    ''' <summary>
+    ''' Opens the main screen's tab Jazice (2 the menu, 3 the reports) and picks its option Kod.
+    ''' </summary>
+    Public Sub Opcija(ByVal g As frmGlavna, ByVal Jazice As Integer, ByVal Kod As String)
+        Dim Jazicinja As TabControl = Del(g, "TabCel")
+        Dim Popup As ContextMenu = Del(Jazicinja.TabPages(Jazice), If(Jazice = 2, "MoeMeni", "MoeMeniIzv"))
+        ' The tab pops its menu up and waits for a tap on an option: Mono's ContextMenu.Hide ends the wait.
+        g.BeginInvoke(New MethodInvoker(Sub() GetType(ContextMenu).GetMethod("Hide", Skrieno).Invoke(Popup, Nothing)))
+        Jazicinja.SelectedIndex = Jazice
+        Popup.MenuItems.Cast(Of MeniMdiOpcija).Single(Function(m) m.KodOpcija = Kod).PerformClick()
+    End Sub
+
     ''' <summary>
     ''' A field or property (of any access) of one of the program's objects, by its name in the code.
     ''' </summary>
@@ -18,6 +89,26 @@ Public Module Meni
         If t.GetProperty(Ime, f) IsNot Nothing Then Return t.GetProperty(Ime, f).GetValue(o, Nothing)
         Return t.GetField(Ime, f).GetValue(o)
     End Function
+
+    ''' <summary>Lets the screen's timers and focus changes run.</summary>
+    Public Sub Pumpaj()
+        For i = 1 To 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Next
+    End Sub
+
+    ''' <summary>Presses the key k on a control, as its key-down handlers see it.</summary>
+    Public Sub Kluc(ByVal Kontrola As Control, ByVal k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Skrieno).Invoke(Kontrola, {New KeyEventArgs(k)})
+        Pumpaj()
+    End Sub
+
+    ''' <summary>Types the character c on a control, as its key-press handlers see it.</summary>
+    Public Sub Znak(ByVal Kontrola As Control, ByVal c As Char)
+        GetType(Control).GetMethod("OnKeyPress", Skrieno).Invoke(Kontrola, {New KeyPressEventArgs(c)})
+        Pumpaj()
+    End Sub
 
     ''' <summary>
     ''' Presses the button Ime of a screen; returns the message boxes it shows.
@@ -39,7 +130,7 @@ Public Module Meni
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                    If Not f.Visible OrElse Not Videni.Add(f) Then Continue For
-                                   Dim Tekst = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                   Dim Tekst = f.GetType().GetField("msgbox_text", Skrieno)
                                    If Tekst IsNot Nothing Then Poraki.Add(f.Text & ": " & CStr(Tekst.GetValue(f)))
                                    Dim Odgovor = Red.Dequeue().Split("="c)
                                    For Each Pole In f.Controls.OfType(Of TextBox)()
@@ -57,46 +148,11 @@ Public Module Meni
         Return Poraki
     End Function
 
-    ''' <summary>
-    ''' Starts the program on a local database made from its schema, the try settings and Podatoci (SQL),
-    ''' with the web service stand-in (WMOB_WEB_PORT) in WebServiceUrl.ini beside it as the start does; opens the main screen's tab Jazice and picks its option Kod; the windows the option opens go to
-    ''' Odgovor. Returns the local database and, in Poraki, the message boxes that showed.
-    ''' </summary>
-    Public Function OdGlavna(ByVal Jazice As Integer, ByVal Kod As String, ByVal Odgovor As Action(Of Form), _
-                             ByRef Poraki As List(Of String), Optional ByVal Podatoci As String = "") As String
-        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
-        Dim Baza As String = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql", PatekaExe)
-        IO.File.WriteAllText(IO.Path.Combine(PatekaExe, "WebServiceUrl.ini"), "<Konfig><WebServiceUrl>http://127.0.0.1:" & _
-                             Environment.GetEnvironmentVariable("WMOB_WEB_PORT") & "/wmobsrv/wMobService.asmx</WebServiceUrl></Konfig>")
-        If Podatoci <> "" Then Sqlite3(Baza, Podatoci)
-        Dim Vnatre As New List(Of String)
-        Poraki = SoProzorci(AddressOf modPrv.Main,
-                            Sub(f)
-                                If TypeOf f Is frmGlavna Then
-                                    Dim Jazicinja = CType(Del(f, "TabCel"), TabControl)
-                                    Dim Popup = CType(Del(Jazicinja.TabPages(Jazice), If(Jazice = 2, "MoeMeni", "MoeMeniIzv")), ContextMenu)
-                                    ' The tab pops its menu up and waits for a tap on an option: Mono's ContextMenu.Hide ends the wait.
-                                    f.BeginInvoke(New MethodInvoker(Sub() GetType(ContextMenu).GetMethod("Hide", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Popup, Nothing)))
-                                    Jazicinja.SelectedIndex = Jazice
-                                    Dim Opcija = Popup.MenuItems.Cast(Of MeniMdiOpcija).Single(Function(m) m.KodOpcija = Kod)
-                                    Vnatre.AddRange(SoProzorci(AddressOf Opcija.PerformClick, Odgovor))
-                                ElseIf TypeOf f Is MsgKraj Then
-                                    f.DialogResult = DialogResult.Yes
-                                End If
-                            End Sub)
-        Poraki.InsertRange(0, Vnatre)
-        Return Baza
-    End Function
-
-    ''' <summary>
-    ''' The first value the SQL gives on a local database.
-    ''' </summary>
-    Public Function Lokalno(ByVal Baza As String, ByVal Sql As String) As Object
-        Using c As New System.Data.SqlServerCe.SqlCeConnection("Data Source=" & Baza)
-            c.Open()
-            Dim r = New System.Data.SqlServerCe.SqlCeCommand With {.Connection = c, .CommandText = Sql}.ExecuteReader()
-            r.Read()
-            Return r(0)
+    ''' <summary>Rows of a query on the local database, "|" between columns and ";" between rows.</summary>
+    Public Function Citaj(ByVal Baza As String, ByVal Sql As String) As String
+        Dim pi As New ProcessStartInfo("sqlite3", """" & Baza & """ """ & Sql & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(pi)
+            Return p.StandardOutput.ReadToEnd().Trim().Replace(vbLf, ";")
         End Using
     End Function
 
@@ -114,13 +170,4 @@ Public Module Meni
             Return Redovi
         End Using
     End Function
-
-    ''' <summary>
-    ''' Two counted lists of unit 1 (the second already sent) with their lines, and the catalogue's
-    ''' first item with a barcode.
-    ''' </summary>
-    Public Const DveListi As String = _
-        "INSERT INTO ePopis VALUES (1, 1, '2024-03-05', 'Regal A', 0, 'N', 1), (1, 2, '2024-03-05', 'Regal B', 0, 'D', 2);" & _
-        "INSERT INTO ePopListi VALUES (1, 1, '000101', 12.5, 1, 1), (1, 1, '000103', 3, 1, 2), (1, 2, '000102', 7, 2, 1);" & _
-        "INSERT INTO eKatart (Sifra_Art, ImeArt) VALUES ('000101', 'Mleko 1L'); INSERT INTO eABarKod VALUES ('000101', '5310000001018');"
 End Module

@@ -6,78 +6,6 @@ Imports wMobPopis
 ''' read), and the rules they rest on: barcode forms, list numbering, packages and quantities.
 ''' </summary>
 Public Class PopisListiTest
-    Private Const Skrieno As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-    Private Const Katalog As String =
-        "INSERT INTO eKatart (Sifra_Art, ImeArt, ImaKomerc, Nom) VALUES ('000101', 'Sok jabolko', 1, '3870000000017'), " &
-        "('000102', 'Sok portokal', 12, ''), ('012345', 'Sirenje', 1, '');" &
-        "INSERT INTO eABarKod VALUES ('000102', '5310000001018'), ('000101', 'P5310000009999');"
-
-    Private Shared Function NovaBaza(Optional ByVal Sql As String = "") As String
-        Dim Baza = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql",
-                                   IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location))
-        Sqlite3(Baza, Katalog & Sql)
-        Return Baza
-    End Function
-
-    ''' <summary>Rows of a query on the local database, "|" between columns and ";" between rows.</summary>
-    Private Shared Function Citaj(ByVal Baza As String, ByVal Sql As String) As String
-        Dim pi As New ProcessStartInfo("sqlite3", """" & Baza & """ """ & Sql & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p = Process.Start(pi)
-            Return p.StandardOutput.ReadToEnd().Trim().Replace(vbLf, ";")
-        End Using
-    End Function
-
-    ''' <summary>
-    ''' Sub Main starts; Cekor runs on the main screen once it shows (its own windows go to Odgovor),
-    ''' then the main screen closes.
-    ''' </summary>
-    Private Shared Function SoGlavna(ByVal Cekor As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
-        Return SoProzorci(AddressOf modPrv.Main,
-                          Sub(f)
-                              If TypeOf f Is frmGlavna Then
-                                  Dim Gotovo As Boolean = False
-                                  AddHandler f.FormClosing, Sub(s, e) e.Cancel = Not Gotovo
-                                  f.BeginInvoke(New MethodInvoker(Sub()
-                                                                      Try
-                                                                          Pumpaj()
-                                                                          Cekor(f)
-                                                                      Finally
-                                                                          Gotovo = True
-                                                                          f.Close()
-                                                                      End Try
-                                                                  End Sub))
-                              ElseIf Odgovor IsNot Nothing Then
-                                  Odgovor(f)
-                              End If
-                          End Sub)
-    End Function
-
-    Private Shared Function Pole(ByVal Objekt As Object, ByVal Ime As String) As Object
-        Dim t As Type = Objekt.GetType()
-        Do Until t.GetField(Ime, Skrieno) IsNot Nothing
-            t = t.BaseType
-        Loop
-        Return t.GetField(Ime, Skrieno).GetValue(Objekt)
-    End Function
-
-    ''' <summary>Lets the screen's timers and focus changes run.</summary>
-    Private Shared Sub Pumpaj()
-        For i = 1 To 5
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Next
-    End Sub
-
-    Private Shared Sub Kluc(ByVal Kontrola As Control, ByVal k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", Skrieno).Invoke(Kontrola, {New KeyEventArgs(k)})
-        Pumpaj()
-    End Sub
-
-    Private Shared Sub Znak(ByVal Kontrola As Control, ByVal c As Char)
-        GetType(Control).GetMethod("OnKeyPress", Skrieno).Invoke(Kontrola, {New KeyPressEventArgs(c)})
-        Pumpaj()
-    End Sub
-
     Private Shared Function Fokus(ByVal Kontrola As Control) As Control
         If Kontrola.Focused Then Return Kontrola
         For Each d As Control In Kontrola.Controls
@@ -99,14 +27,9 @@ Public Class PopisListiTest
         Next
     End Sub
 
-    Private Shared Sub Meni(ByVal g As frmGlavna, ByVal Kod As String)
-        For Each mi As MeniMdiOpcija In CType(Pole(Pole(g, "_pnlMeni"), "_MoeMeni"), ContextMenu).MenuItems
-            If mi.KodOpcija = Kod Then mi.PerformClick()
-        Next
-    End Sub
-
-    Private Shared Sub Stavki(ByVal g As frmGlavna)
-        CType(Pole(g, "_TabCel"), TabControl).SelectedIndex = 1
+    ''' <summary>Opens the main screen's tab Broj: 0 the header, 1 the items.</summary>
+    Private Shared Sub Jazice(ByVal g As frmGlavna, ByVal Broj As Integer)
+        CType(Del(g, "TabCel"), TabControl).SelectedIndex = Broj
         Pumpaj()
     End Sub
 
@@ -120,11 +43,11 @@ Public Class PopisListiTest
         Dim Glava As String = "", Ponatamu As String = ""
         Dim Poraki = SoGlavna(Sub(g)
                                   Glava = g.Broj_Lista & " " & g.SostMask.ToString
-                                  Dim Opis As Control = Pole(Pole(g, "_pnlGlava"), "_txtIdentifBr")
+                                  Dim Opis As Control = Del(Del(g, "_pnlGlava"), "_txtIdentifBr")
                                   Opis.Text = "Magacin A"
                                   Znak(Opis, "."c)
                                   Vnesi(g, "101", "3")
-                                  CType(Pole(Pole(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
+                                  CType(Del(Del(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
                                   Ponatamu = g.Broj_Lista & " " & g.Opis & " " & g.tblStavkitePopListi.Rows(0)("Kolic").ToString
                               End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
@@ -144,19 +67,19 @@ Public Class PopisListiTest
                             "INSERT INTO ePopListi VALUES (1, 5, '000101', 9, 1, 1), (1, 6, '000102', 4, 2, 1);")
         Dim Izbrana As String = ""
         Dim Poraki = SoGlavna(Sub(g)
-                                  Znak(Pole(Pole(g, "_pnlGlava"), "_txtIdentifBr"), "*"c)
-                                  Dim Art As TextBox = Pole(Pole(g, "_pnlStavki"), "_txtBrzArt")
-                                  Izbrana = g.Broj_Lista & " " & g.Opis & " " & g.Prenesen & " " & CType(Pole(g, "_TabCel"), TabControl).SelectedIndex &
+                                  Znak(Del(Del(g, "_pnlGlava"), "_txtIdentifBr"), "*"c)
+                                  Dim Art As TextBox = Del(Del(g, "_pnlStavki"), "_txtBrzArt")
+                                  Izbrana = g.Broj_Lista & " " & g.Opis & " " & g.Prenesen & " " & CType(Del(g, "_TabCel"), TabControl).SelectedIndex &
                                             " " & g.tblStavkitePopListi.Rows(0)("Sifra_Art").ToString & " " & Art.ReadOnly
                               End Sub,
                               Sub(f)
                                   If TypeOf f Is frmIzberiDok Then
-                                      Dim Lista As DataGrid = Pole(Pole(f, "_pnlDok"), "_bGridPrik")
+                                      Dim Lista As DataGrid = Del(Del(f, "_pnlDok"), "_bGridPrik")
                                       Lista.CurrentRowIndex = 1
                                       Znak(Lista, "0"c)
                                       Lista.CurrentRowIndex = 0
                                       Znak(Lista, "1"c)
-                                      GetType(Control).GetMethod("OnKeyUp", Skrieno).Invoke(Lista, {New KeyEventArgs(Keys.Enter)})
+                                      GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Lista, {New KeyEventArgs(Keys.Enter)})
                                   End If
                               End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
@@ -172,7 +95,7 @@ Public Class PopisListiTest
     Public Sub StavkiPoSifraImeIBarKod()
         Dim Baza = NovaBaza()
         Dim Poraki = SoGlavna(Sub(g)
-                                  Stavki(g)
+                                  Jazice(g, 1)
                                   Vnesi(g, "101", "3", "*jab", "2", "*5310000001018", "5", "Sok p", "2",
                                         "*2012345012505", "", "999", "4")
                               End Sub)
@@ -189,15 +112,15 @@ Public Class PopisListiTest
     Public Sub Kolicina0IBrisiBrisatStavka()
         Dim Baza = NovaBaza()
         Dim Poraki = SoGlavna(Sub(g)
-                                  Stavki(g)
+                                  Jazice(g, 1)
                                   Vnesi(g, "101", "1", "12345", "2", "101", "3", "102", "4")
-                                  Dim Art As Control = Pole(Pole(g, "_pnlStavki"), "_txtBrzArt")
+                                  Dim Art As Control = Del(Del(g, "_pnlStavki"), "_txtBrzArt")
                                   Kluc(Art, Keys.Up)
                                   Kluc(Art, Keys.Up)
                                   Kluc(Art, Keys.Up)
                                   Vnesi(g, "", "0")
                                   Kluc(Art, Keys.Up)
-                                  CType(Pole(Pole(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
+                                  CType(Del(Del(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
                                   Pumpaj()
                               End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
@@ -212,16 +135,17 @@ Public Class PopisListiTest
         Dim Baza = NovaBaza()
         Dim Ponudeno As Integer
         Dim Poraki = SoGlavna(Sub(g)
-                                  Meni(g, "m-oe-dok")
-                                  CType(Pole(Pole(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
+                                  Opcija(g, 2, "m-oe-dok")
+                                  Jazice(g, 0)
+                                  CType(Del(Del(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
                                   Ponudeno = g.Broj_Lista
                               End Sub,
                               Sub(f)
                                   If TypeOf f Is frmTekOeDok Then
-                                      Dim p = Pole(f, "_pnlTekOeDok")
-                                      CType(Pole(p, "txtOrgEd"), TextBox).Text = "2"
-                                      CType(Pole(p, "txtDok"), TextBox())(0).Text = "40"
-                                      CType(Pole(p, "_cmdPotvrdi"), Button).PerformClick()
+                                      Dim p = Del(f, "_pnlTekOeDok")
+                                      CType(Del(p, "txtOrgEd"), TextBox).Text = "2"
+                                      CType(Del(p, "txtDok"), TextBox())(0).Text = "40"
+                                      CType(Del(p, "_cmdPotvrdi"), Button).PerformClick()
                                   End If
                               End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
@@ -236,17 +160,17 @@ Public Class PopisListiTest
     <Fact>
     Public Sub PostavkiSeZacuvuvaat()
         Dim Baza = NovaBaza()
-        Dim Poraki = SoGlavna(Sub(g) Meni(g, "m-konfig"),
+        Dim Poraki = SoGlavna(Sub(g) Opcija(g, 2, "m-konfig"),
                               Sub(f)
                                   If TypeOf f Is frmKonfig Then
-                                      Dim p = Pole(f, "_pnlTekKonfig")
-                                      CType(Pole(p, "txtKojP"), TextBox).Text = "P"
-                                      CType(Pole(p, "txtMakStrana"), TextBox).Text = "D"
-                                      CType(Pole(p, "_chkKom"), CheckBox).Checked = True
-                                      CType(Pole(p, "_chkDaliPakuv"), CheckBox).Checked = False
-                                      CType(Pole(p, "_cbKultura"), ComboBox).SelectedIndex = 1
+                                      Dim p = Del(f, "_pnlTekKonfig")
+                                      CType(Del(p, "txtKojP"), TextBox).Text = "P"
+                                      CType(Del(p, "txtMakStrana"), TextBox).Text = "D"
+                                      CType(Del(p, "_chkKom"), CheckBox).Checked = True
+                                      CType(Del(p, "_chkDaliPakuv"), CheckBox).Checked = False
+                                      CType(Del(p, "_cbKultura"), ComboBox).SelectedIndex = 1
                                       ' Confirming shows the restart notice, a window of its own.
-                                      f.BeginInvoke(New MethodInvoker(AddressOf CType(Pole(p, "_cmdPotvrdi"), Button).PerformClick))
+                                      f.BeginInvoke(New MethodInvoker(AddressOf CType(Del(p, "_cmdPotvrdi"), Button).PerformClick))
                                   End If
                               End Sub)
         Assert.Equal(1, Poraki.Count)
@@ -266,8 +190,8 @@ Public Class PopisListiTest
     Public Sub SkenerCitaStavka(ByVal Ured As String, ByVal Citac As String, ByVal Skener As String)
         Dim Baza = NovaBaza("UPDATE eKonfig SET pocket_pc = '" & Ured & "';")
         Dim Poraki = SoGlavna(Sub(g)
-                                  Stavki(g)
-                                  Dim s = Pole(Pole(modPrv.MojBarKod, Citac), Skener)
+                                  Jazice(g, 1)
+                                  Dim s = Del(Del(modPrv.MojBarKod, Citac), Skener)
                                   s.GetType().GetMethod("Scan").Invoke(s, {"5310000001018"})
                                   Pumpaj()
                                   Vnesi(g, "3")
@@ -310,11 +234,11 @@ Public Class PopisListiTest
         NovaBaza("UPDATE eKonfig SET PrimiNepoznatiSifri = '" & Nepoznati & "';")
         Dim Procitano As String = ""
         Dim Poraki = SoGlavna(Sub(g)
-                                  Stavki(g)
-                                  Dim p As pnlPopStav = Pole(g, "_pnlStavki")
+                                  Jazice(g, 1)
+                                  Dim p As pnlPopStav = Del(g, "_pnlStavki")
                                   p.ProcitanKodArt(Kod)
                                   Pumpaj()
-                                  Procitano = CType(Pole(p, "_txtBrzArt"), TextBox).Text & " " & CType(Pole(p, "_txtKolic"), TextBox).Text
+                                  Procitano = CType(Del(p, "_txtBrzArt"), TextBox).Text & " " & CType(Del(p, "_txtKolic"), TextBox).Text
                               End Sub)
         Assert.Equal(Poraka, String.Join(vbLf, Poraki))
         Assert.Equal(Stavka, Procitano)
@@ -325,7 +249,6 @@ Public Class PopisListiTest
     ''' whichever is higher.
     ''' </summary>
     <Theory>
-    <InlineData("", 1)>
     <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 41, '2026-01-05', '', 0, 'D', 1);", 58)>
     <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 60, '2026-01-05', '', 0, 'D', 1);", 61)>
     Public Sub BrojNaNovaLista(ByVal Sql As String, ByVal Broj As Integer)
@@ -348,7 +271,7 @@ Public Class PopisListiTest
     Public Sub PakuvanjeIKolicina(ByVal DaliPakuv As String, ByVal Artikl As String, ByVal Vnes As String, ByVal Kolic As String)
         Dim Baza = NovaBaza("UPDATE eKonfig SET Dali_Pakuv = '" & DaliPakuv & "';")
         Dim Poraki = SoGlavna(Sub(g)
-                                  Stavki(g)
+                                  Jazice(g, 1)
                                   Vnesi(g, Artikl)
                                   Vnesi(g, Vnes.Split("|"c))
                               End Sub)

@@ -11,22 +11,22 @@ Public Class PratiTest
     <InlineData(True)>
     Public Sub PratiNeprateniListiVoPopisot(ByVal PrekuWeb As Boolean)
         Dim Rez As New List(Of String)
-        Dim Poraki As List(Of String) = Nothing
         Dim Kopija As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location), "wTrgBck.sdf")
         IO.File.Delete(Kopija)
-        Dim Baza = OdGlavna(2, "m-daj-g", Sub(f)
-                                                 Dim p = Del(f, "pnlPrati")
-                                                 CType(Del(p, "chkTipPrak"), CheckBox).Checked = PrekuWeb
-                                                 CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
-                                                 CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
-                                                 CType(Del(p, "cmdPocni"), Button).PerformClick()
-                                                 Rez.AddRange(CType(Del(p, "dsPopRez"), DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
-                                                 CType(Del(p, "cmdPocni"), Button).PerformClick()
-                                             End Sub, Poraki, DveListi)
-        Assert.Empty(Poraki)
+        Dim Baza = NovaBaza(DveListi)
+        Assert.Empty(SoGlavna(Sub(g) Opcija(g, 2, "m-daj-g"),
+                              Sub(f)
+                                  Dim p = Del(f, "pnlPrati")
+                                  CType(Del(p, "chkTipPrak"), CheckBox).Checked = PrekuWeb
+                                  CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
+                                  CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
+                                  CType(Del(p, "cmdPocni"), Button).PerformClick()
+                                  Rez.AddRange(CType(Del(p, "dsPopRez"), DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
+                                  CType(Del(p, "cmdPocni"), Button).PerformClick()
+                              End Sub))
         Dim Broj As String = Assert.Single(Rez).Replace("1 1 D vns.vo lst.", "")
         Assert.Equal({"1 000101 12.5000 W", "2 000103 3.0000 W"}, Centralno("SELECT Rbr, Sifra_art, Popis, TipUred FROM LPopis WHERE IDPopis = 1 AND Broj = " & CInt(Broj) & " ORDER BY Rbr"))
-        Assert.Equal("D D", Lokalno(Baza, "SELECT group_concat(Prenesen, ' ') FROM ePopis"))
+        Assert.Equal("D D", Citaj(Baza, "SELECT group_concat(Prenesen, ' ') FROM ePopis"))
         Assert.True(IO.File.Exists(Kopija))
     End Sub
 
@@ -35,14 +35,16 @@ Public Class PratiTest
     ''' </summary>
     <Fact>
     Public Sub BezPopisVoCentralaNePrakja()
-        Dim Poraki, Poraki2 As List(Of String)
-        Dim Baza = OdGlavna(2, "m-daj-g", Sub(f)
-                                                 Dim p = Del(f, "pnlPrati")
-                                                 CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
-                                                 CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
-                                                 Poraki2 = Klikni(p, "cmdPocni")
-                                             End Sub, Poraki, DveListi & "UPDATE eBrDok SET Sifra_Oe = 3; UPDATE ePopis SET Sifra_Oe = 3;")
-        Assert.Equal({": Nema vakov popis"}, Poraki2)
-        Assert.Equal("N D", Lokalno(Baza, "SELECT group_concat(Prenesen, ' ') FROM ePopis"))
+        Dim Poraki As List(Of String) = Nothing
+        Dim Baza = NovaBaza(DveListi & "UPDATE eBrDok SET Sifra_Oe = 3; UPDATE ePopis SET Sifra_Oe = 3;")
+        SoGlavna(Sub(g) Opcija(g, 2, "m-daj-g"),
+                 Sub(f)
+                     Dim p = Del(f, "pnlPrati")
+                     CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
+                     CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
+                     Poraki = Klikni(p, "cmdPocni")
+                 End Sub)
+        Assert.Equal({": Nema vakov popis"}, Poraki)
+        Assert.Equal("N D", Citaj(Baza, "SELECT group_concat(Prenesen, ' ') FROM ePopis"))
     End Sub
 End Class

@@ -8,22 +8,24 @@ Public Class PrevzemiTest
     ''' when "Aktiv." is ticked.
     ''' </summary>
     <Theory>
-    <InlineData(False, "0", False, "000101 52 000102 33 000103 45.75 000104 62 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001049 5310000001056")>
-    <InlineData(False, "7", False, "000101  000105 135", "5310000001018 5310000001056")>
-    <InlineData(False, "0", True, "000101 52 000102 33 000103 45.75 000105 135 000106 350", "2800000001013 5310000001018 5310000001025 5310000001056")>
-    <InlineData(True, "7", False, "000101  000105 135", "5310000001018 5310000001056")>
+    <InlineData(False, "0", False, "000101 52 000102 33 000103 45.75 000104 62 000105 135 000106 350 012345", "2800000001013 5310000001018 5310000001025 5310000001049 5310000001056")>
+    <InlineData(False, "7", False, "000101  000102  000105 135 012345", "5310000001018 5310000001056 P5310000009999")>
+    <InlineData(False, "0", True, "000101 52 000102 33 000103 45.75 000105 135 000106 350 012345", "2800000001013 5310000001018 5310000001025 5310000001056")>
+    <InlineData(True, "7", False, "000101  000102  000105 135 012345", "5310000001018 5310000001056 P5310000009999")>
     Public Sub PrevzemiArtikliIBarKodovi(ByVal PrekuWeb As Boolean, ByVal Dena As String, ByVal Aktivni As Boolean, ByVal Artikli As String, ByVal BarKodovi As String)
         Dim Poraki As List(Of String) = Nothing
-        Dim Baza = OdGlavna(2, "m-zem", Sub(f)
-                                            Dim p = Del(f, "pnlZemi")
-                                            CType(Del(p, "chkTipPrevz"), CheckBox).Checked = PrekuWeb
-                                            CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
-                                            CType(Del(p, "txtKolkuDena"), TextBox).Text = Dena
-                                            CType(Del(p, "chAktiven"), CheckBox).Checked = Aktivni
-                                            Poraki = Klikni(p, "cmdPocni")
-                                        End Sub, Nothing, DveListi)
+        Dim Baza = NovaBaza(DveListi)
+        SoGlavna(Sub(g) Opcija(g, 2, "m-zem"),
+                 Sub(f)
+                     Dim p = Del(f, "pnlZemi")
+                     CType(Del(p, "chkTipPrevz"), CheckBox).Checked = PrekuWeb
+                     CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
+                     CType(Del(p, "txtKolkuDena"), TextBox).Text = Dena
+                     CType(Del(p, "chAktiven"), CheckBox).Checked = Aktivni
+                     Poraki = Klikni(p, "cmdPocni")
+                 End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal(Artikli, Lokalno(Baza, "SELECT group_concat(Sifra_Art || ' ' || COALESCE(MalCena, ''), ' ') FROM (SELECT * FROM eKatart ORDER BY Sifra_Art)"))
-        Assert.Equal(BarKodovi, Lokalno(Baza, "SELECT group_concat(Nom, ' ') FROM (SELECT Nom FROM eABarKod ORDER BY Nom)"))
+        Assert.Equal(Artikli, Citaj(Baza, "SELECT group_concat(Sifra_Art || ' ' || COALESCE(MalCena, ''), ' ') FROM (SELECT * FROM eKatart ORDER BY Sifra_Art)"))
+        Assert.Equal(BarKodovi, Citaj(Baza, "SELECT group_concat(Nom, ' ') FROM (SELECT Nom FROM eABarKod ORDER BY Nom)"))
     End Sub
 End Class

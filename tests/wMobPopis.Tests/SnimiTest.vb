@@ -8,9 +8,8 @@ Public Class SnimiTest
     Public Sub SnimiBazaKopiraBazata()
         Dim Kopija As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location), "wTrgBckR.sdf")
         IO.File.Delete(Kopija)
-        Dim Poraki As List(Of String) = Nothing
-        Dim Baza = OdGlavna(2, "m-snimi", Nothing, Poraki, "INSERT INTO ePopis (Sifra_Oe, Broj_Lista, PopisId) VALUES (1, 7, 1);")
-        Assert.Equal({": BAZATA E SNIMENA"}, Poraki)
+        Dim Baza = NovaBaza("INSERT INTO ePopis (Sifra_Oe, Broj_Lista, PopisId) VALUES (1, 7, 1);")
+        Assert.Equal({": BAZATA E SNIMENA"}, SoGlavna(Sub(g) Opcija(g, 2, "m-snimi")))
         Assert.Equal(IO.File.ReadAllBytes(Baza), IO.File.ReadAllBytes(Kopija))
     End Sub
 End Class

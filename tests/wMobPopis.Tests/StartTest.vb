@@ -8,22 +8,14 @@ Public Class StartTest
     ''' </summary>
     <Fact>
     Public Sub MainCitaPostavkiIOtvoraOtvorenaLista()
-        Dim PatekaExe As String = IO.Path.GetDirectoryName(GetType(modPrv).Assembly.Location)
-        Dim Baza = NovaLokalnaBaza("005_wMobPopis/src/LokalnaBaza.sql", "stubs/eKonfig005.sql", PatekaExe)
-        Sqlite3(Baza, "INSERT INTO eKatart (Sifra_Art, ImeArt, ImaKomerc) VALUES ('000101', 'Sok jabolko', 1);" &
-                "INSERT INTO ePopis VALUES (1, 7, '2026-01-05', 'Magacin', 0, 'N', 3);" &
-                "INSERT INTO ePopListi VALUES (1, 7, '000101', 4, 3, 1);")
+        NovaBaza("INSERT INTO ePopis VALUES (1, 7, '2026-01-05', 'Magacin', 0, 'N', 3);" &
+                 "INSERT INTO ePopListi VALUES (1, 7, '000101', 4, 3, 1);")
         Dim Jazicinja As New List(Of String), Lista As String = "", Stavki As DataTable = Nothing
-        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
-                                Sub(f)
-                                    If TypeOf f Is frmGlavna Then
-                                        Dim tc = f.Controls.OfType(Of TabControl)().Single()
-                                        Jazicinja.AddRange(tc.TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
-                                        Dim g As frmGlavna = f
-                                        Lista = g.Broj_Lista & " " & g.Opis
-                                        Stavki = g.tblStavkitePopListi
-                                    End If
-                                End Sub)
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Jazicinja.AddRange(CType(Del(g, "TabCel"), TabControl).TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
+                                  Lista = g.Broj_Lista & " " & g.Opis
+                                  Stavki = g.tblStavkitePopListi
+                              End Sub)
         Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
         Assert.Equal(modPrv.KoiUredi.BezBKCitac, modPrv.KojUred)
         Assert.Equal("1", modPrv.TekovnaOrgEd)
