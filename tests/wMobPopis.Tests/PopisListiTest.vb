@@ -50,7 +50,7 @@ Public Class PopisListiTest
                                   CType(Del(Del(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
                                   Ponatamu = g.Broj_Lista & " " & g.Opis & " " & g.tblStavkitePopListi.Rows(0)("Kolic").ToString
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal("1 DefiniranNov", Glava)
         Assert.Equal("1|1|Magacin A|0|N", Citaj(Baza, "SELECT Sifra_Oe, Broj_Lista, Opis, Br_Pec, Prenesen FROM ePopis"))
         Assert.Equal("1|1|000101|3|1", Citaj(Baza, "SELECT Sifra_Oe, Broj_Lista, Sifra_Art, Kolic, Rbr FROM ePopListi"))
@@ -82,7 +82,7 @@ Public Class PopisListiTest
                                       GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Lista, {New KeyEventArgs(Keys.Enter)})
                                   End If
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal("5|N;6|D", Citaj(Baza, "SELECT Broj_Lista, Prenesen FROM ePopis ORDER BY Broj_Lista"))
         Assert.Equal("6 Vtora D 1 000102 True", Izbrana)
     End Sub
@@ -99,7 +99,7 @@ Public Class PopisListiTest
                                   Vnesi(g, "101", "3", "*jab", "2", "*5310000001018", "5", "Sok p", "2",
                                         "*2012345012505", "", "999", "4")
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal("000101|3|1;000101|2|2;000102|5|3;000102|24|4;012345|1.25|5",
                      Citaj(Baza, "SELECT Sifra_Art, Kolic, Rbr FROM ePopListi ORDER BY Rbr"))
     End Sub
@@ -123,7 +123,7 @@ Public Class PopisListiTest
                                   CType(Del(Del(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
                                   Pumpaj()
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal("000101|3|1;000102|48|2", Citaj(Baza, "SELECT Sifra_Art, Kolic, Rbr FROM ePopListi ORDER BY Rbr"))
     End Sub
 
@@ -148,7 +148,7 @@ Public Class PopisListiTest
                                       CType(Del(p, "_cmdPotvrdi"), Button).PerformClick()
                                   End If
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal("2|40|40", Citaj(Baza, "SELECT Sifra_Oe, Poc_Broj, Broj_Dok FROM eBrDok"))
         Assert.Equal("2", modPrv.TekovnaOrgEd)
         Assert.Equal(41, Ponudeno)
@@ -199,7 +199,7 @@ Public Class PopisListiTest
                                   Pumpaj()
                                   Vnesi(g, "2")
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal("000102|36;000101|2", Citaj(Baza, "SELECT Sifra_Art, Kolic FROM ePopListi ORDER BY Rbr"))
     End Sub
 
@@ -249,10 +249,10 @@ Public Class PopisListiTest
     ''' whichever is higher.
     ''' </summary>
     <Theory>
-    <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 41, '2026-01-05', '', 0, 'D', 1);", 58)>
-    <InlineData("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, 60, '2026-01-05', '', 0, 'D', 1);", 61)>
-    Public Sub BrojNaNovaLista(ByVal Sql As String, ByVal Broj As Integer)
-        NovaBaza(Sql)
+    <InlineData(41, 58)>
+    <InlineData(60, 61)>
+    Public Sub BrojNaNovaLista(ByVal Cuvana As Integer, ByVal Broj As Integer)
+        NovaBaza("UPDATE eBrDok SET Broj_Dok = 57; INSERT INTO ePopis VALUES (1, " & Cuvana & ", '2026-01-05', '', 0, 'D', 1);")
         Dim Ponudeno As Integer
         SoGlavna(Sub(g) Ponudeno = g.Broj_Lista)
         Assert.Equal(Broj, Ponudeno)
@@ -275,7 +275,7 @@ Public Class PopisListiTest
                                   Vnesi(g, Artikl)
                                   Vnesi(g, Vnes.Split("|"c))
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal(Kolic, Citaj(Baza, "SELECT Kolic FROM ePopListi"))
     End Sub
 End Class

@@ -16,7 +16,7 @@ Public Class StartTest
                                   Lista = g.Broj_Lista & " " & g.Opis
                                   Stavki = g.tblStavkitePopListi
                               End Sub)
-        Assert.True(Poraki.Count = 0, String.Join(vbLf, Poraki))
+        Assert.Empty(Poraki)
         Assert.Equal(modPrv.KoiUredi.BezBKCitac, modPrv.KojUred)
         Assert.Equal("1", modPrv.TekovnaOrgEd)
         Assert.Equal({ResNasi.Daj("krt-pop"), ResNasi.Daj("krt-art"), "File", ResNasi.Daj("i-izvestai")}, Jazicinja)
