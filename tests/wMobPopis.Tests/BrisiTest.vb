@@ -10,7 +10,7 @@ Public Class BrisiTest
     <InlineData("m-brisi", "0|0|0|0")>
     Public Sub BrisiGiBrise(ByVal Kod As String, ByVal Ostanati As String)
         Dim Baza = NovaBaza(DveListi)
-        Assert.Empty(SoGlavna(Sub(g) Opcija(g, 2, Kod), Sub(f) CType(Del(Del(f, "pnlBrisi"), "cmdPocni"), Button).PerformClick()))
+        Assert.Empty(SoGlavna(Sub(g) Opcija(g, 2, Kod), Sub(f) CType(Clen(Clen(f, "pnlBrisi"), "cmdPocni"), Button).PerformClick()))
         Assert.Equal(Ostanati, Citaj(Baza, "SELECT (SELECT COUNT(*) FROM ePopis), (SELECT COUNT(*) FROM ePopListi), " &
                                            "(SELECT COUNT(*) FROM eKatart), (SELECT COUNT(*) FROM eABarKod)"))
     End Sub

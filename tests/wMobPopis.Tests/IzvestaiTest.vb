@@ -10,7 +10,7 @@ Public Class IzvestaiTest
         NovaBaza(DveListi)
         Assert.Empty(SoGlavna(Sub(g) Opcija(g, 3, "m-pdok"),
                               Sub(f)
-                                  Dim Tabela = CType(Del(Del(f, "pnlDok"), "dsDokStav"), DataSet).Tables(0)
+                                  Dim Tabela = CType(Clen(Clen(f, "pnlDok"), "dsDokStav"), DataSet).Tables(0)
                                   Listi.AddRange(Tabela.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Broj_Lista") & " " & r("Opis"))))
                               End Sub))
         Assert.Equal({"2 Regal B", "1 Regal A"}, Listi)

@@ -69,26 +69,13 @@ Public Module Meni
     ''' Opens the main screen's tab Jazice (2 the menu, 3 the reports) and picks its option Kod.
     ''' </summary>
     Public Sub Opcija(ByVal g As frmGlavna, ByVal Jazice As Integer, ByVal Kod As String)
-        Dim Jazicinja As TabControl = Del(g, "TabCel")
-        Dim Popup As ContextMenu = Del(Jazicinja.TabPages(Jazice), If(Jazice = 2, "MoeMeni", "MoeMeniIzv"))
+        Dim Jazicinja As TabControl = Clen(g, "TabCel")
+        Dim Popup As ContextMenu = Clen(Jazicinja.TabPages(Jazice), If(Jazice = 2, "MoeMeni", "MoeMeniIzv"))
         ' The tab pops its menu up and waits for a tap on an option: Mono's ContextMenu.Hide ends the wait.
         g.BeginInvoke(New MethodInvoker(Sub() GetType(ContextMenu).GetMethod("Hide", Skrieno).Invoke(Popup, Nothing)))
         Jazicinja.SelectedIndex = Jazice
         Popup.MenuItems.Cast(Of MeniMdiOpcija).Single(Function(m) m.KodOpcija = Kod).PerformClick()
     End Sub
-
-    ''' <summary>
-    ''' A field or property (of any access) of one of the program's objects, by its name in the code.
-    ''' </summary>
-    Public Function Del(ByVal o As Object, ByVal Ime As String) As Object
-        Const f As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly
-        Dim t As Type = o.GetType()
-        Do Until t.GetProperty(Ime, f) IsNot Nothing OrElse t.GetField(Ime, f) IsNot Nothing
-            t = t.BaseType
-        Loop
-        If t.GetProperty(Ime, f) IsNot Nothing Then Return t.GetProperty(Ime, f).GetValue(o, Nothing)
-        Return t.GetField(Ime, f).GetValue(o)
-    End Function
 
     ''' <summary>Lets the screen's timers and focus changes run.</summary>
     Public Sub Pumpaj()
@@ -114,7 +101,7 @@ Public Module Meni
     ''' Presses the button Ime of a screen; returns the message boxes it shows.
     ''' </summary>
     Public Function Klikni(ByVal Ekran As Object, ByVal Ime As String) As List(Of String)
-        Return SoProzorci(AddressOf CType(Del(Ekran, Ime), Button).PerformClick)
+        Return SoProzorci(AddressOf CType(Clen(Ekran, Ime), Button).PerformClick)
     End Function
 
     ''' <summary>
@@ -153,21 +140,6 @@ Public Module Meni
         Dim pi As New ProcessStartInfo("sqlite3", """" & Baza & """ """ & Sql & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using p = Process.Start(pi)
             Return p.StandardOutput.ReadToEnd().Trim().Replace(vbLf, ";")
-        End Using
-    End Function
-
-    ''' <summary>
-    ''' The rows the SQL gives on the central stand-in, each as its values joined by spaces.
-    ''' </summary>
-    Public Function Centralno(ByVal Sql As String) As List(Of String)
-        Using c As New SqlClient.SqlConnection("server=127.0.0.1," & PortServer() & ";database=wtrgVIN;user ID=wmob;password=wmob")
-            c.Open()
-            Dim r = New SqlClient.SqlCommand(Sql, c).ExecuteReader()
-            Dim Redovi As New List(Of String)
-            While r.Read()
-                Redovi.Add(String.Join(" ", Enumerable.Range(0, r.FieldCount).Select(Function(i) r(i).ToString())))
-            End While
-            Return Redovi
         End Using
     End Function
 End Module

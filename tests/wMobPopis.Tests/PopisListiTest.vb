@@ -29,7 +29,7 @@ Public Class PopisListiTest
 
     ''' <summary>Opens the main screen's tab Broj: 0 the header, 1 the items.</summary>
     Private Shared Sub Jazice(ByVal g As frmGlavna, ByVal Broj As Integer)
-        CType(Del(g, "TabCel"), TabControl).SelectedIndex = Broj
+        CType(Clen(g, "TabCel"), TabControl).SelectedIndex = Broj
         Pumpaj()
     End Sub
 
@@ -43,11 +43,11 @@ Public Class PopisListiTest
         Dim Glava As String = "", Ponatamu As String = ""
         Dim Poraki = SoGlavna(Sub(g)
                                   Glava = g.Broj_Lista & " " & g.SostMask.ToString
-                                  Dim Opis As Control = Del(Del(g, "_pnlGlava"), "_txtIdentifBr")
+                                  Dim Opis As Control = Clen(Clen(g, "_pnlGlava"), "_txtIdentifBr")
                                   Opis.Text = "Magacin A"
                                   Znak(Opis, "."c)
                                   Vnesi(g, "101", "3")
-                                  CType(Del(Del(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
+                                  CType(Clen(Clen(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
                                   Ponatamu = g.Broj_Lista & " " & g.Opis & " " & g.tblStavkitePopListi.Rows(0)("Kolic").ToString
                               End Sub)
         Assert.Empty(Poraki)
@@ -67,14 +67,14 @@ Public Class PopisListiTest
                             "INSERT INTO ePopListi VALUES (1, 5, '000101', 9, 1, 1), (1, 6, '000102', 4, 2, 1);")
         Dim Izbrana As String = ""
         Dim Poraki = SoGlavna(Sub(g)
-                                  Znak(Del(Del(g, "_pnlGlava"), "_txtIdentifBr"), "*"c)
-                                  Dim Art As TextBox = Del(Del(g, "_pnlStavki"), "_txtBrzArt")
-                                  Izbrana = g.Broj_Lista & " " & g.Opis & " " & g.Prenesen & " " & CType(Del(g, "_TabCel"), TabControl).SelectedIndex &
+                                  Znak(Clen(Clen(g, "_pnlGlava"), "_txtIdentifBr"), "*"c)
+                                  Dim Art As TextBox = Clen(Clen(g, "_pnlStavki"), "_txtBrzArt")
+                                  Izbrana = g.Broj_Lista & " " & g.Opis & " " & g.Prenesen & " " & CType(Clen(g, "_TabCel"), TabControl).SelectedIndex &
                                             " " & g.tblStavkitePopListi.Rows(0)("Sifra_Art").ToString & " " & Art.ReadOnly
                               End Sub,
                               Sub(f)
                                   If TypeOf f Is frmIzberiDok Then
-                                      Dim Lista As DataGrid = Del(Del(f, "_pnlDok"), "_bGridPrik")
+                                      Dim Lista As DataGrid = Clen(Clen(f, "_pnlDok"), "_bGridPrik")
                                       Lista.CurrentRowIndex = 1
                                       Znak(Lista, "0"c)
                                       Lista.CurrentRowIndex = 0
@@ -114,13 +114,13 @@ Public Class PopisListiTest
         Dim Poraki = SoGlavna(Sub(g)
                                   Jazice(g, 1)
                                   Vnesi(g, "101", "1", "12345", "2", "101", "3", "102", "4")
-                                  Dim Art As Control = Del(Del(g, "_pnlStavki"), "_txtBrzArt")
+                                  Dim Art As Control = Clen(Clen(g, "_pnlStavki"), "_txtBrzArt")
                                   Kluc(Art, Keys.Up)
                                   Kluc(Art, Keys.Up)
                                   Kluc(Art, Keys.Up)
                                   Vnesi(g, "", "0")
                                   Kluc(Art, Keys.Up)
-                                  CType(Del(Del(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
+                                  CType(Clen(Clen(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
                                   Pumpaj()
                               End Sub)
         Assert.Empty(Poraki)
@@ -137,15 +137,15 @@ Public Class PopisListiTest
         Dim Poraki = SoGlavna(Sub(g)
                                   Opcija(g, 2, "m-oe-dok")
                                   Jazice(g, 0)
-                                  CType(Del(Del(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
+                                  CType(Clen(Clen(g, "_pnlGlava"), "_cmdNovaLista"), Button).PerformClick()
                                   Ponudeno = g.Broj_Lista
                               End Sub,
                               Sub(f)
                                   If TypeOf f Is frmTekOeDok Then
-                                      Dim p = Del(f, "_pnlTekOeDok")
-                                      CType(Del(p, "txtOrgEd"), TextBox).Text = "2"
-                                      CType(Del(p, "txtDok"), TextBox())(0).Text = "40"
-                                      CType(Del(p, "_cmdPotvrdi"), Button).PerformClick()
+                                      Dim p = Clen(f, "_pnlTekOeDok")
+                                      CType(Clen(p, "txtOrgEd"), TextBox).Text = "2"
+                                      CType(Clen(p, "txtDok"), TextBox())(0).Text = "40"
+                                      CType(Clen(p, "_cmdPotvrdi"), Button).PerformClick()
                                   End If
                               End Sub)
         Assert.Empty(Poraki)
@@ -163,14 +163,14 @@ Public Class PopisListiTest
         Dim Poraki = SoGlavna(Sub(g) Opcija(g, 2, "m-konfig"),
                               Sub(f)
                                   If TypeOf f Is frmKonfig Then
-                                      Dim p = Del(f, "_pnlTekKonfig")
-                                      CType(Del(p, "txtKojP"), TextBox).Text = "P"
-                                      CType(Del(p, "txtMakStrana"), TextBox).Text = "D"
-                                      CType(Del(p, "_chkKom"), CheckBox).Checked = True
-                                      CType(Del(p, "_chkDaliPakuv"), CheckBox).Checked = False
-                                      CType(Del(p, "_cbKultura"), ComboBox).SelectedIndex = 1
+                                      Dim p = Clen(f, "_pnlTekKonfig")
+                                      CType(Clen(p, "txtKojP"), TextBox).Text = "P"
+                                      CType(Clen(p, "txtMakStrana"), TextBox).Text = "D"
+                                      CType(Clen(p, "_chkKom"), CheckBox).Checked = True
+                                      CType(Clen(p, "_chkDaliPakuv"), CheckBox).Checked = False
+                                      CType(Clen(p, "_cbKultura"), ComboBox).SelectedIndex = 1
                                       ' Confirming shows the restart notice, a window of its own.
-                                      f.BeginInvoke(New MethodInvoker(AddressOf CType(Del(p, "_cmdPotvrdi"), Button).PerformClick))
+                                      f.BeginInvoke(New MethodInvoker(AddressOf CType(Clen(p, "_cmdPotvrdi"), Button).PerformClick))
                                   End If
                               End Sub)
         Assert.Equal(1, Poraki.Count)
@@ -191,7 +191,7 @@ Public Class PopisListiTest
         Dim Baza = NovaBaza("UPDATE eKonfig SET pocket_pc = '" & Ured & "';")
         Dim Poraki = SoGlavna(Sub(g)
                                   Jazice(g, 1)
-                                  Dim s = Del(Del(modPrv.MojBarKod, Citac), Skener)
+                                  Dim s = Clen(Clen(modPrv.MojBarKod, Citac), Skener)
                                   s.GetType().GetMethod("Scan").Invoke(s, {"5310000001018"})
                                   Pumpaj()
                                   Vnesi(g, "3")
@@ -235,10 +235,10 @@ Public Class PopisListiTest
         Dim Procitano As String = ""
         Dim Poraki = SoGlavna(Sub(g)
                                   Jazice(g, 1)
-                                  Dim p As pnlPopStav = Del(g, "_pnlStavki")
+                                  Dim p As pnlPopStav = Clen(g, "_pnlStavki")
                                   p.ProcitanKodArt(Kod)
                                   Pumpaj()
-                                  Procitano = CType(Del(p, "_txtBrzArt"), TextBox).Text & " " & CType(Del(p, "_txtKolic"), TextBox).Text
+                                  Procitano = CType(Clen(p, "_txtBrzArt"), TextBox).Text & " " & CType(Clen(p, "_txtKolic"), TextBox).Text
                               End Sub)
         Assert.Equal(Poraka, String.Join(vbLf, Poraki))
         Assert.Equal(Stavka, Procitano)

@@ -16,16 +16,16 @@ Public Class PratiTest
         Dim Baza = NovaBaza(DveListi)
         Assert.Empty(SoGlavna(Sub(g) Opcija(g, 2, "m-daj-g"),
                               Sub(f)
-                                  Dim p = Del(f, "pnlPrati")
-                                  CType(Del(p, "chkTipPrak"), CheckBox).Checked = PrekuWeb
-                                  CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
-                                  CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
-                                  CType(Del(p, "cmdPocni"), Button).PerformClick()
-                                  Rez.AddRange(CType(Del(p, "dsPopRez"), DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
-                                  CType(Del(p, "cmdPocni"), Button).PerformClick()
+                                  Dim p = Clen(f, "pnlPrati")
+                                  CType(Clen(p, "chkTipPrak"), CheckBox).Checked = PrekuWeb
+                                  CType(Clen(p, "txtPwd"), TextBox).Text = "wmob"
+                                  CType(Clen(p, "cmdPovrziSe"), Button).PerformClick()
+                                  CType(Clen(p, "cmdPocni"), Button).PerformClick()
+                                  Rez.AddRange(CType(Clen(p, "dsPopRez"), DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
+                                  CType(Clen(p, "cmdPocni"), Button).PerformClick()
                               End Sub))
         Dim Broj As String = Assert.Single(Rez).Replace("1 1 D vns.vo lst.", "")
-        Assert.Equal({"1 000101 12.5000 W", "2 000103 3.0000 W"}, Centralno("SELECT Rbr, Sifra_art, Popis, TipUred FROM LPopis WHERE IDPopis = 1 AND Broj = " & CInt(Broj) & " ORDER BY Rbr"))
+        Assert.Equal({"1|000101|12.5000|W", "2|000103|3.0000|W"}, Centralno("SELECT Rbr, Sifra_art, Popis, TipUred FROM LPopis WHERE IDPopis = 1 AND Broj = " & CInt(Broj) & " ORDER BY Rbr"))
         Assert.Equal("D D", Citaj(Baza, "SELECT group_concat(Prenesen, ' ') FROM ePopis"))
         Assert.True(IO.File.Exists(Kopija))
     End Sub
@@ -39,9 +39,9 @@ Public Class PratiTest
         Dim Baza = NovaBaza(DveListi & "UPDATE eBrDok SET Sifra_Oe = 3; UPDATE ePopis SET Sifra_Oe = 3;")
         SoGlavna(Sub(g) Opcija(g, 2, "m-daj-g"),
                  Sub(f)
-                     Dim p = Del(f, "pnlPrati")
-                     CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
-                     CType(Del(p, "cmdPovrziSe"), Button).PerformClick()
+                     Dim p = Clen(f, "pnlPrati")
+                     CType(Clen(p, "txtPwd"), TextBox).Text = "wmob"
+                     CType(Clen(p, "cmdPovrziSe"), Button).PerformClick()
                      Poraki = Klikni(p, "cmdPocni")
                  End Sub)
         Assert.Equal({": Nema vakov popis"}, Poraki)

@@ -17,11 +17,11 @@ Public Class PrevzemiTest
         Dim Baza = NovaBaza(DveListi)
         SoGlavna(Sub(g) Opcija(g, 2, "m-zem"),
                  Sub(f)
-                     Dim p = Del(f, "pnlZemi")
-                     CType(Del(p, "chkTipPrevz"), CheckBox).Checked = PrekuWeb
-                     CType(Del(p, "txtPwd"), TextBox).Text = "wmob"
-                     CType(Del(p, "txtKolkuDena"), TextBox).Text = Dena
-                     CType(Del(p, "chAktiven"), CheckBox).Checked = Aktivni
+                     Dim p = Clen(f, "pnlZemi")
+                     CType(Clen(p, "chkTipPrevz"), CheckBox).Checked = PrekuWeb
+                     CType(Clen(p, "txtPwd"), TextBox).Text = "wmob"
+                     CType(Clen(p, "txtKolkuDena"), TextBox).Text = Dena
+                     CType(Clen(p, "chAktiven"), CheckBox).Checked = Aktivni
                      Poraki = Klikni(p, "cmdPocni")
                  End Sub)
         Assert.Empty(Poraki)

@@ -12,7 +12,7 @@ Public Class StartTest
                  "INSERT INTO ePopListi VALUES (1, 7, '000101', 4, 3, 1);")
         Dim Jazicinja As New List(Of String), Lista As String = "", Stavki As DataTable = Nothing
         Dim Poraki = SoGlavna(Sub(g)
-                                  Jazicinja.AddRange(CType(Del(g, "TabCel"), TabControl).TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
+                                  Jazicinja.AddRange(CType(Clen(g, "TabCel"), TabControl).TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
                                   Lista = g.Broj_Lista & " " & g.Opis
                                   Stavki = g.tblStavkitePopListi
                               End Sub)

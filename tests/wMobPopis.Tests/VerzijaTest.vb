@@ -11,7 +11,7 @@ Public Class VerzijaTest
     Public Sub KlucBDavaImePretOdCentrala(ByVal PrekuWeb As String)
         Dim Poraki As List(Of String) = Nothing
         NovaBaza()
-        SoGlavna(Sub(g) Opcija(g, 2, "m-ver"), Sub(f) Poraki = SoPrasanja(Sub() Znak(Del(Del(f, "pnlTekVer"), "cmdIzlez"), "B"c), PrekuWeb, "wmob=OK", "OK"))
+        SoGlavna(Sub(g) Opcija(g, 2, "m-ver"), Sub(f) Poraki = SoPrasanja(Sub() Znak(Clen(Clen(f, "pnlTekVer"), "cmdIzlez"), "B"c), PrekuWeb, "wmob=OK", "OK"))
         Assert.Equal(2, Poraki.Count)
         Assert.EndsWith(": ImePret: Proba Trgovija DOO", Poraki(1))
     End Sub
@@ -25,12 +25,12 @@ Public Class VerzijaTest
         NovaBaza()
         SoGlavna(Sub(g) Opcija(g, 2, "m-ver"),
                  Sub(f)
-                     Dim p = Del(f, "pnlTekVer")
+                     Dim p = Clen(f, "pnlTekVer")
                      Poraki = SoPrasanja(Sub()
-                                             Znak(Del(p, "cmdIzlez"), "I"c)
-                                             Znak(Del(p, "cmdIzlez"), "T"c)
+                                             Znak(Clen(p, "cmdIzlez"), "I"c)
+                                             Znak(Clen(p, "cmdIzlez"), "T"c)
                                          End Sub, "OK", "Yes")
-                     Test = CType(Del(p, "txtTest"), TextBox).Text
+                     Test = CType(Clen(p, "txtTest"), TextBox).Text
                  End Sub)
         Assert.EndsWith(": http://127.0.0.1:" & Environment.GetEnvironmentVariable("WMOB_WEB_PORT") & "/wmobsrv/wMobService.asmx", Poraki(0))
         Assert.Contains("Odgovor: wMobService OK", Test)
