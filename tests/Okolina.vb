@@ -52,44 +52,14 @@ Public Module Okolina
     End Function
 
     ''' <summary>
-    ''' Runs a program's step that opens modal windows; each window that shows is handed to
-    ''' Odgovor (which may read it, answer it or close it), then closed if still open (a question closed
-    ''' so is answered No). Windows already open are left alone, so an answer may run a step of its own.
-    ''' Returns the captions and texts of the message boxes that showed.
+    ''' Runs a program's step that opens modal windows. Windows already open are left alone; each
+    ''' window the step opens is handed to Odgovor (which may read it, answer it or close it), then
+    ''' closed if still open (a question closed so is answered No). With IOtvoreniVoOdgovor, the
+    ''' windows an answer opens in turn are handed to Odgovor the same way. An error in Odgovor is
+    ''' thrown when the step ends. Returns the captions and texts of the message boxes that showed.
     ''' </summary>
-    Public Function SoProzorci(ByVal Cekor As Action, Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
-        Dim Poraki As New List(Of String)
-        Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If Not f.Visible OrElse Videni.Contains(f) Then Continue For
-                                   Videni.Add(f)
-                                   If f.GetType().Name.Contains("MessageBox") Then
-                                       Dim Tekst = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       Poraki.Add(f.Text & ": " & If(Tekst Is Nothing, "", CStr(Tekst.GetValue(f))))
-                                   ElseIf Odgovor IsNot Nothing Then
-                                       Odgovor(f)
-                                   End If
-                                   If Not f.IsDisposed AndAlso f.Visible Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            Cekor()
-        Finally
-            t.Stop()
-            t.Dispose()
-        End Try
-        Return Poraki
-    End Function
-
-    ''' <summary>
-    ''' Runs a step on the windows already open (they are left alone); each window the step opens is
-    ''' handed to Odgovor, and the windows that opens in turn the same way, then closed if still open.
-    ''' An error in Odgovor is thrown when the step ends. Returns the message boxes as SoProzorci does.
-    ''' </summary>
-    Public Function SoNoviProzorci(ByVal Cekor As Action, ByVal Odgovor As Action(Of Form)) As List(Of String)
+    Public Function SoProzorci(ByVal Cekor As Action, Optional ByVal Odgovor As Action(Of Form) = Nothing,
+                               Optional ByVal IOtvoreniVoOdgovor As Boolean = False) As List(Of String)
         Dim Poraki As New List(Of String)
         Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim Greska As Exception = Nothing
@@ -98,10 +68,11 @@ Public Module Okolina
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                    If Not f.Visible OrElse Not Videni.Add(f) Then Continue For
                                    If f.GetType().Name.Contains("MessageBox") Then
-                                       Poraki.Add(f.Text & ": " & CStr(Clen(f, "msgbox_text")))
-                                   Else
+                                       Dim Tekst = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       Poraki.Add(f.Text & ": " & If(Tekst Is Nothing, "", CStr(Tekst.GetValue(f))))
+                                   ElseIf Odgovor IsNot Nothing Then
                                        Try
-                                           Poraki.AddRange(SoNoviProzorci(Sub() Odgovor(f), Odgovor))
+                                           If IOtvoreniVoOdgovor Then Poraki.AddRange(SoProzorci(Sub() Odgovor(f), Odgovor, True)) Else Odgovor(f)
                                        Catch ex As Exception
                                            If Greska Is Nothing Then Greska = ex
                                        End Try

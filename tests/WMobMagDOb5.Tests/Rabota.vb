@@ -26,7 +26,7 @@ Module Rabota
     Public Function SoGlavna(ByVal Cekor As Action(Of frmGlavna), Optional ByVal Odgovor As Action(Of Form) = Nothing) As List(Of String)
         Dim Gotovo As Boolean = False
         Dim Prasanja As New List(Of String)
-        Dim Poraki = SoNoviProzorci(AddressOf modPrv.Main,
+        Dim Poraki = SoProzorci(AddressOf modPrv.Main,
                                     Sub(f)
                                         If TypeOf f Is frmGlavna Then
                                             Try
@@ -40,7 +40,7 @@ Module Rabota
                                             If TypeOf f Is MsgKraj Then Prasanja.Add(("? " & CType(f, MsgKraj).Poraka).Trim())
                                             If Odgovor IsNot Nothing Then Odgovor(f)
                                         End If
-                                    End Sub)
+                                    End Sub, True)
         Poraki.AddRange(Prasanja)
         Return Poraki
     End Function
