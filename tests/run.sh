@@ -6,6 +6,7 @@ cd "$(dirname "$0")/.."
 dotnet build WMobSuite.slnx -nologo -v q -clp:ErrorsOnly
 
 export MONO_IOMAP=all
+mkdir -p /wmob /wIzves /Temp /MobBck   # the handheld's folders, as the README's start makes them
 out=$(mktemp -d)
 pids=()
 cleanup() { for p in "${pids[@]:-}"; do [ -n "$p" ] && kill "$p" 2>/dev/null || true; done; }

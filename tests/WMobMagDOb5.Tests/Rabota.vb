@@ -10,11 +10,10 @@ Module Rabota
         End Get
     End Property
 
-    ''' <summary>A fresh local database, the try settings changed by Sql; the folder the scan list is saved in.</summary>
+    ''' <summary>A fresh local database, the try settings changed by Sql.</summary>
     Public Function NovaBaza(Optional ByVal Sql As String = "") As String
         Dim Baza = NovaLokalnaBaza("004_WMobMagDOb5/src/LokalnaBaza.sql", "stubs/eKonfig004.sql", PatekaExe)
         If Sql <> "" Then Sqlite3(Baza, Sql)
-        IO.Directory.CreateDirectory("/wmob")
         Return Baza
     End Function
 

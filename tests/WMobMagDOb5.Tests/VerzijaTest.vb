@@ -9,7 +9,6 @@ Public Class VerzijaTest
     <Fact>
     Public Sub ZemiVerzijaIIzlez()
         NovaBaza()
-        Directory.CreateDirectory("/Temp")
         File.WriteAllText(Path.Combine(PatekaExe, "WebServiceUrl.ini"), "<Postavki><ftpServer>ftp://wmob:wmob@127.0.0.1/wMobVer</ftpServer></Postavki>")
         Dim Poraka As String = ""
         Dim Zatvorena As Boolean
@@ -43,7 +42,6 @@ Public Class VerzijaTest
     <Fact>
     Public Sub SqlBlokoviOdTemp()
         Dim Baza = NovaBaza()
-        Directory.CreateDirectory("/Temp")
         For Each f In Directory.GetFiles("/Temp")
             File.Delete(f)
         Next
