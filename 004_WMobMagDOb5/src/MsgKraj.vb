@@ -134,8 +134,9 @@ Public Class MsgKraj
         End If
 
         ' This runs after all controls are added, so the resize covers every one of them,
-        ' including the No button when it is shown.
+        ' including the No button when it is shown. The form then grows to hold them.
         frmGlavna.ResizeControls(Me)
+        If DaliResize = "D" Then Me.AutoSize = True
     End Sub
 
     Private Sub KopceDA_Click(ByVal sender As Object, ByVal e As EventArgs) Handles KopceDA.Click
