@@ -7,6 +7,7 @@ dotnet build WMobSuite.slnx -nologo -v q -clp:ErrorsOnly
 
 export MONO_IOMAP=all
 mkdir -p /wmob /wIzves /Temp /MobBck   # the handheld's folders, as the README's start makes them
+cp 004_WMobMagDOb5/src/wIzves/* /wIzves/   # the label layouts, as 004's start puts them
 out=$(mktemp -d)
 pids=()
 cleanup() { for p in "${pids[@]:-}"; do [ -n "$p" ] && kill "$p" 2>/dev/null || true; done; }

@@ -50,22 +50,13 @@ Public Class EtiketiTest
     End Class
 
     ''' <summary>
-    ''' Labels mode on tab 1, an item scanned on tab 2: the shelf label (layout from
+    ''' Labels mode on tab 1, an item scanned on tab 2: the shelf label (the shipped layout
     ''' \wIzves\EtiketaBelnotra.xml, the name drawn as an image) goes out on the port KojComPortPec names.
     ''' </summary>
     <Fact>
     Public Sub SkeniranArtiklPecatiEtiketaNaSeriskiPort()
         Using Pec As New Pecatar()
             NovaBaza("UPDATE eKonfig SET KojComPortPec = '" & Pec.Port & "', ImeEtiketa = 'Flex';")
-            Directory.CreateDirectory("/wIzves")
-            File.WriteAllText("/wIzves/EtiketaBelnotra.xml", "<Etiketa><Param><ETIK_VISINA>240</ETIK_VISINA>" &
-                "<IMEART_X>10</IMEART_X><IMEART_Y>10</IMEART_Y><IMEART_SIRINA>300</IMEART_SIRINA><IMEART_VISINA>40</IMEART_VISINA>" &
-                "<IMEART_FONT_SIZE>12</IMEART_FONT_SIZE><BARKOD_PARAM>1 2</BARKOD_PARAM><BARKOD_VISINA>50</BARKOD_VISINA>" &
-                "<BARKOD_X>20</BARKOD_X><BARKOD_Y>120</BARKOD_Y><BARKOD_TEXT_PARAM>7 0 5</BARKOD_TEXT_PARAM>" &
-                "<CENA_X>200</CENA_X><CENA_Y>60</CENA_Y><CENA_PARAM>4 3</CENA_PARAM><CENA_PARI_PARAM>4 0</CENA_PARI_PARAM>" &
-                "<VALUTA_X>300</VALUTA_X><VALUTA_Y>60</VALUTA_Y><VALUTA_SIRINA>60</VALUTA_SIRINA><VALUTA_VISINA>20</VALUTA_VISINA>" &
-                "<VALUTA_FONT_SIZE>8</VALUTA_FONT_SIZE><VALUTA_OPIS>den</VALUTA_OPIS><SIFRA_ART_X>20</SIFRA_ART_X><SIFRA_ART_Y>200</SIFRA_ART_Y>" &
-                "<SIFRA_ART_PARAM>7 0</SIFRA_ART_PARAM></Param></Etiketa>")
             Dim Poraki = SoGlavna(Sub(f)
                                       Clen(f, "TabCel").SelectedIndex = 1
                                       CType(Clen(Clen(f, "pnlNaracki"), "OptLabeli"), RadioButton).Checked = True
@@ -83,20 +74,18 @@ Public Class EtiketiTest
     End Sub
 
     ''' <summary>
-    ''' ImeEtiketa MZ320: the template \wIzves\MZ320.Lbl filled in (the price right-aligned to three
+    ''' ImeEtiketa MZ320: the shipped template \wIzves\MZ320.Lbl filled in (the price right-aligned to three
     ''' places with its cents, the name split at the last space within 18 characters) goes out as is.
     ''' </summary>
     <Theory>
-    <InlineData(7.05, "Kafe mleano 200g", "  7,05|Kafe mleano 200g||")>
-    <InlineData(123.5, "Sok od portokal svez 1L", "123,50|Sok od portokal|svez 1L|")>
+    <InlineData(7.05, "Kafe mleano 200g", "  7,05 den|Kafe mleano 200g||")>
+    <InlineData(123.5, "Sok od portokal svez 1L", "123,50 den|Sok od portokal|svez 1L|")>
     Public Sub MZ320PopolnuvaSablon(ByVal Cena As Decimal, ByVal Ime As String, ByVal Ocekuvano As String)
         Using Pec As New Pecatar()
-            Directory.CreateDirectory("/wIzves")
-            File.WriteAllText("/wIzves/MZ320.Lbl", "000,00|#ImeArt1|#ImeArt2|#Barkod #SifraArt")
             Dim Art As New BazaKatartCE.ArtPolinja With {.Sifra_Art = "000105", .ImeArt = Ime, .Cena = Cena, .Nom = "5310000001056"}
             Dim Port As New IO.Ports.SerialPort(Pec.Port, 19200, IO.Ports.Parity.None, 8, IO.Ports.StopBits.One)
             Call New Etiketi("").PecEtikMZ320(Port, Art)
-            Assert.Equal(Ocekuvano & "5310000001056 (000105)", Pec.Procitano())
+            Assert.Equal(Ocekuvano.Replace("|", vbLf) & "5310000001056 (000105)" & vbLf, Pec.Procitano())
             Assert.False(Port.IsOpen)
         End Using
     End Sub

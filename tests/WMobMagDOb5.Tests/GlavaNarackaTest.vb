@@ -81,7 +81,7 @@ Public Class GlavaNarackaTest
     ''' </summary>
     <Theory>
     <InlineData("txtKomint", "203", "", "Zabrana: Komintentot e zapren.")>
-    <InlineData("txtSifraDok", "7", "1", "WMobMagDOb5: Invalid Document Type!!")>
+    <InlineData("txtSifraDok", "7", "20", "WMobMagDOb5: Invalid Document Type!!")>
     Public Sub GlavaOdbivaNedozvoleno(ByVal Pole As String, ByVal Vnes As String, ByVal Ostanuva As String, ByVal Poraka As String)
         Assert.Equal({Poraka}, VoGlavna("UPDATE eKonfig SET ProvDozvKomint = 'D', SifNarDozvZaRab = '2, 3';",
                  Sub(g, p)

@@ -62,12 +62,13 @@ Public Class PotvrdiTest
 
     ''' <summary>
     ''' Job 10, document (NarIliDokr DOK, AzServer D): the packing list is kept locally and marked sent, saved
-    ''' centrally, the delivery document of type 20 is posted with its lines and the order is realised; the
-    ''' print step then reaches the serial port, which has no coredll here, and says so.
+    ''' centrally, the delivery document of type 20 (the header's type from the try settings) is posted with its
+    ''' lines and the order is realised; the print step then reaches the serial port, which has no coredll here,
+    ''' and says so.
     ''' </summary>
     <Fact>
     Public Sub PotvrdiDokumentOdGlavna()
-        Dim Rekoa = Potvrdi("", "Naracka 2 1 1", "20", "", "5310000001018=12", "5310000001025=10")
+        Dim Rekoa = Potvrdi("", "Naracka 2 1 1", "", "", "5310000001018=12", "5310000001025=10")
         Dim Dok = Rekoa.Single(Function(s) s.StartsWith("Dokument")).Split("/"c)(1).Trim
         Assert.Contains("tab 0", Rekoa)
         Assert.Contains(Rekoa, Function(s) s.Contains("coredll"))
@@ -84,7 +85,7 @@ Public Class PotvrdiTest
     ''' </summary>
     <Fact>
     Public Sub PotvrdiNarackaOdGlavna()
-        Dim Rekoa = Potvrdi("UPDATE eKonfig SET NarIliDokr = 'NAR';", "Dok 2 10 1", "", "", "5310000001018=6", "5310000001025=4")
+        Dim Rekoa = Potvrdi("UPDATE eKonfig SET NarIliDokr = 'NAR', Sifra_Nar_Vo_Nar = 1;", "Dok 2 10 1", "", "", "5310000001018=6", "5310000001025=4")
         Dim Nar = Rekoa.Single(Function(s) s.StartsWith("Naracka")).Split("/"c)(1).Trim
         Assert.Contains("tab 0", Rekoa)
         Assert.Equal({"000101|6.0000|D", "000102|4.0000|D"}, Centralno("SELECT L.Sifra_Art, L.Kolic, D.Realiziran FROM StaNaracki L " &
