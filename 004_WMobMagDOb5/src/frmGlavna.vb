@@ -280,6 +280,9 @@ Partial Public Class frmGlavna
             pnlStavki.ProcitanKodArt(BarKodot)
         End If
     End Sub
+    Private Sub MojBarKod_ProcitanKodKomint(ByVal BarKodot As String) Handles MojBarKodLok.ProcitanKodKomint
+        pnlIzborNarac.ProcitanKodKom(BarKodot)
+    End Sub
     Private Sub frmGlavna_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' Cancelling here keeps the form open when the user declines to exit.
         If Not BaraKraj() Then e.Cancel = True

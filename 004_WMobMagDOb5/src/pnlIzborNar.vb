@@ -501,6 +501,9 @@ Public Class pnlIzborNar
     Private Sub txtKomint_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKomint.GotFocus
         txtKomint.SelectAll()
     End Sub
+    Public Sub ProcitanKodKom(ByVal BarKodot As String)
+        txtKomint.ProcitanKod(BarKodot)
+    End Sub
 
     Private Sub txtSifraDok_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSifraDok.GotFocus
         txtSifraDok.SelectAll()
