@@ -25,6 +25,23 @@ Public Class SkenerTest
     End Sub
 
     ''' <summary>
+    ''' The reader (pocket_pc P, Dalsavan) reads a customer code while the header's customer box has
+    ''' focus: the customer is filled as typing the code does (GlavaNarackaTest).
+    ''' </summary>
+    <Fact>
+    Public Sub SkeniranKodStanuvaKomint()
+        NovaBaza("UPDATE eKonfig SET pocket_pc = 'P';")
+        Dim Komint As String = Nothing
+        Dim Poraki = SoGlavna(Sub(f)
+                                  CType(Clen(Clen(f, "pnlIzborNarac"), "txtKomint"), Control).Focus()
+                                  CType(Clen(Clen(f.MojBarKodLok, "bBarKodDalsavan"), "Scanner1"), IxroVex.Barcode.Scanner).Scan("201")
+                                  Komint = f.Sifra_Dob & " " & f.ImeDob & " " & modPrv.TekKomint
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("000201 Mlekara Bitola 000201", Komint)
+    End Sub
+
+    ''' <summary>
     ''' IfcBarKodUnv makes the reader of the device Main chose from pocket_pc: Symbol for 3 (MC30)
     ''' and K (MC50), none for X (typed input) and D (iPAQ); the Unitech default goes to USI.dll
     ''' through USICF, which can't be had here.
