@@ -756,15 +756,17 @@ Public Class pnlPopStav
     End Sub
 
     ''' <summary>
-    ''' A blank article or a zero quantity deletes the line; otherwise the line is saved and the
-    ''' index moves one step. A negative quantity matches neither branch and leaves the index as it
-    ''' is.
+    ''' A blank article or a zero quantity deletes the line, and going forward then moves to the
+    ''' blank line at the end; otherwise the line is saved and the index moves one step. A negative
+    ''' quantity matches neither branch and leaves the index as it is.
     ''' </summary>
     Private Sub ZapisiIliBrisiStavka(ByVal Nasoka As NapredNazad)
         If txtBrzArt.Text.Trim = "" OrElse Konv.TxtVoDec(txtKolic.Text) = 0 Then
             BrisiStavka()
             If Nasoka = NapredNazad.Nazad Then
                 bTekovnaStavka -= 1
+            Else
+                cmdNaKraj_Kliknat()
             End If
         ElseIf txtBrzArt.Text <> "" And Konv.TxtVoDec(txtKolic.Text) > 0 Then
             ' Focus is moved off the text boxes first so their Validated handlers run and
@@ -932,8 +934,8 @@ Public Class pnlPopStav
 
     Private Sub cmdBrisiStav_Kliknat() Handles cmdBrisiStav.Kliknat
         BrisiStavka()
-        txtBrzArt.Text = ""
-        txtBrzArt.Focus()
+        cmdNaKraj_Kliknat()
+        ResiTekovnaStavka()
     End Sub
 
     Private Sub CistoNapred()

@@ -105,26 +105,36 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 3: quantity 0 or the delete button removes a line; the lines after it keep their order,
-    ''' each stored once, when the user walks back over them.
+    ''' Job 3: the delete button or quantity 0 on a middle line removes it, the lines after it move
+    ''' up, and the boxes are left blank for the next item, which goes to a new line at the end.
     ''' </summary>
     <Fact>
     Public Sub Kolicina0IBrisiBrisatStavka()
         Dim Baza = NovaBaza()
+        Dim Kutii As String = "", Redovi As String = ""
         Dim Poraki = SoGlavna(Sub(g)
                                   Jazice(g, 1)
-                                  Vnesi(g, "101", "1", "12345", "2", "101", "3", "102", "4")
-                                  Dim Art As Control = Clen(Clen(g, "_pnlStavki"), "_txtBrzArt")
-                                  Kluc(Art, Keys.Up)
-                                  Kluc(Art, Keys.Up)
-                                  Kluc(Art, Keys.Up)
-                                  Vnesi(g, "", "0")
-                                  Kluc(Art, Keys.Up)
-                                  CType(Clen(Clen(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
+                                  Vnesi(g, "101", "1", "12345", "2", "101", "3")
+                                  Dim p As pnlPopStav = Clen(g, "_pnlStavki")
+                                  Dim Lista As DataGrid = Clen(p, "_bGridPrik"), Art = Clen(p, "_txtBrzArt"), Kolic = Clen(p, "_txtKolic")
+                                  Lista.CurrentRowIndex = 1
+                                  Nastan(Lista, "OnKeyUp")
+                                  CType(Clen(p, "_cmdBrisiStav"), Button).PerformClick()
                                   Pumpaj()
+                                  Kutii = Art.Text & "|" & Art.OpisPole & "|" & Kolic.Text
+                                  Vnesi(g, "102", "4")
+                                  Lista.CurrentRowIndex = 1
+                                  Nastan(Lista, "OnKeyUp")
+                                  Vnesi(g, "", "0")
+                                  Kutii &= " " & Art.Text & "|" & Kolic.Text
+                                  Vnesi(g, "12345", "5")
+                                  Redovi = String.Join(";", p.TabStavki.Rows.Cast(Of DataRow).Select(Function(r) r("Sifra_Art") & "|" & r("Kolic")))
                               End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal("000101|3|1;000102|48|2", Citaj(Baza, "SELECT Sifra_Art, Kolic, Rbr FROM ePopListi ORDER BY Rbr"))
+        Assert.Equal("||0 |0", Kutii)
+        Assert.Equal("000101|1;000102|48;012345|5;|0", Redovi)
+        Assert.Equal({"000101|1|1", "000102|48|2", "012345|5|3"},
+                     Lokalno(Baza, "SELECT Sifra_Art || '|' || Kolic || '|' || Rbr FROM ePopListi ORDER BY Rbr"))
     End Sub
 
     ''' <summary>
