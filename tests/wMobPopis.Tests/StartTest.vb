@@ -24,4 +24,24 @@ Public Class StartTest
         Assert.Equal("7 Magacin", Lista)
         Assert.Equal("000101 Sok jabolko 4", Stavki.Rows(0)("Sifra_Art") & " " & Stavki.Rows(0)("ImeArt") & " " & Stavki.Rows(0)("Kolic"))
     End Sub
+
+    ''' <summary>
+    ''' With the language EN in the settings, the main screen's tabs, a button and a menu option show
+    ''' the English texts of resEN, not the keys.
+    ''' </summary>
+    <Fact>
+    Public Sub SoJazikENGlavnaNaAngliski()
+        NovaBaza("UPDATE eKonfig SET Jazik = 'EN';")
+        Dim Jazicinja As New List(Of String), Kopce As String = "", Opcija As String = ""
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Dim Tabovi As TabControl = Clen(g, "TabCel")
+                                  Jazicinja.AddRange(Tabovi.TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
+                                  Kopce = CType(Clen(Clen(g, "_pnlGlava"), "_cmdNovaLista"), Button).Text
+                                  Opcija = CType(Clen(Tabovi.TabPages(2), "MoeMeni"), ContextMenu).MenuItems(0).Text
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Count", "Items", "File", "Reports"}, Jazicinja)
+        Assert.Equal("New list", Kopce)
+        Assert.Equal("Save database", Opcija)
+    End Sub
 End Class
