@@ -55,11 +55,12 @@ Public Module Okolina
     ''' Runs a program's step that opens modal windows. Windows already open are left alone; each
     ''' window the step opens is handed to Odgovor (which may read it, answer it or close it), then
     ''' closed if still open (a question closed so is answered No). With IOtvoreniVoOdgovor, the
-    ''' windows an answer opens in turn are handed to Odgovor the same way. An error in Odgovor is
-    ''' thrown when the step ends. Returns the captions and texts of the message boxes that showed.
+    ''' windows an answer opens in turn are handed to Odgovor the same way. Message boxes go to Odgovor
+    ''' only with IPoraki. An error in Odgovor is thrown when the step ends. Returns the captions and
+    ''' texts of the message boxes that showed.
     ''' </summary>
     Public Function SoProzorci(ByVal Cekor As Action, Optional ByVal Odgovor As Action(Of Form) = Nothing,
-                               Optional ByVal IOtvoreniVoOdgovor As Boolean = False) As List(Of String)
+                               Optional ByVal IOtvoreniVoOdgovor As Boolean = False, Optional ByVal IPoraki As Boolean = False) As List(Of String)
         Dim Poraki As New List(Of String)
         Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim Greska As Exception = Nothing
@@ -67,10 +68,12 @@ Public Module Okolina
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                    If Not f.Visible OrElse Not Videni.Add(f) Then Continue For
-                                   If f.GetType().Name.Contains("MessageBox") Then
+                                   Dim Poraka As Boolean = f.GetType().Name.Contains("MessageBox")
+                                   If Poraka Then
                                        Dim Tekst = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                        Poraki.Add(f.Text & ": " & If(Tekst Is Nothing, "", CStr(Tekst.GetValue(f))))
-                                   ElseIf Odgovor IsNot Nothing Then
+                                   End If
+                                   If Odgovor IsNot Nothing AndAlso (IPoraki OrElse Not Poraka) Then
                                        Try
                                            If IOtvoreniVoOdgovor Then Poraki.AddRange(SoProzorci(Sub() Odgovor(f), Odgovor, True)) Else Odgovor(f)
                                        Catch ex As Exception
@@ -105,11 +108,12 @@ Public Module Okolina
 
     ''' <summary>
     ''' Raises a control's event through its protected On... method, as the user's input does: OnKeyDown and
-    ''' OnKeyUp get Enter, OnKeyPress the character Znak, any other plain EventArgs.
+    ''' OnKeyUp get the key Kluc (Enter), OnKeyPress the character Znak, any other plain EventArgs.
     ''' </summary>
-    Public Sub Nastan(ByVal Kontrola As Control, Optional ByVal Metod As String = "OnKeyDown", Optional ByVal Znak As Char = Nothing)
+    Public Sub Nastan(ByVal Kontrola As Control, Optional ByVal Metod As String = "OnKeyDown", Optional ByVal Znak As Char = Nothing,
+                      Optional ByVal Kluc As Keys = Keys.Enter)
         Dim Argument As EventArgs = EventArgs.Empty
-        If Metod = "OnKeyPress" Then Argument = New KeyPressEventArgs(Znak) Else If Metod.StartsWith("OnKey") Then Argument = New KeyEventArgs(Keys.Enter)
+        If Metod = "OnKeyPress" Then Argument = New KeyPressEventArgs(Znak) Else If Metod.StartsWith("OnKey") Then Argument = New KeyEventArgs(Kluc)
         GetType(Control).GetMethod(Metod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Kontrola, {Argument})
     End Sub
 

@@ -87,13 +87,13 @@ Public Module Meni
 
     ''' <summary>Presses the key k on a control, as its key-down handlers see it.</summary>
     Public Sub Kluc(ByVal Kontrola As Control, ByVal k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", Skrieno).Invoke(Kontrola, {New KeyEventArgs(k)})
+        Nastan(Kontrola, Kluc:=k)
         Pumpaj()
     End Sub
 
     ''' <summary>Types the character c on a control, as its key-press handlers see it.</summary>
     Public Sub Znak(ByVal Kontrola As Control, ByVal c As Char)
-        GetType(Control).GetMethod("OnKeyPress", Skrieno).Invoke(Kontrola, {New KeyPressEventArgs(c)})
+        Nastan(Kontrola, "OnKeyPress", c)
         Pumpaj()
     End Sub
 
@@ -111,28 +111,13 @@ Public Module Meni
     ''' </summary>
     Public Function SoPrasanja(ByVal Cekor As Action, ByVal ParamArray Odgovori() As String) As List(Of String)
         Dim Red As New Queue(Of String)(Odgovori)
-        Dim Videni As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
-        Dim Poraki As New List(Of String)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If Not f.Visible OrElse Not Videni.Add(f) Then Continue For
-                                   Dim Tekst = f.GetType().GetField("msgbox_text", Skrieno)
-                                   If Tekst IsNot Nothing Then Poraki.Add(f.Text & ": " & CStr(Tekst.GetValue(f)))
-                                   Dim Odgovor = Red.Dequeue().Split("="c)
-                                   For Each Pole In f.Controls.OfType(Of TextBox)()
-                                       Pole.Text = Odgovor(0)
-                                   Next
-                                   f.Controls.OfType(Of Button)().Single(Function(k) k.Text.Replace("&", "") = Odgovor.Last()).PerformClick()
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            Cekor()
-        Finally
-            t.Dispose()
-        End Try
-        Return Poraki
+        Return SoProzorci(Cekor, Sub(f)
+                                     Dim Odgovor = Red.Dequeue().Split("="c)
+                                     For Each Pole In f.Controls.OfType(Of TextBox)()
+                                         Pole.Text = Odgovor(0)
+                                     Next
+                                     f.Controls.OfType(Of Button)().Single(Function(k) k.Text.Replace("&", "") = Odgovor.Last()).PerformClick()
+                                 End Sub, IPoraki:=True)
     End Function
 
     ''' <summary>Rows of a query on the local database, "|" between columns and ";" between rows.</summary>
