@@ -165,8 +165,7 @@ Public Class NasEditGridMob
         Dim RowFirst As Integer = vsb.Value
         Dim RowLast As Integer = vsb.Value + grd.VisibleRowCount - 1
         If Row < RowFirst Or Row > RowLast Then
-            Dim b As VScrollBar = vsb
-            b.Value = Row
+            vsb.Value = Row
         End If
     End Sub
 
