@@ -1,6 +1,6 @@
 -- Try settings of WMobMagDOb5's local database (eKonfig): the central SQL Server stand-in on
--- 127.0.0.1,PORT (PORT is put in by the start), unit 1, no scanner (pocket_pc X: typed input), documents
--- of type 20 (the header's document type starts at Sifra_Nar_Vo_Nar),
+-- 127.0.0.1,PORT (the start sets the address, the tests put PORT in), unit 1, no scanner (pocket_pc X:
+-- typed input), documents of type 20 (the header's document type starts at Sifra_Nar_Vo_Nar),
 -- scale labels '21' + item code (5 digits) + weight in grams (5 digits).
 INSERT INTO eKonfig (KojP, MakStrana, IPAdr, ImeBaza, Lib_Pecat, PecKade, AzServer, Sifra_Oe_Pak, Mesto_Pak,
   Sifra_Dok_Vo_Dokr, Sifra_Nar_Vo_Nar, ImeKor, password, pocket_pc, PovrziPriAppStart, NarIliDokr,
