@@ -137,14 +137,28 @@ namespace CFPrinting
 		//structures
 
 
+		[StructLayout(LayoutKind.Sequential)]
 		private class DeviceControlBlock //DCB
 		{
+			public  UInt32 DCBlength;
 			public  UInt32 BaudRate;
+			public  UInt32 Flags;
+			public  UInt16 wReserved;
+			public  UInt16 XonLim;
+			public  UInt16 XoffLim;
 			public  Byte Size;
 			public  Byte Parity;
 			public  Byte StopBits;
+			public  Byte XonChar;
+			public  Byte XoffChar;
+			public  Byte ErrorChar;
+			public  Byte EofChar;
+			public  Byte EvtChar;
+			public  UInt16 wReserved1;
 			public DeviceControlBlock()
 			{
+				DCBlength = (UInt32)Marshal.SizeOf(typeof(DeviceControlBlock));
+				Flags = 1; // fBinary
 			}
 		}
 
