@@ -40,7 +40,7 @@ Public Class GlavaNarackaTest
     End Function
 
     ''' <summary>
-    ''' Job 1: the customer typed by code is looked up on the server, its name shown and kept as the
+    ''' The customer typed by code is looked up on the server, its name shown and kept as the
     ''' current customer; the unit and an allowed document type typed in become the current ones.
     ''' </summary>
     <Fact>
@@ -91,7 +91,7 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
-    ''' Job 2: the open order 1-2/8 by its number; its lines go to tab 1 and its customer to the header.
+    ''' The open order 1-2/8 by its number; its lines go to tab 1 and its customer to the header.
     ''' An order already realised, or one that doesn't exist, is not taken.
     ''' </summary>
     <Theory>
@@ -109,7 +109,7 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
-    ''' Job 2 from the list: with the customer chosen, k-prikazi-naracki lists its open orders of the last
+    ''' From the list: with the customer chosen, k-prikazi-naracki lists its open orders of the last
     ''' 7 days (frmSiteNaracki) in the unit typed, or in all units when none is; the chosen one is taken.
     ''' </summary>
     <Theory>
@@ -140,7 +140,7 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
-    ''' Job 3: k-prevz-dok takes the open receipt 1-10/13 by number, or from the list of the customer's
+    ''' k-prevz-dok takes the open receipt 1-10/13 by number, or from the list of the customer's
     ''' documents of the last 7 days in all units (frmSiteDok); its lines go to tab 1.
     ''' </summary>
     <Theory>
@@ -168,7 +168,7 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
-    ''' Job 4: the mode chosen on tab 1 decides what scanning an item does: Pras.lab. asks whether to
+    ''' The mode chosen on tab 1 decides what scanning an item does: Pras.lab. asks whether to
     ''' print its label (answered No), Priem (the default) just adds it.
     ''' </summary>
     <Theory>
@@ -186,7 +186,7 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
-    ''' Job 13: k-cmd-brisi asks first; Yes clears the order's lines, the scanned items, the customer and
+    ''' k-cmd-brisi asks first; Yes clears the order's lines, the scanned items, the customer and
     ''' the order, No keeps them.
     ''' </summary>
     <Theory>
@@ -210,7 +210,7 @@ Public Class GlavaNarackaTest
     End Sub
 
     ''' <summary>
-    ''' Job 17: k-izlez asks first; No keeps the main screen, Yes closes it and Sub Main ends.
+    ''' k-izlez asks first; No keeps the main screen, Yes closes it and Sub Main ends.
     ''' </summary>
     <Theory>
     <InlineData(DialogResult.No, True)>

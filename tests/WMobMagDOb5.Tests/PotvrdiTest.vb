@@ -1,7 +1,7 @@
 Imports WMobMagDOb5
 
 ''' <summary>
-''' Jobs 10 and 11 of WMobMagDOb5 run from the main screen as a user does: take an open order or document of unit 2
+''' Confirming in WMobMagDOb5 runs from the main screen as a user does: take an open order or document of unit 2
 ''' (try data), type the delivered items where the scanner would read, compare and confirm on tab 4.
 ''' </summary>
 Public Class PotvrdiTest
@@ -61,7 +61,7 @@ Public Class PotvrdiTest
     End Function
 
     ''' <summary>
-    ''' Job 10, document (NarIliDokr DOK, AzServer D): the packing list is kept locally and marked sent, saved
+    ''' Document (NarIliDokr DOK, AzServer D): the packing list is kept locally and marked sent, saved
     ''' centrally, the delivery document of type 20 (the header's type from the try settings) is posted with its
     ''' lines and the order is realised; the print step then reaches the serial port, which has no coredll here,
     ''' and says so.
@@ -79,7 +79,7 @@ Public Class PotvrdiTest
     End Sub
 
     ''' <summary>
-    ''' Job 10, order (NarIliDokr NAR) for a taken document (receipt 2-10/1): the delivery is posted as a new order
+    ''' Order (NarIliDokr NAR) for a taken document (receipt 2-10/1): the delivery is posted as a new order
     ''' of type Sifra_Nar_Vo_Nar with the delivered lines, linked to the document, which is then realised; the local
     ''' packing list is marked sent.
     ''' </summary>
@@ -95,7 +95,7 @@ Public Class PotvrdiTest
     End Sub
 
     ''' <summary>
-    ''' Job 11: what is delivered above the order (milk 12 of 10) is offered for return on confirmation; with
+    ''' What is delivered above the order (milk 12 of 10) is offered for return on confirmation; with
     ''' DokSamoSoNarac the over-delivery goes back as an order of type TipNarPovrat (2), and the quantity the user
     ''' types in the return window (1 of the 2) as a document of type TipDokPovrat (30).
     ''' </summary>

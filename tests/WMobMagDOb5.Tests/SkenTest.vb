@@ -1,7 +1,7 @@
 Imports WMobMagDOb5
 
 ''' <summary>
-''' Jobs 5, 6, 7, 9 and 12 of WMobMagDOb5 from its main screen: scanning or typing items on tab 2,
+''' WMobMagDOb5's item work from its main screen: scanning or typing items on tab 2,
 ''' finding one by name, editing and deleting a line, the priced summary on tab 3 and recovering the
 ''' auto-saved list; then the rules they rest on.
 ''' </summary>
@@ -21,7 +21,7 @@ Public Class SkenTest
     End Function
 
     ''' <summary>
-    ''' Job 5: a barcode and its quantity typed after it, a package barcode, a typed code, a scale label
+    ''' A barcode and its quantity typed after it, a package barcode, a typed code, a scale label
     ''' and an unknown code make a line each, and the list is saved to \wmob\t1x.xml.
     ''' </summary>
     <Fact>
@@ -43,7 +43,7 @@ Public Class SkenTest
     End Sub
 
     ''' <summary>
-    ''' Job 6: "*" in the scan box opens the search by name; a name typed there lists the items, Enter on
+    ''' "*" in the scan box opens the search by name; a name typed there lists the items, Enter on
     ''' the list takes one and confirming adds it as a line.
     ''' </summary>
     <Fact>
@@ -71,7 +71,7 @@ Public Class SkenTest
     End Sub
 
     ''' <summary>
-    ''' Job 7: Enter on a scanned line opens it; a changed quantity is confirmed into the line and its
+    ''' Enter on a scanned line opens it; a changed quantity is confirmed into the line and its
     ''' value, and a deleted line goes and the others are numbered again.
     ''' </summary>
     <Fact>
@@ -101,7 +101,7 @@ Public Class SkenTest
     End Sub
 
     ''' <summary>
-    ''' Job 9: tab 3 prices the scanned lines, one per item, with the total; the code nobody knows is
+    ''' Tab 3 prices the scanned lines, one per item, with the total; the code nobody knows is
     ''' shown in frmNerascisteni.
     ''' </summary>
     <Fact>
@@ -129,7 +129,7 @@ Public Class SkenTest
     End Sub
 
     ''' <summary>
-    ''' Job 12: after a start that scanned two items and ended, "k-recover" on tab 0 lists the saved
+    ''' After a start that scanned two items and ended, "k-recover" on tab 0 lists the saved
     ''' files and the chosen one brings the lines back.
     ''' </summary>
     <Fact>
@@ -159,7 +159,7 @@ Public Class SkenTest
     End Sub
 
     ''' <summary>
-    ''' Job 7 with ProvOptZal on: the line's dialog gets the item's stock (000101: 144) and refuses to
+    ''' With ProvOptZal on: the line's dialog gets the item's stock (000101: 144) and refuses to
     ''' confirm a quantity above it.
     ''' </summary>
     <Theory>

@@ -34,7 +34,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 1: with no open list the header offers list 1 as new; a description and a counted item
+    ''' With no open list the header offers list 1 as new; a description and a counted item
     ''' store it with its line; "new list" then goes on with the same open list.
     ''' </summary>
     <Fact>
@@ -58,7 +58,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 2: "*" opens the lists; 0 and 1 mark the list under the cursor not sent / sent, and
+    ''' "*" opens the lists; 0 and 1 mark the list under the cursor not sent / sent, and
     ''' choosing one brings its header and lines (a sent list read-only).
     ''' </summary>
     <Fact>
@@ -88,7 +88,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 3: items typed by code, by part of the name, by barcode ("*" + barcode) and by an in-store
+    ''' Items typed by code, by part of the name, by barcode ("*" + barcode) and by an in-store
     ''' weight barcode, a package count; an unknown code is not taken.
     ''' </summary>
     <Fact>
@@ -105,7 +105,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 3: the delete button or quantity 0 on a middle line removes it, the lines after it move
+    ''' The delete button or quantity 0 on a middle line removes it, the lines after it move
     ''' up, and the boxes are left blank for the next item, which goes to a new line at the end.
     ''' </summary>
     <Fact>
@@ -138,7 +138,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 7: the unit and the last list number are stored; a new list takes the next number.
+    ''' The unit and the last list number are stored; a new list takes the next number.
     ''' </summary>
     <Fact>
     Public Sub OrgEdinicaIBrojNaLista()
@@ -165,7 +165,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 8: the settings are stored, and English, once chosen, is the language at the next start.
+    ''' The settings are stored, and English, once chosen, is the language at the next start.
     ''' </summary>
     <Fact>
     Public Sub PostavkiSeZacuvuvaat()
@@ -191,7 +191,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 12: on a Dalsavan or Symbol handheld each scan in the item box brings the item (the first
+    ''' On a Dalsavan or Symbol handheld each scan in the item box brings the item (the first
     ''' one counted in packages of 12), and the counts are stored.
     ''' </summary>
     <Theory>
@@ -214,7 +214,7 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
-    ''' Job 12: on a Unitech handheld the main screen needs USI.dll, which can't be had here: Sub
+    ''' On a Unitech handheld the main screen needs USI.dll, which can't be had here: Sub
     ''' Main says so and no main screen opens.
     ''' </summary>
     <Fact>
