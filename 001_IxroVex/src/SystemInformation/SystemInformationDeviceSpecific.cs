@@ -1,7 +1,7 @@
 using System;
 using Microsoft.WindowsCE.Forms;	
 
-namespace IxroVex.SystemDORRAFEN
+namespace IxroVex.SystemInformation
 {
 	/// <summary>
 	/// Summary description for SystemInformationSpecificBase.
