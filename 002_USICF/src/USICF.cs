@@ -95,7 +95,7 @@ namespace USICF
 			USI_EnableScan(0);
 			// Events are wired on the top-level form, so passing a child control still ties
 			// unregistering to the main window closing.
-			parentForm = (Form) ((Control)parent).TopLevelControl;
+			parentForm = (Form)parent.TopLevelControl;
 			parentForm.Closed += new EventHandler(parentForm_Closed);
 		}
 

@@ -337,12 +337,11 @@ namespace CFPrinting
 
 		public void ClosePort()
 		{
-			// Only when CloseHandle succeeds is the handle marked invalid and the event signaled
-			// (3 is EVENT_SET).
+			// Only when CloseHandle succeeds is the handle marked invalid and the event signaled.
 			if (Convert.ToBoolean(CECloseHandle(hPort)))
 			{
 				hPort = (IntPtr)INVALID_HANDLE;
-				CEEventModify(ClosePortEvent, 3);
+				CEEventModify(ClosePortEvent, (uint)Flags.EVENT_SET);
 			}
 		}
 		

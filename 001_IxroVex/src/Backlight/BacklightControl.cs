@@ -91,7 +91,7 @@ namespace IxroVex.Backlight
 				try
 				{
 					// The registry value is named prefix plus setting, e.g. "DisplayExtAlwaysOn".
-					int val = ReadBacklightRegistryInt("Display", Win32.backlightctrl_regExtAlwaysOn, Convert.ToInt32(_displayDefaultValues.extAlwaysOn));
+					int val = ReadBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regExtAlwaysOn, _displayDefaultValues.extAlwaysOn);
 					return val != 0;
 				}
 				catch(ApplicationException)
@@ -104,7 +104,7 @@ namespace IxroVex.Backlight
 				try
 				{
 					// Stores 1 or 0; any nonzero stored value reads back as true.
-					SetBacklightRegistryInt("Display", Win32.backlightctrl_regExtAlwaysOn, value?1:0);
+					SetBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regExtAlwaysOn, value?1:0);
 				}
 				catch(ApplicationException)
 				{
@@ -138,7 +138,7 @@ namespace IxroVex.Backlight
 				try
 				{
 					// Returns the raw stored milliseconds, not checked against BacklightDimTimes.
-					return ReadBacklightRegistryInt("Display", Win32.backlightctrl_regDimTimeout, _displayDefaultValues.dimTimeout);
+					return ReadBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regDimTimeout, _displayDefaultValues.dimTimeout);
 				}
 				catch(ApplicationException)
 				{
@@ -154,7 +154,7 @@ namespace IxroVex.Backlight
 					if (!DoesArrayContainValue(value, BacklightDimTimes))
 						throw new System.ArgumentOutOfRangeException("Invalid dim-time specified.");
 
-					SetBacklightRegistryInt("Display", Win32.backlightctrl_regDimTimeout, value);
+					SetBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regDimTimeout, value);
 				}
 				catch(ApplicationException)
 				{
@@ -176,7 +176,7 @@ namespace IxroVex.Backlight
 			{
 				try
 				{
-					int val = ReadBacklightRegistryInt("Display", Win32.backlightctrl_regIntensity, _displayDefaultValues.intensity);
+					int val = ReadBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regIntensity, _displayDefaultValues.intensity);
 					// The registry holds the raw driver level; it is scaled to 0-100 against the
 					// adjusted limits computed in Initialize.
 					return ConvertToPercentage(val, Convert.ToInt32(_dispIntensityLimits.min), Convert.ToInt32(_dispIntensityLimits.max));
@@ -198,7 +198,7 @@ namespace IxroVex.Backlight
 				value = Val;
 				try
 				{
-					SetBacklightRegistryInt("Display", Win32.backlightctrl_regIntensity, value);
+					SetBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regIntensity, value);
 				}
 				catch(ApplicationException)
 				{
@@ -225,7 +225,7 @@ namespace IxroVex.Backlight
 				try
 				{
 					// Returns the raw stored milliseconds, which may be OnTime_Infinite.
-					return ReadBacklightRegistryInt("Display", Win32.backlightctrl_regTimeout, _displayDefaultValues.timeout);
+					return ReadBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regTimeout, _displayDefaultValues.timeout);
 				}
 				catch(ApplicationException)
 				{
@@ -239,7 +239,7 @@ namespace IxroVex.Backlight
 					if (!DoesArrayContainValue(value, BacklightOnTimes))
 						throw new System.ArgumentOutOfRangeException("Invalid on-time specified.");
 
-					SetBacklightRegistryInt("Display", Win32.backlightctrl_regTimeout, value);
+					SetBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regTimeout, value);
 				}
 				catch(ApplicationException)
 				{
@@ -264,7 +264,7 @@ namespace IxroVex.Backlight
 					throw new ApplicationException("No ambient light sensor.");
 				try
 				{
-					int val = ReadBacklightRegistryInt("Display", Win32.backlightctrl_regThreshold, _displayDefaultValues.threshold);
+					int val = ReadBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regThreshold, _displayDefaultValues.threshold);
 					// The threshold limits are ints, so no conversion is needed here unlike the
 					// byte intensity limits.
 					return ConvertToPercentage(val, _dispThresholdLimits.min, _dispThresholdLimits.max);
@@ -288,7 +288,7 @@ namespace IxroVex.Backlight
 				value = Val;
 				try
 				{
-					SetBacklightRegistryInt("Display", Win32.backlightctrl_regThreshold, value);
+					SetBacklightRegistryInt(Win32.backlightctrl_regDisplayPrefix, Win32.backlightctrl_regThreshold, value);
 				}
 				catch(ApplicationException)
 				{
@@ -311,7 +311,7 @@ namespace IxroVex.Backlight
 				{
 					// Keyboard settings use the "Keybd" prefix, which also selects the keyboard
 					// change event.
-					int val = ReadBacklightRegistryInt("Keybd", Win32.backlightctrl_regExtAlwaysOn, Convert.ToInt32(_keyboardDefaultValues.extAlwaysOn));
+					int val = ReadBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regExtAlwaysOn, _keyboardDefaultValues.extAlwaysOn);
 					return val != 0;
 				}
 				catch(ApplicationException)
@@ -323,7 +323,7 @@ namespace IxroVex.Backlight
 			{
 				try
 				{
-					SetBacklightRegistryInt("Keybd", Win32.backlightctrl_regExtAlwaysOn, value?1:0);
+					SetBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regExtAlwaysOn, value?1:0);
 				}
 				catch(ApplicationException)
 				{
@@ -347,7 +347,7 @@ namespace IxroVex.Backlight
 				{
 					// Scaled against the keyboard limits, which use 11 steps instead of the
 					// display's 8.
-					int val = ReadBacklightRegistryInt("Keybd", Win32.backlightctrl_regIntensity, _keyboardDefaultValues.intensity);
+					int val = ReadBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regIntensity, _keyboardDefaultValues.intensity);
 					return ConvertToPercentage(val, Convert.ToInt32(_kbdIntensityLimits.min), Convert.ToInt32(_kbdIntensityLimits.max));
 				}
 				catch(ApplicationException)
@@ -365,7 +365,7 @@ namespace IxroVex.Backlight
 				value = Val;
 				try
 				{
-					SetBacklightRegistryInt("Keybd", Win32.backlightctrl_regIntensity, value);
+					SetBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regIntensity, value);
 				}
 				catch(ApplicationException)
 				{
@@ -391,7 +391,7 @@ namespace IxroVex.Backlight
 			{
 				try
 				{
-					return ReadBacklightRegistryInt("Keybd", Win32.backlightctrl_regTimeout, _keyboardDefaultValues.timeout);
+					return ReadBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regTimeout, _keyboardDefaultValues.timeout);
 				}
 				catch(ApplicationException)
 				{
@@ -405,7 +405,7 @@ namespace IxroVex.Backlight
 					if (!DoesArrayContainValue(value, KeyboardOnTimes))
 						throw new System.ArgumentOutOfRangeException("Invalid on-time specified.");
 
-					SetBacklightRegistryInt("Keybd", Win32.backlightctrl_regTimeout, value);
+					SetBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regTimeout, value);
 				}
 				catch(ApplicationException)
 				{
@@ -427,7 +427,7 @@ namespace IxroVex.Backlight
 					throw new ApplicationException("No ambient light sensor.");
 				try
 				{
-					int val = ReadBacklightRegistryInt("Keybd", Win32.backlightctrl_regThreshold, _keyboardDefaultValues.threshold);
+					int val = ReadBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regThreshold, _keyboardDefaultValues.threshold);
 					return ConvertToPercentage(val, _kbdThresholdLimits.min, _kbdThresholdLimits.max);
 				}
 				catch(ApplicationException)
@@ -447,7 +447,7 @@ namespace IxroVex.Backlight
 				value = Val;
 				try
 				{
-					SetBacklightRegistryInt("Keybd", Win32.backlightctrl_regThreshold, value);
+					SetBacklightRegistryInt(Win32.backlightctrl_regKeybdPrefix, Win32.backlightctrl_regThreshold, value);
 				}
 				catch(ApplicationException)
 				{
