@@ -34,7 +34,7 @@ Public Class DataGridTenok
                ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
         Dim MyGrid As DataGrid
         Dim MyHitTestInfo As DataGrid.HitTestInfo
-        Dim MyDataTable As DataView
+        Dim MyDataView As DataView
 
 
         ' Да го подигнело десното трипче
@@ -62,14 +62,14 @@ Public Class DataGridTenok
                 SortString = TableStyles(0).GridColumnStyles(MyHitTestInfo.Column).MappingName
 
                 ' Прави промена ако таа е со се, на опадачки ред, на голема/мала забелешка!
-                MyDataTable = MyDataSource.DefaultView
+                MyDataView = MyDataSource.DefaultView
                 ' An exact match means the last sort was ascending on this column, so "Cena"
                 ' becomes "Cena DESC". Anything else, including "Cena DESC" or another column,
                 ' starts ascending.
-                If MyDataTable.Sort = SortString Then
-                    MyDataTable.Sort = SortString & " DESC"
+                If MyDataView.Sort = SortString Then
+                    MyDataView.Sort = SortString & " DESC"
                 Else
-                    MyDataTable.Sort = SortString
+                    MyDataView.Sort = SortString
                 End If
             End If
         End If

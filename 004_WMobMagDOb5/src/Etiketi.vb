@@ -215,17 +215,17 @@ Public Class Etiketi
         Dim MaxLnTxt As Integer
         MaxLnTxt = 8
 
-        Dim SSS As Drawing.FontStyle
+        Dim StilImeArt As Drawing.FontStyle
 
 
         If ImeArt_Font_Bold Then
-            SSS = FontStyle.Bold
+            StilImeArt = FontStyle.Bold
         Else
-            SSS = FontStyle.Regular
+            StilImeArt = FontStyle.Regular
         End If
 
 
-        Dim fntArtT As New System.Drawing.Font(ImeArt_Font_Name, ImeArt_Font_Size, SSS)
+        Dim fntArtT As New System.Drawing.Font(ImeArt_Font_Name, ImeArt_Font_Size, StilImeArt)
         Dim fntValuta As New System.Drawing.Font(ImeArt_Font_Name, Valuta_Font_Size, Drawing.FontStyle.Regular)
 
         ' Opened here if needed and closed again at the end, so the caller gets the port back
@@ -261,12 +261,12 @@ Public Class Etiketi
             ' The whole part and the cents print as one group starting at CENA_X, CENA_Y.
             .WriteLine("CONCAT " & Cena_X & " " & Cena_Y)
 
-            Dim dddd As Integer
-            dddd = Cena.Length
+            Dim BrCifri As Integer
+            BrCifri = Cena.Length
             ' Adds two spaces per missing digit: 1 digit gets 8, 2 get 6, and 4 get 2. Five or
             ' more digits are sent unpadded.
-            If dddd < 5 Then
-                Cena = " ".PadRight(10 - 2 * dddd) & Cena
+            If BrCifri < 5 Then
+                Cena = " ".PadRight(10 - 2 * BrCifri) & Cena
             End If
 
             .WriteLine(Cena_Param & " " & Cena)

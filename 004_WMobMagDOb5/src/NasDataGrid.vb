@@ -261,7 +261,7 @@ Public Class NasDataGrid
         If GrupiranjePo <> "" Then
             Dim nGrupi As Integer
             Dim acGrupi() As String
-            Dim ToaerGroupa() As String
+            Dim acBeseGroup() As String
             Dim wKoi As Integer 'rang na grupa vo vkupna grupa, od otpospecnita do detalnata
             Dim KoiReddGrupiran As DataRow
 
@@ -272,13 +272,13 @@ Public Class NasDataGrid
             NulSum(adSumiGrupa)
             wKoi = 0
             nGrupi = UBound(acGrupi)
-            ReDim ToaerGroupa(nGrupi)
+            ReDim acBeseGroup(nGrupi)
             ' The starting key is all empty strings, so a first row with empty group values counts
             ' as continuing the current group.
-            InicGrupa(nGrupi, ToaerGroupa)
+            InicGrupa(nGrupi, acBeseGroup)
             i = 0
             While i <= iObrab - 1
-                If Not IstaEGrupata(nGrupi, ToaerGroupa, acGrupi, Tabela.Rows(i)) Then
+                If Not IstaEGrupata(nGrupi, acBeseGroup, acGrupi, Tabela.Rows(i)) Then
                     ' With Skrati1Grupi, a one-row group gets no subtotal, only a blank row when
                     ' ForsPrazenRedPoSubGr is "D". Otherwise a blank row follows the subtotal
                     ' unless the setting is "N".
@@ -288,7 +288,7 @@ Public Class NasDataGrid
                             DaliPrazenRedInsert = False
                         End If
 
-                        DodajSubTotal(nGrupi, Tabela, ToaerGroupa, acGrupi, NasRasporedKoloni, acColId, adSumiGrupa, i, iObrab, DaliPrazenRedInsert, wKoi)
+                        DodajSubTotal(nGrupi, Tabela, acBeseGroup, acGrupi, NasRasporedKoloni, acColId, adSumiGrupa, i, iObrab, DaliPrazenRedInsert, wKoi)
                     Else
                         If ForsPrazenRedPoSubGr = "D" Then
                             DodajSubPrazenRed(Tabela, i, iObrab)
@@ -299,7 +299,7 @@ Public Class NasDataGrid
                     ' The key is taken only after the subtotal is inserted, because DodajSubTotal
                     ' writes the previous group's key into its row. i now points at the row that
                     ' opened the new group.
-                    PamtiNovaGrupa(nGrupi, ToaerGroupa, acGrupi, Tabela.Rows(i))
+                    PamtiNovaGrupa(nGrupi, acBeseGroup, acGrupi, Tabela.Rows(i))
                 End If
                 wKoi = wKoi + 1
                 KoiReddGrupiran = Tabela.Rows(i)
@@ -317,7 +317,7 @@ Public Class NasDataGrid
             End While
             ' The last group's subtotal is never followed by a blank row.
             If wKoi > 1 OrElse Not Skrati1Grupi Then
-                DodajSubTotal(nGrupi, Tabela, ToaerGroupa, acGrupi, NasRasporedKoloni, acColId, adSumiGrupa, i, iObrab, False, wKoi)
+                DodajSubTotal(nGrupi, Tabela, acBeseGroup, acGrupi, NasRasporedKoloni, acColId, adSumiGrupa, i, iObrab, False, wKoi)
             End If
         End If
         RI = Tabela.NewRow

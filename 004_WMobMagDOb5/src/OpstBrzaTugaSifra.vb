@@ -28,17 +28,17 @@ Public MustInherit Class OpstBrzaTugaSifra
         Location = New System.Drawing.Point(xKoor, yKoor)
         Size = New System.Drawing.Size(Sirina, Me.Size.Height)
 
-        Dim MoeScroll As DataGridTableStyle
-        Dim KoliMaSirSt As Integer
-        KoliMaSirSt = 2
+        Dim NovStil As DataGridTableStyle
+        Dim VzadVoLabela As Integer
+        VzadVoLabela = 2
 
         lblPole = New Label
         Me.Parent.Controls.Add(lblPole)
 
-        lblPole.Location = New Point(KoliMaSirSt, Me.Location.Y)
+        lblPole.Location = New Point(VzadVoLabela, Me.Location.Y)
         ' The caption spans from x=2 to 5 pixels left of the box. For example, a box at x=80 gives
         ' a 73-pixel label.
-        lblPole.Size = New Size(Me.Location.X - KoliMaSirSt - 5, Me.Size.Height)
+        lblPole.Size = New Size(Me.Location.X - VzadVoLabela - 5, Me.Size.Height)
         lblPole.Text = ResNasi.UslDaj(TextLblPole)
 
 
@@ -56,10 +56,10 @@ Public MustInherit Class OpstBrzaTugaSifra
         ' covers the controls under it.
         bMojGrid.BringToFront()
 
-        MoeScroll = New DataGridTableStyle
+        NovStil = New DataGridTableStyle
         ' Subclass columns must be in the style before the style is added to the grid.
-        InicSpecif(MoeScroll)
-        bMojGrid.TableStyles.Add(MoeScroll)
+        InicSpecif(NovStil)
+        bMojGrid.TableStyles.Add(NovStil)
         bMojGrid.Visible = False
 
     End Sub

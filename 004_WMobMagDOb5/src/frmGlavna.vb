@@ -628,9 +628,9 @@ Partial Public Class frmGlavna
                     row1 = tblSkenirano.Rows.Item(i)
                     If (ObjVoStr(row1("Sifra_Art")).Trim = st) Then
                         'Tuka ja barame stavkata so sifra_art od dokumentot.                      
-                        Dim sedumka As String = ObjVoStr(row1("EdMera")).Trim
-                        If sedumka.Length >= 2 Then
-                            If sedumka.StartsWith("kg") Then
+                        Dim wEdMera As String = ObjVoStr(row1("EdMera")).Trim
+                        If wEdMera.Length >= 2 Then
+                            If wEdMera.StartsWith("kg") Then
                                 If ObjVoDec(row1("ImaKomerc")) < Decimal.One Then
                                     If wk2 - Decimal.One > wk1 Then bProd = False
                                 End If
@@ -653,10 +653,10 @@ Partial Public Class frmGlavna
         If IstaKi > -1 Then
             ' The dialog is modal. The confirmed return table is read from it only after it
             ' closes.
-            Dim freshfish As frmDokPovrat = New frmDokPovrat("k-art-vrati", tblArtPovratTekst)
-            freshfish.ShowDialog()
-            If freshfish.ImaArtZaPovrat Then
-                tblArtPovrat = freshfish.TabelaPovrat
+            Dim frmPovrat As frmDokPovrat = New frmDokPovrat("k-art-vrati", tblArtPovratTekst)
+            frmPovrat.ShowDialog()
+            If frmPovrat.ImaArtZaPovrat Then
+                tblArtPovrat = frmPovrat.TabelaPovrat
                 vr = True
             Else
                 vr = False

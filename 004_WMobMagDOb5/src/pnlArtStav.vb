@@ -1344,12 +1344,12 @@ Public Class pnlArtStav
 
 #Region "Pecati etiketi"
     ''' <summary>
-    ''' Label printing works only online. The lookup is made with the print flag so that wPecTine is
+    ''' Label printing works only online. The lookup is made with the print flag so that wBrojTrgKniga is
     ''' filled. PorakaPec is shown while the port is busy.
     ''' </summary>
     Private Sub ProbajPecatiEtiketa(ByVal SifArt As String)
         Dim wBarKod As String
-        Dim wPecTine As String
+        Dim wBrojTrgKniga As String
         Dim wImeArt As String
         Dim wCena As Decimal
         Dim wRascisten As Boolean
@@ -1357,11 +1357,11 @@ Public Class pnlArtStav
         Dim ArtV As BazaKatartCE.ArtPolinja
         Dim bazArt As BazaKatartCE
         Try
-            wPecTine = ""
+            wBrojTrgKniga = ""
             If bVoForma.OnlineArt = True Then
 
 
-                wNajden = BazaKatArt.NajdiArtiklUnv(Nothing, BazaKonfigCE.TekOpcii.Sifra_OE_Pak, "", SifArt, "", wImeArt, "", 0, 0, wCena, 0, 0, "", "", wRascisten, bVoForma.OnlineReuse, "", "", wBarKod, 0, 1, True, wPecTine)
+                wNajden = BazaKatArt.NajdiArtiklUnv(Nothing, BazaKonfigCE.TekOpcii.Sifra_OE_Pak, "", SifArt, "", wImeArt, "", 0, 0, wCena, 0, 0, "", "", wRascisten, bVoForma.OnlineReuse, "", "", wBarKod, 0, 1, True, wBrojTrgKniga)
 
                 bazArt = New BazaKatartCE
                 With ArtV
@@ -1369,7 +1369,7 @@ Public Class pnlArtStav
                     .ImeArt = wImeArt.Trim
                     .Cena = wCena
                     .Nom = wBarKod
-                    .BrTrg = wPecTine
+                    .BrTrg = wBrojTrgKniga
                     If .ImeArt Is Nothing Then
                         MsgBox("Nema artikl")
                         Exit Sub
@@ -1396,25 +1396,25 @@ Public Class pnlArtStav
     ''' </summary>
     Private Sub PecEtikFlex(ByVal wArtPolinja As BazaKatartCE.ArtPolinja)
         Try
-            Dim ComPortiu As SerialPort
+            Dim ComPort As SerialPort
             Dim EtiketaTmp As Etiketi = New Etiketi("\wIzves\EtiketaBelnotra.xml")
             Dim ImeE As String
             Dim wKomPort As String
             wKomPort = BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("KojComPortPec").Trim
             If wKomPort.Trim <> "" Then
-                ComPortiu = New SerialPort(wKomPort, 19200, Parity.None, 8, StopBits.One)
+                ComPort = New SerialPort(wKomPort, 19200, Parity.None, 8, StopBits.One)
             Else
-                ComPortiu = New SerialPort("COM4", 19200, Parity.None, 8, StopBits.One)
+                ComPort = New SerialPort("COM4", 19200, Parity.None, 8, StopBits.One)
             End If
             ImeE = BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("ImeEtiketa").Trim
-            ComPortiu.WriteTimeout = 2000
-            ComPortiu.Open()
+            ComPort.WriteTimeout = 2000
+            ComPort.Open()
             If ImeE = "MZ320" Then
-                EtiketaTmp.PecEtikMZ320(ComPortiu, wArtPolinja)
+                EtiketaTmp.PecEtikMZ320(ComPort, wArtPolinja)
             Else
-                EtiketaTmp.PecEtikFlex(ComPortiu, wArtPolinja)
+                EtiketaTmp.PecEtikFlex(ComPort, wArtPolinja)
             End If
-            ComPortiu.Close()
+            ComPort.Close()
         Catch ex As System.IO.IOException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "IOEX: PecEtikBelnotraFix")
         Catch ex As Exception

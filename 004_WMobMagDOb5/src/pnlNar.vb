@@ -41,32 +41,32 @@ Public Class pnlNar
     ''' below it and the buttons at y 205 sit below that.
     ''' </summary>
     Private Sub DrugoInic()
-        Dim wVis As Integer
-        Dim wGore As Integer
         Dim wSir As Integer
+        Dim wGore As Integer
+        Dim wVis As Integer
         Dim wVis2 As Integer
 
         Me.BackColor = System.Drawing.Color.LightSeaGreen
         InicGrid()
-        wVis = 75
-        wSir = 25
+        wSir = 75
+        wVis = 25
         wGore = 4
         wVis2 = 175
 
         Me.OptPopis = New System.Windows.Forms.RadioButton
         With Me.OptPopis
-            .Width = wVis
-            .Height = wSir
+            .Width = wSir
+            .Height = wVis
             ' Placed one option height plus a gap above the option row: 175 - 25 - 4 = 146.
-            .Location = New Point(wGore, wVis2 - wSir - wGore)
+            .Location = New Point(wGore, wVis2 - wVis - wGore)
             .BackColor = Color.Red
             .Text = ResNasi.Daj("opt-popis")
         End With
 
         Me.OptLabeli = New System.Windows.Forms.RadioButton
         With Me.OptLabeli
-            .Width = wVis
-            .Height = wSir
+            .Width = wSir
+            .Height = wVis
             .Location = New Point(wGore, wVis2)
             .BackColor = Color.White
             .Text = ResNasi.Daj("opt-labeli")
@@ -75,9 +75,9 @@ Public Class pnlNar
 
         Me.OptPrasLabeli = New System.Windows.Forms.RadioButton
         With Me.OptPrasLabeli
-            .Width = wVis
-            .Height = wSir
-            .Location = New Point(wGore + wVis + wGore, wVis2)
+            .Width = wSir
+            .Height = wVis
+            .Location = New Point(wGore + wSir + wGore, wVis2)
             .BackColor = Color.White
             .Text = ResNasi.Daj("opt-praslabeli")
         End With
@@ -85,19 +85,19 @@ Public Class pnlNar
 
         Me.OptNaracka = New System.Windows.Forms.RadioButton
         With Me.OptNaracka
-            .Width = wVis
-            .Height = wSir
-            .Location = New Point(wGore + wVis + wGore, wVis2)
+            .Width = wSir
+            .Height = wVis
+            .Location = New Point(wGore + wSir + wGore, wVis2)
             .BackColor = Color.LightGreen
             .Text = ResNasi.Daj("opt-naracka")
         End With
 
         Me.OptPriem = New System.Windows.Forms.RadioButton
         With Me.OptPriem
-            .Width = wVis
-            .Height = wSir
+            .Width = wSir
+            .Height = wVis
             ' Third column of the option row: 4 + 75 + 4 + 75 + 4 = 162.
-            .Location = New Point(wGore + wVis + wGore + wVis + wGore, wVis2)
+            .Location = New Point(wGore + wSir + wGore + wSir + wGore, wVis2)
             .BackColor = Color.LightPink
             .Text = ResNasi.Daj("opt-priem")
         End With

@@ -44,23 +44,23 @@ Public Class pnlOeDokBr
     End Sub
 
     Private Sub DrugoInic()
-        Dim Topish As Integer
+        Dim cY As Integer
 
-        Topish = 10
-        txtDenovi = New OpstParLblTxt(Me, 190, Topish, 40, ResNasi.Daj("nazad-denovi"))
-        txtDenovi.lblPole.Location = New Point(140, Topish)
+        cY = 10
+        txtDenovi = New OpstParLblTxt(Me, 190, cY, 40, ResNasi.Daj("nazad-denovi"))
+        txtDenovi.lblPole.Location = New Point(140, cY)
         ' Default of 7 days back for the recent-documents list opened by cmdPrikaziDok.
         txtDenovi.Text = "7"
 
 
-        txtOrgEd = New OpstParLblTxt(Me, 72, Topish + 23, 50, ResNasi.Daj("krt-org-ed") + ":")
-        txtSifraDok = New OpstParLblTxt(Me, 72, Topish + 46, 50, ResNasi.Daj("tip-dok") + ":")
-        txtBrojDok = New OpstParLblTxt(Me, 72, Topish + 69, 50, ResNasi.Daj("broj-dok") + ":")
+        txtOrgEd = New OpstParLblTxt(Me, 72, cY + 23, 50, ResNasi.Daj("krt-org-ed") + ":")
+        txtSifraDok = New OpstParLblTxt(Me, 72, cY + 46, 50, ResNasi.Daj("tip-dok") + ":")
+        txtBrojDok = New OpstParLblTxt(Me, 72, cY + 69, 50, ResNasi.Daj("broj-dok") + ":")
 
-        lblDatumVnes = New OpstLbl(Me, 72, Topish + 100, 150, "")
+        lblDatumVnes = New OpstLbl(Me, 72, cY + 100, 150, "")
 
-        lblKomerc = New OpstLbl(Me, 72, Topish + 123, 150, "")
-        lblKomint = New OpstLbl(Me, 72, Topish + 146, 150, "")
+        lblKomerc = New OpstLbl(Me, 72, cY + 123, 150, "")
+        lblKomint = New OpstLbl(Me, 72, cY + 146, 150, "")
         With lblKomint
             ' Double height leaves room for the supplier code and name to wrap onto a second line.
             .Height = .Height * 2

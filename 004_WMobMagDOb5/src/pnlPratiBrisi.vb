@@ -335,11 +335,11 @@ Public Class pnlPratiBrisi
 
         wVkkStav = wTblStavki.Rows.Count
 
-        Dim rezfu As BazaPakListaCE.PakListaPolinja
+        Dim wPakListaGlava As BazaPakListaCE.PakListaPolinja
 
-        rezfu.Sifra_Oe = Konv.TxtVoInt(wOe)
-        rezfu.Broj_Pak = Konv.TxtVoInt(wBrojPak)
-        rezfu.Datum = wDatum
+        wPakListaGlava.Sifra_Oe = Konv.TxtVoInt(wOe)
+        wPakListaGlava.Broj_Pak = Konv.TxtVoInt(wBrojPak)
+        wPakListaGlava.Datum = wDatum
 
         ' ResolArt may write to lblNaslovGreska, so the previous text is restored afterwards.
         StariNslov = lblNaslovGreska.Text
@@ -384,7 +384,7 @@ Public Class pnlPratiBrisi
 
         pnlFaktura.CistoNapolniTabela(StavKatRasc, NasStavkiTabl)
 
-        RezBaza = RutPotvrdiDok.ZacuvajNaServer(Me.PorakaAzurServer, rezfu, "1", StavKataldDop, NasStavkiTabl, RezNarVoR, "1", bOpcDrziKonekcija, "", "", SakamVoSifraDok, Nothing, False, False, 0)
+        RezBaza = RutPotvrdiDok.ZacuvajNaServer(Me.PorakaAzurServer, wPakListaGlava, "1", StavKataldDop, NasStavkiTabl, RezNarVoR, "1", bOpcDrziKonekcija, "", "", SakamVoSifraDok, Nothing, False, False, 0)
 
         Cisto_Prati_1_Dokument = RezBaza
     End Function

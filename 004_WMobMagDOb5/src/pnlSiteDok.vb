@@ -182,10 +182,10 @@ Public Class pnlSiteDok
         Dim wSifDok As String
         Dim wBrojDok As String
         Dim wLink As String
-        Dim wTipDok As String
+        Dim wGlRealiz As String
         Dim wDatumDok As String
         Dim wDatum As Date
-        Dim wIznosDok As String
+        Dim wNacinZatv As String
         Dim wSifraKup As String
         Dim wImeKup As String
         Dim wSifraPat As String
@@ -198,8 +198,8 @@ Public Class pnlSiteDok
             ' The grid's TipDok column shows unit, type and number joined. Example: 3, 12 and 45
             ' give "3-12/45".
             wLink = wSifOe & "-" & wSifDok & "/" & wBrojDok
-            wTipDok = Konv.ObjVoStr(r.Item("Realiziran")).Trim
-            wIznosDok = Konv.ObjVoStr(r.Item("NacinZatv"))
+            wGlRealiz = Konv.ObjVoStr(r.Item("Realiziran")).Trim
+            wNacinZatv = Konv.ObjVoStr(r.Item("NacinZatv"))
             wDatum = Konv.ObjVoDate(r.Item("Datum_Dok"))
             ' The date is shown as day.month.year with only two digits of the year. Substring(2,
             ' 2) throws for a year below 1000.

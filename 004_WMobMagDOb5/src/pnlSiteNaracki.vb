@@ -97,13 +97,13 @@ Public Class pnlSiteNaracki
         Try
             Dim CmdZemiNar As New SqlClient.SqlCommand
             With CmdZemiNar
-                Dim ConXX As New SqlClient.SqlConnection
+                Dim sqlCon As New SqlClient.SqlConnection
                 Dim Da1 As New SqlClient.SqlDataAdapter
                 Dim dsNar As New DataSet
                 ' If the connection fails, the load stops without a message.
-                If Not (KonektirajSeServer(ConXX, False)) Then Exit Sub
+                If Not (KonektirajSeServer(sqlCon, False)) Then Exit Sub
                 'Dodadeno na 18.02.2014
-                .Connection = ConXX
+                .Connection = sqlCon
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "sp_Pregl_TekNar"
                 .Parameters.Clear()
@@ -141,24 +141,24 @@ Public Class pnlSiteNaracki
         ' The display table is rebuilt from scratch on every load, so no earlier rows remain.
         dtPrik.Rows.Clear()
         dtPrik.AcceptChanges()
-        For Each rrr As DataRow In OdDs.Tables(0).Rows
-            Dim vSifOE As String = ObjVoStr(rrr("Sifra_OE"))
-            Dim vSifNar As String = ObjVoStr(rrr("Sifra_Nar"))
-            Dim vBrNar As String = ObjVoStr(rrr("Broj_Nar"))
+        For Each r As DataRow In OdDs.Tables(0).Rows
+            Dim vSifOE As String = ObjVoStr(r("Sifra_OE"))
+            Dim vSifNar As String = ObjVoStr(r("Sifra_Nar"))
+            Dim vBrNar As String = ObjVoStr(r("Broj_Nar"))
             ' Shown order number, for example OE 1, type 3, number 125 gives "1-3/125".
             Dim vPrikBrNar As String = vSifOE & "-" & vSifNar & "/" & vBrNar
-            Dim vGlRealiz As String = ObjVoStr(rrr("Realiziran")).Trim 'Ova treba da go proverat za sekoja StrGl
-            Dim vNacinZatv As String = ObjVoStr(rrr("NacinZatv"))
+            Dim vGlRealiz As String = ObjVoStr(r("Realiziran")).Trim 'Ova treba da go proverat za sekoja StrGl
+            Dim vNacinZatv As String = ObjVoStr(r("NacinZatv"))
             ' Only orders whose header status is empty or "N" are listed.
             If ProvRealMoze(vGlRealiz, vNacinZatv) Then
-                Dim vDatum As Date = ObjVoDate(rrr("Datum_Nar"))
+                Dim vDatum As Date = ObjVoDate(r("Datum_Nar"))
                 ' Day, month and the last two digits of a four-digit year, joined by dots.
                 Dim vPrikDatNar As String = SrediSifra(vDatum.Day.ToString, 2) & "." & _
                                              SrediSifra(vDatum.Month.ToString, 2) & "." & _
                                              SrediSifra(vDatum.Year.ToString.Substring(2, 2), 2)
-                Dim vSifKup As String = ObjVoStr(rrr("Sifra_Kup"))
-                Dim vImeKup As String = ObjVoStr(rrr("ImeKup"))
-                Dim vSifPat As String = ObjVoStr(rrr("Sifra_Pat"))
+                Dim vSifKup As String = ObjVoStr(r("Sifra_Kup"))
+                Dim vImeKup As String = ObjVoStr(r("ImeKup"))
+                Dim vSifPat As String = ObjVoStr(r("Sifra_Pat"))
                 DodajRedicaDtPrik(vPrikBrNar, vPrikDatNar, vSifKup, vImeKup, vSifPat, vSifOE, vSifNar, vBrNar)
             End If
         Next
@@ -194,10 +194,10 @@ Public Class pnlSiteNaracki
         If wRed < 0 OrElse dtNaracki.Rows.Count = 0 Then Exit Sub
         ' The row is read through the grid's DataSource view at CurrentRowIndex, so the hidden
         ' Sifra_OE, Sifra_Nar and Broj_Nar columns are what identify the chosen order.
-        Dim rrr As DataRowView = DirectCast(bGridPrik.DataSource, DataTable).DefaultView.Item(bGridPrik.CurrentRowIndex)
-        Dim vSifOE As String = ObjVoStr(rrr("Sifra_OE"))
-        Dim vSifNar As String = ObjVoStr(rrr("Sifra_Nar"))
-        Dim vBrNar As String = ObjVoStr(rrr("Broj_Nar"))
+        Dim rRow As DataRowView = DirectCast(bGridPrik.DataSource, DataTable).DefaultView.Item(bGridPrik.CurrentRowIndex)
+        Dim vSifOE As String = ObjVoStr(rRow("Sifra_OE"))
+        Dim vSifNar As String = ObjVoStr(rRow("Sifra_Nar"))
+        Dim vBrNar As String = ObjVoStr(rRow("Broj_Nar"))
         RaiseEvent IzbranaNaracka(vSifOE, vSifNar, vBrNar)
     End Sub
 

@@ -326,10 +326,10 @@ Public Class pnlFileIzbor
         ' columns. The sort and the column styles depend on them.
         Dim bDataTabela As DataTable = dsFileIzbor.Tables(0)
 
-        Dim bDataVuHugo As DataView = bDataTabela.DefaultView
+        Dim bDataView As DataView = bDataTabela.DefaultView
         ' Sorting the default view is what orders the grid, because a DataGrid bound to a
         ' DataTable shows that table's DefaultView. Newest files come first.
-        bDataVuHugo.Sort = "VremeFile DESC"
+        bDataView.Sort = "VremeFile DESC"
 
         bGridPrik.DataSource = bDataTabela
         stil.MappingName = bDataTabela.TableName
