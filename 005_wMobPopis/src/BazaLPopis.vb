@@ -235,7 +235,7 @@ Public Class BazaLPopis
     End Sub
 
     Protected Overrides Function DodatnoNov(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
-        Dim NemaVosost As String
+        Dim wKontrSer As String
         With MojCmd
             For I As Int32 = 0 To UBound(bStavkiLPopis)
                 ' Items without an article code are skipped.
@@ -247,9 +247,9 @@ Public Class BazaLPopis
                     .Parameters.Add(New SqlClient.SqlParameter("@Sifra_art", bStavkiLPopis(I).Sifra_Art))
                     .Parameters.Add(New SqlClient.SqlParameter("@Popis", bStavkiLPopis(I).Kolicina))
 
-                    NemaVosost = ObjVoStr(bStavkiLPopis(I).KontrSer).Trim
+                    wKontrSer = ObjVoStr(bStavkiLPopis(I).KontrSer).Trim
                     ' A blank serial is stored as NULL, not as an empty string.
-                    .Parameters.Add(New SqlClient.SqlParameter("@KontrSer", IIf(NemaVosost = "", DBNull.Value, NemaVosost)))
+                    .Parameters.Add(New SqlClient.SqlParameter("@KontrSer", IIf(wKontrSer = "", DBNull.Value, wKontrSer)))
 
                     .Parameters.Add(New SqlClient.SqlParameter("@TipUred", "W"))
                     .Parameters.Add(New SqlClient.SqlParameter("@Rbr", bStavkiLPopis(I).Rbr))

@@ -224,7 +224,7 @@ Public Class BazaPopis
     End Function
 #End Region
 
-#Region "Statizstat dodadeni"
+#Region "Shared dodadeni"
     Public Shared Function NajdiPoslPopis(ByVal cnTek As SqlConnection, ByVal wSifOe As String) As ZaglPopis
         Dim tempZagl As ZaglPopis
         Dim cmTemp As New SqlCommand

@@ -183,19 +183,19 @@ Public Class OpstBrzArt
     ''' the stored prices unchanged.
     ''' </summary>
     Protected Overrides Sub IzlezOdPole()
-        Dim Lokot As String = Me.Text.Trim
+        Dim wVlez As String = Me.Text.Trim
 
         Dim LoklArt As BazaKatartCE.ArtPolinja
-        If Lokot = "" Then
+        If wVlez = "" Then
             Me.Text = ""
             OpisPole = ""
             Return
-        ElseIf Char.IsDigit(Convert.ToChar(Lokot.Substring(0, 1))) OrElse (AlfaSifArt = "D" AndAlso Lokot.Substring(0, 1) <> "*" AndAlso Lokot.Substring(0, 1) <> "%") Then
+        ElseIf Char.IsDigit(Convert.ToChar(wVlez.Substring(0, 1))) OrElse (AlfaSifArt = "D" AndAlso wVlez.Substring(0, 1) <> "*" AndAlso wVlez.Substring(0, 1) <> "%") Then
             Dim wSif6Zn As String
             If AlfaSifArt = "D" Then
-                wSif6Zn = Lokot
+                wSif6Zn = wVlez
             Else
-                wSif6Zn = TekProm.SrediSifra(Lokot, 6) 'prvo dopolni do 6 zn so nuli:)
+                wSif6Zn = TekProm.SrediSifra(wVlez, 6) 'prvo dopolni do 6 zn so nuli:)
             End If
 
             UnvCE.KonekcProvAkt()
@@ -423,21 +423,21 @@ Prbraj:
         ' and a 5-character code gets a leading zero. For example, "2123450012505" gives article
         ' "012345" and quantity 1.25.
         If BarKodot.Length = 13 AndAlso BarKodot.StartsWith("2") Then 'na proizvodi so privaten barkod
-            Dim Donecetochka As String = BarKodot.Substring(1, KlkChrSifArtPrivBar)
+            Dim SifraOdBarKod As String = BarKodot.Substring(1, KlkChrSifArtPrivBar)
 
             If KlkChrSifArtPrivBar = 5 Then
-                Donecetochka = "0" & Donecetochka
+                SifraOdBarKod = "0" & SifraOdBarKod
             End If
-            Dim ImaCekirano As String = Konv.ObjVoDec(CInt(BarKodot.Substring(7, 5)) / 1000).ToString("0.###")
+            Dim KolicOdBarKod As String = Konv.ObjVoDec(CInt(BarKodot.Substring(7, 5)) / 1000).ToString("0.###")
 
             Dim PrivArt As BazaKatartCE.ArtPolinja
-            If BazaKatartCE.ZemiStr(Donecetochka, PrivArt) Then
+            If BazaKatartCE.ZemiStr(SifraOdBarKod, PrivArt) Then
                 Me.Text = PrivArt.Sifra_Art
                 Me.bVoPanel.SlednaKontrola(Me)
 
                 ' Raised after the code is set and focus has moved, so handlers see the article
                 ' already in the box.
-                RaiseEvent OdPrivatenBarKod(ImaCekirano)
+                RaiseEvent OdPrivatenBarKod(KolicOdBarKod)
 
                 wReturn = True
             End If

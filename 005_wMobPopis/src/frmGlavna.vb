@@ -541,7 +541,7 @@ Public Class frmGlavna
         wStav.Broj_Lista = wDokrSite.Broj_Lista
         wStav.PopisID = wDokrSite.PopisId
 
-        Dim NemaGreska As Boolean = False
+        Dim ImaGreska As Boolean = False
 
 
         For i = 0 To rRows - 1
@@ -551,10 +551,10 @@ Public Class frmGlavna
 
             If sArt <> "" Then
                 wStav.Sifra_Art = sArt
-                ' The first failed insert stops the loop. NemaGreska then makes the function
+                ' The first failed insert stops the loop. ImaGreska then makes the function
                 ' return False, and the caller rolls back.
                 If Not BazaPopListiCE.ZacuvajPopListi(sqlTransCE, wStav) Then
-                    NemaGreska = True
+                    ImaGreska = True
                     Exit For
                 End If
             End If
@@ -562,7 +562,7 @@ Public Class frmGlavna
 
         Next
 
-        If NemaGreska Then
+        If ImaGreska Then
             UspesnoZac = False
 
 
@@ -748,14 +748,14 @@ Public Class frmGlavna
         Dim i, j As Integer
         Dim wArt As String
         Dim MnozSostoj As Decimal
-        Dim UsuedSostojba, bNula As Boolean
+        Dim ImaIzbrisani, bNula As Boolean
         Dim rr As DataRow
         TabStavki = pnlStavki.TabStavki
         rowsTabSt = TabStavki.Rows.Count
         tblSoZalihi = dsSoZalihi.Tables(0)
         rowsTblSoZal = tblSoZalihi.Rows.Count
 
-        UsuedSostojba = False
+        ImaIzbrisani = False
 
         i = 0
         ' A Do loop with a hand-kept index is used because rows are deleted while walking the
@@ -783,7 +783,7 @@ Public Class frmGlavna
 
                 If bNula Then
                     TabStavki.Rows(i).Delete()
-                    UsuedSostojba = True
+                    ImaIzbrisani = True
                     rowsTabSt = rowsTabSt - 1
                 Else
                     TabStavki.Rows(i).Item("Kolic") = MnozSostoj
@@ -797,7 +797,7 @@ Public Class frmGlavna
 
         ' AcceptChanges runs only when at least one row was deleted. When it runs, it also accepts
         ' the Kolic values written above.
-        If UsuedSostojba Then
+        If ImaIzbrisani Then
             TabStavki.AcceptChanges()
         End If
 

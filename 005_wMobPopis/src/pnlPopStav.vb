@@ -665,14 +665,14 @@ Public Class pnlPopStav
     ''' </summary>
     Private Sub txtKolic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKolic.Validated
 
-        Dim Vrakim As String = txtBrzArt.Text.Trim
-        If Vrakim = "" Then
+        Dim SifArt As String = txtBrzArt.Text.Trim
+        If SifArt = "" Then
             Exit Sub
         End If
 
         If txtBrzArt.ImaKomerc > 0 Then
-            Dim CePna As Decimal = Konv.TxtVoDec(txtKolic.Text) / txtBrzArt.ImaKomerc
-            txtPakuv.Text = CePna.ToString
+            Dim BrPakuv As Decimal = Konv.TxtVoDec(txtKolic.Text) / txtBrzArt.ImaKomerc
+            txtPakuv.Text = BrPakuv.ToString
         End If
     End Sub
 
@@ -743,15 +743,15 @@ Public Class pnlPopStav
 
     Private Sub txtPakuv_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPakuv.Validated
 
-        Dim Vrakim As String = txtBrzArt.Text.Trim
-        If Vrakim = "" Then
+        Dim SifArt As String = txtBrzArt.Text.Trim
+        If SifArt = "" Then
             Exit Sub
         End If
 
         If txtBrzArt.ImaKomerc > 0 Then
             ' Quantity = packages * pack size, for example 3 * 12 = 36.
-            Dim CePna As Decimal = Konv.TxtVoDec(txtPakuv.Text) * txtBrzArt.ImaKomerc
-            txtKolic.Text = CePna.ToString
+            Dim NovaKolic As Decimal = Konv.TxtVoDec(txtPakuv.Text) * txtBrzArt.ImaKomerc
+            txtKolic.Text = NovaKolic.ToString
         End If
     End Sub
 
@@ -772,11 +772,11 @@ Public Class pnlPopStav
             ' Focus is moved off the text boxes first so their Validated handlers run and
             ' recalculate quantity from packages (or back) before the values are saved.
             cmdOdPocetok.Focus()
-            Dim Prazna As Boolean = True
-            If txtBrzArt.Text.Trim = "" Then Prazna = False
+            Dim ImaArtikl As Boolean = True
+            If txtBrzArt.Text.Trim = "" Then ImaArtikl = False
             ZapisiStavka()
             txtBrzArt.Focus()
-            If Prazna Then
+            If ImaArtikl Then
                 If Nasoka = NapredNazad.Napred Then
                     bTekovnaStavka += 1
                 Else
@@ -1088,10 +1088,10 @@ Public Class pnlPopStav
             'ako nema komerc na nivo na artikl. primer koga ima dosta polinja
             Return True
         Else
-            Dim MozAmLiToce As Decimal = Konv.TxtVoDec(txtPakuv.Text)
-            If MozAmLiToce < 1 Then             '0,5
+            Dim BrPakuv As Decimal = Konv.TxtVoDec(txtPakuv.Text)
+            If BrPakuv < 1 Then             '0,5
                 Return True
-            ElseIf MozAmLiToce <> Decimal.Floor(MozAmLiToce) Then   '5,5
+            ElseIf BrPakuv <> Decimal.Floor(BrPakuv) Then   '5,5
                 Return True
             Else    '2,00
                 Return False

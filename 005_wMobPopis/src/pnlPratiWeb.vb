@@ -216,7 +216,7 @@ Partial Public Class pnlPratiWeb
         Dim StatusPoradi As String
         Dim OK As Boolean = True
 
-        Dim Isprazni As String = ""
+        Dim wSql As String = ""
 
         Dim STiP As String
         If Sto = "P" Then
@@ -227,13 +227,13 @@ Partial Public Class pnlPratiWeb
             If Sto = "P" Then
                 ' Only sheets whose Prenesen is not 'D' are sent. PopolniGrid sets 'D' after a
                 ' send, so a sheet is not resent on the next run.
-                Isprazni = "SELECT * FROM ePopis WHERE (Prenesen IS NULL OR Prenesen<>'D') ORDER BY Broj_Lista"
+                wSql = "SELECT * FROM ePopis WHERE (Prenesen IS NULL OR Prenesen<>'D') ORDER BY Broj_Lista"
             End If
 
             With cmmnd
                 .Connection = modPrv.cn
                 .CommandType = CommandType.Text
-                .CommandText = Isprazni
+                .CommandText = wSql
             End With
             daP.SelectCommand = cmmnd
             daP.Fill(dsP)
@@ -242,11 +242,11 @@ Partial Public Class pnlPratiWeb
             If Sto = "P" Then
                 ' Lines are selected with the same "not transferred" condition as the sheets, so
                 ' every fetched line belongs to a fetched sheet.
-                Isprazni = "SELECT * FROM ePopListi WHERE PopisID IN (SELECT PopisID FROM ePopis WHERE (Prenesen IS NULL OR Prenesen<>'D')) ORDER BY Broj_Lista,Rbr"
+                wSql = "SELECT * FROM ePopListi WHERE PopisID IN (SELECT PopisID FROM ePopis WHERE (Prenesen IS NULL OR Prenesen<>'D')) ORDER BY Broj_Lista,Rbr"
                 With cmmnd
                     .Connection = modPrv.cn
                     .CommandType = CommandType.Text
-                    .CommandText = Isprazni
+                    .CommandText = wSql
                 End With
                 ' The same command object is reused. This works only because the first Fill has
                 ' already run before CommandText is changed.

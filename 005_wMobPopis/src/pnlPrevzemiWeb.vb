@@ -51,8 +51,8 @@ Public Class pnlPrevzemiWeb
     End Sub
 
     Private Sub DrugoInic()
-        Dim Y As Integer = 66
-        Dim X As Integer = 27
+        Dim X As Integer = 66
+        Dim Y As Integer = 27
         Dim TekstKor As String
         Dim TekstBaz As String
         Dim TekstPoint As String
@@ -64,31 +64,31 @@ Public Class pnlPrevzemiWeb
         TekstBaz = BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("ImeBaza")
         TekstPoint = BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("IPAdr")
 
-        Me.txtKorisnik = New OpstParLblTxtOpis(Me, Y, X, 90, "k-korisnik", 50, "")
+        Me.txtKorisnik = New OpstParLblTxtOpis(Me, X, Y, 90, "k-korisnik", 50, "")
         Me.txtKorisnik.Text = TekstKor
         ' This description carries the database name used in the connection string.
         Me.txtKorisnik.PoleOpis = TekstBaz
-        X += 22
-        Me.txtPwd = New OpstParLblTxtOpis(Me, Y, X, 90, "k-lozinka", 100, "") 'NEMA PRIPREMA ZA POSLEDICITE....
+        Y += 22
+        Me.txtPwd = New OpstParLblTxtOpis(Me, X, Y, 90, "k-lozinka", 100, "") 'NEMA PRIPREMA ZA POSLEDICITE....
         Me.txtPwd.PasswordChar = "*"c
         ' This description carries the server address used in the connection string.
         Me.txtPwd.PoleOpis = TekstPoint
 
-        X += 22 '3 nova TB
-        Me.txtOrgEd = New OpstParLblTxt(Me, Y + 50, X, 35, "k-samoodorg")
+        Y += 22 '3 nova TB
+        Me.txtOrgEd = New OpstParLblTxt(Me, X + 50, Y, 35, "k-samoodorg")
         Me.txtOrgEd.Text = modPrv.TekovnaOrgEd
-        X += 22
-        Me.txtKolkuDena = New OpstParLblTxt(Me, Y + 50, X, 35, "k-dena-promet")
+        Y += 22
+        Me.txtKolkuDena = New OpstParLblTxt(Me, X + 50, Y, 35, "k-dena-promet")
         ' 0 means no date filter. In the direct path, 0 also clears all local barcodes before
         ' they are downloaded again.
         Me.txtKolkuDena.Text = "0"
-        X += 22
-        Me.txtBrDok = New OpstParLblTxtOpis(Me, Y, X, 55, "k-stavki", 85, "")
+        Y += 22
+        Me.txtBrDok = New OpstParLblTxtOpis(Me, X, Y, 55, "k-stavki", 85, "")
         Me.txtBrDok.Enabled = False
-        X += 22
-        Me.chAktiven = New OpstCheckBox(Me, 225, X, "Àêòèâ.", 175, False)
+        Y += 22
+        Me.chAktiven = New OpstCheckBox(Me, 225, Y, "Àêòèâ.", 175, False)
 
-        Me.chkTipPrevz = New OpstCheckBox(Me, 8, X, "", 90, False)
+        Me.chkTipPrevz = New OpstCheckBox(Me, 8, Y, "", 90, False)
         Dim ImaKom As Integer = Konv.ObjVoInt(BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("Kom"))
         With Me.chkTipPrevz
             .Width = Me.Width - 30

@@ -384,8 +384,8 @@ Partial Public Class pnlVer
             End Try
 
 
-            Dim SqlCommand1We As New SqlCommand
-            With SqlCommand1We
+            Dim cmdKonfig As New SqlCommand
+            With cmdKonfig
                 .Connection = SqlKonekcija
                 .CommandText = "SELECT ImePret FROM Konfig"
                 .CommandType = CommandType.Text
@@ -393,7 +393,7 @@ Partial Public Class pnlVer
 
 
             Dim rdrKonf As SqlDataReader
-            rdrKonf = SqlCommand1We.ExecuteReader
+            rdrKonf = cmdKonfig.ExecuteReader
             Dim wImePret As String
 
             ' Only the first Konfig row is read. With no rows, nothing is shown.
