@@ -328,26 +328,25 @@ Public Class BazaDokr
 
 
          For j = 0 To UBound(TekStavr)
-            Dim indVnes As Integer = j
 
                     ' Toc200 sums gross line values. With DanDokCena "D" the price already holds
                     ' VAT; otherwise VAT is added. Matching prices give the same total: 2 x 118 x
                     ' 0.9 = 212.4 and 2 x 100 x 0.9 x 1.18 = 212.4.
                     If TekStavr(j).DanDokCena = "D" Then
-                      Toc200 = Toc200 + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).DokCena * (1 - (TekStavr(indVnes).Uces / 100)))
+                      Toc200 = Toc200 + (TekStavr(j).Kolicina * TekStavr(j).DokCena * (1 - (TekStavr(j).Uces / 100)))
                     Else
-                      Toc200 = Toc200 + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).DokCena * (1 - (TekStavr(indVnes).Uces / 100)) * ((1 + (TekStavr(j).POsn / 100))))
+                      Toc200 = Toc200 + (TekStavr(j).Kolicina * TekStavr(j).DokCena * (1 - (TekStavr(j).Uces / 100)) * ((1 + (TekStavr(j).POsn / 100))))
                     End If
 
             ' MagVr is kept net and MagVrDan gross, and VratiDanMagCenaVoDok says which of the two
             ' MagCena already is. Example with MagCena 59 including 18% VAT and quantity 2: MagVr
             ' 100, MagVrDan 118.
             If VratiDanMagCenaVoDok = "N" Then
-               MagVr = MagVr + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).MagCena)
-               MagVrDan = MagVrDan + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).MagCena * (1 + (TekStavr(indVnes).POsn / 100)))
+               MagVr = MagVr + (TekStavr(j).Kolicina * TekStavr(j).MagCena)
+               MagVrDan = MagVrDan + (TekStavr(j).Kolicina * TekStavr(j).MagCena * (1 + (TekStavr(j).POsn / 100)))
             Else
-               MagVr = MagVr + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).MagCena / (1 + (TekStavr(indVnes).POsn / 100)))
-               MagVrDan = MagVrDan + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).MagCena)
+               MagVr = MagVr + (TekStavr(j).Kolicina * TekStavr(j).MagCena / (1 + (TekStavr(j).POsn / 100)))
+               MagVrDan = MagVrDan + (TekStavr(j).Kolicina * TekStavr(j).MagCena)
             End If
 
             ' Rates of 15 and above go to Danok1, and all lower rates, including 0, go to Danok2.
@@ -357,22 +356,22 @@ Public Class BazaDokr
                     If TekStavr(j).DanDokCena = "D" Then
                ' VAT is taken out of the gross value: 212.4 / 1.18 x 0.18 = 32.4, the same as 180
                ' x 0.18 on the net branch.
-               wDanok1 = wDanok1 + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).DokCena * (1 - (TekStavr(indVnes).Uces / 100)) * (1 - (Popust / 100))) / (1 + (TekStavr(indVnes).POsn / 100)) * TekStavr(indVnes).POsn / 100
+               wDanok1 = wDanok1 + (TekStavr(j).Kolicina * TekStavr(j).DokCena * (1 - (TekStavr(j).Uces / 100)) * (1 - (Popust / 100))) / (1 + (TekStavr(j).POsn / 100)) * TekStavr(j).POsn / 100
                     Else
-                        wDanok1 = wDanok1 + (TekStavr(indVnes).Kolicina * TekStavr(indVnes).DokCena * (1 - (TekStavr(indVnes).Uces / 100)) * (1 - (Popust / 100)) * TekStavr(indVnes).POsn / 100)
+                        wDanok1 = wDanok1 + (TekStavr(j).Kolicina * TekStavr(j).DokCena * (1 - (TekStavr(j).Uces / 100)) * (1 - (Popust / 100)) * TekStavr(j).POsn / 100)
                     End If
                ' Input VAT divides MagCena by 1 + rate under both settings of
                ' VratiDanMagCenaVoDok.
-               wPDanok1 = wPDanok1 + ((TekStavr(indVnes).Kolicina * TekStavr(indVnes).MagCena) / (1 + (TekStavr(indVnes).POsn / 100))) * TekStavr(indVnes).POsn / 100
+               wPDanok1 = wPDanok1 + ((TekStavr(j).Kolicina * TekStavr(j).MagCena) / (1 + (TekStavr(j).POsn / 100))) * TekStavr(j).POsn / 100
 
             Else
 
                     If TekStavr(j).DanDokCena = "D" Then
-               wDanok2 = wDanok2 + ((TekStavr(indVnes).Kolicina * TekStavr(indVnes).DokCena * (1 - (TekStavr(indVnes).Uces / 100)) * (1 - (Popust / 100))) / (1 + (TekStavr(indVnes).POsn / 100)) * TekStavr(indVnes).POsn / 100)
+               wDanok2 = wDanok2 + ((TekStavr(j).Kolicina * TekStavr(j).DokCena * (1 - (TekStavr(j).Uces / 100)) * (1 - (Popust / 100))) / (1 + (TekStavr(j).POsn / 100)) * TekStavr(j).POsn / 100)
                     Else
-                        wDanok2 = wDanok2 + ((TekStavr(indVnes).Kolicina * TekStavr(indVnes).DokCena * (1 - (TekStavr(indVnes).Uces / 100)) * (1 - (Popust / 100)) * TekStavr(indVnes).POsn / 100))
+                        wDanok2 = wDanok2 + ((TekStavr(j).Kolicina * TekStavr(j).DokCena * (1 - (TekStavr(j).Uces / 100)) * (1 - (Popust / 100)) * TekStavr(j).POsn / 100))
                     End If
-               wPDanok2 = wPDanok2 + ((TekStavr(indVnes).Kolicina * TekStavr(indVnes).MagCena) / (1 + (TekStavr(indVnes).POsn / 100)) * TekStavr(indVnes).POsn / 100)
+               wPDanok2 = wPDanok2 + ((TekStavr(j).Kolicina * TekStavr(j).MagCena) / (1 + (TekStavr(j).POsn / 100)) * TekStavr(j).POsn / 100)
             End If
          Next j
 

@@ -157,9 +157,8 @@ Public Class BazaKatArt
                 rdGet.Close()
             End With
         Catch ex As Exception
-            Dim greska As String = ex.Message
             ' The message is appended, so text the caller already placed in wPorakaGreska is kept.
-            wPorakaGreska += greska
+            wPorakaGreska += ex.Message
             Try
                 If rdGet IsNot Nothing Then
                     rdGet.Close()

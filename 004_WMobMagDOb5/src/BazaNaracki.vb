@@ -31,9 +31,9 @@ Public Class BazaNaracki
     End Function
     Private Shared Sub ParamKlucNar(ByVal MojCmd As SqlCommand, ByVal wKlucNaracki As KlucNaracki)
         With MojCmd
-            .Parameters.Add(New SqlParameter("@Sifra_Oe", CType(wKlucNaracki.Sifra_Oe, Int32)))
-            .Parameters.Add(New SqlParameter("@Sifra_Nar", CType(wKlucNaracki.Sifra_Nar, Int32)))
-            .Parameters.Add(New SqlParameter("@Broj_Nar", CType(wKlucNaracki.Broj_Nar, Int32)))
+            .Parameters.Add(New SqlParameter("@Sifra_Oe", wKlucNaracki.Sifra_Oe))
+            .Parameters.Add(New SqlParameter("@Sifra_Nar", wKlucNaracki.Sifra_Nar))
+            .Parameters.Add(New SqlParameter("@Broj_Nar", wKlucNaracki.Broj_Nar))
         End With
     End Sub
     ''' <summary>
@@ -63,7 +63,7 @@ Public Class BazaNaracki
                     wSitePolinjaNar.Identif_Br = ObjVoStr(MojRead("Identif_Br"))
                     wSitePolinjaNar.Sifra_Kup = ObjVoStr(MojRead("Sifra_Kup"))
                     wSitePolinjaNar.Sifra_Obj = ObjVoStr(MojRead("Sifra_Obj"))
-                    wSitePolinjaNar.Datum_Nar = CType(ObjVoDate(MojRead("Datum_Nar")), Date)
+                    wSitePolinjaNar.Datum_Nar = ObjVoDate(MojRead("Datum_Nar"))
                     wSitePolinjaNar.Uces = ObjVoDec(MojRead("Uces"))
                     wSitePolinjaNar.Kasa = ObjVoDec(MojRead("Kasa"))
                     wSitePolinjaNar.Rok = ObjVoInt(MojRead("Rok"))
@@ -311,8 +311,8 @@ Public Class BazaNaracki
                 .Transaction = sqlTrans
                 .CommandTimeout = bTimeOut
                 .Parameters.Clear()
-                .Parameters.Add(New SqlParameter("@DokrID", CType(DokrId, Int32)))
-                .Parameters.Add(New SqlParameter("@NarID", CType(NarID, Int32)))
+                .Parameters.Add(New SqlParameter("@DokrID", DokrId))
+                .Parameters.Add(New SqlParameter("@NarID", NarID))
                 .ExecuteNonQuery()
                 JavZapisDok = True
             End With
@@ -490,7 +490,7 @@ Public Class BazaNaracki
     Private Shared Sub ParamKluc(ByVal Sifra_OE As String, ByVal Sifra_Nar As String, ByVal wBroj_Nar As String, ByVal MojCmd As SqlClient.SqlCommand)
         With MojCmd
             .Parameters.Add(New SqlParameter("@Sifra_oe", Convert.ToInt16(Sifra_OE)))
-            .Parameters.Add(New SqlParameter("@Sifra_nar", CType(Sifra_Nar, String)))
+            .Parameters.Add(New SqlParameter("@Sifra_nar", Sifra_Nar))
             .Parameters.Add(New SqlParameter("@Broj_Nar", Convert.ToInt32(wBroj_Nar)))
         End With
     End Sub

@@ -136,7 +136,7 @@ Public Class FtpClient
 
             ' success is True at this point, so fFailIfExists is set and the download fails if the
             ' local file already exists.
-            success = FtpGetFile(hFtpSession, fileName, rLokDir & fileName, success, 1, 2, 0)
+            success = FtpGetFile(hFtpSession, fileName, rLokDir & fileName, success, 1, INTERNET_FLAG_TRANSFER_BINARY, 0)
             If (Not success) Then Throw New Exception
 
         Catch e As Exception

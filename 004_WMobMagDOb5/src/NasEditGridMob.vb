@@ -297,7 +297,7 @@ Public Class NasEditGridMob
             DataSource = DirectCast(DataSource, DataTable).DefaultView
         End If
         DataView = DirectCast(DataSource, DataView)
-        Columns = CStr((DataView).Table.Columns(col).ColumnName)
+        Columns = DataView.Table.Columns(col).ColumnName
         If DataView.Sort.StartsWith(Columns) Then
             'obrni go sortiranjeto
 

@@ -29,8 +29,7 @@ Public Class OpstTextBox
     ''' Always True here.
     ''' </summary>
     Public Overridable Function VoRed() As Boolean
-        Dim nVrati As Boolean = True
-        Return nVrati
+        Return True
 
     End Function
 

@@ -148,8 +148,7 @@ Public Class RutPotvrdiDok
                         BrKopiiFak, "", SakamVoSifraDok, OnLineReUse, _
                         wOpisDok, wOpisBr, wStavNarac, ImaNar)
                 Else
-                    Dim sifNar As Integer = BazaKonfigCE.TekOpcii.Sifra_Nar_Vo_Nar
-                    SnimenaPakLista = BazaNaracki.ZacuvajNaracka(sifNar, wPakListaGlava, tblFaktZbirniStavki, PolinjaNaracka, _
+                    SnimenaPakLista = BazaNaracki.ZacuvajNaracka(BazaKonfigCE.TekOpcii.Sifra_Nar_Vo_Nar, wPakListaGlava, tblFaktZbirniStavki, PolinjaNaracka, _
                         BrKopiiFak, "", "", OnLineReUse, _
                         wOpisDok, ImaDok, DokrId_Za_Narac)
                 End If

@@ -126,7 +126,7 @@ Partial Public Class frmGlavna
                         For j As Int32 = 0 To dg.TableStyles.Count - 1
                             With dg.TableStyles.Item(j)
                                 For k As Int32 = 0 To .GridColumnStyles.Count - 1
-                                    .GridColumnStyles(k).Width = Convert.ToInt32((.GridColumnStyles(k).Width * 2))
+                                    .GridColumnStyles(k).Width = .GridColumnStyles(k).Width * 2
                                 Next
                             End With
                         Next

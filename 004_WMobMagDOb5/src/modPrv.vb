@@ -374,8 +374,7 @@ Module modPrv
     ''' Always returns True.
     ''' </summary>
     Function ImaKon() As Boolean
-        Dim Postoi As Boolean = True
-        Return Postoi
+        Return True
     End Function
     ''' <summary>
     ''' Only the first row of Konfig is read. The server connection is closed through

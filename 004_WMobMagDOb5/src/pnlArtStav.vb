@@ -15,7 +15,7 @@ Public Class pnlArtStav
     Private bVisGridKratok As Int32
     Private bVisGridDolg As Int32
     Private bPrethTikovi As Int64 = 0
-    Private bEdnaSekundaImaTikovi As Int64 = CType(10000000, Int64)
+    Private bEdnaSekundaImaTikovi As Int64 = TimeSpan.TicksPerSecond
     Private bBlokSekundiCitac As Int32 = 1
     Private ArtSir As String = TekParam.ZemiOpciiodKonfigSQLB("ArtSir")
     Private AlfaSifArt As String = TekParam.ZemiOpciiodKonfigSQLB("AlfaKatArt")
@@ -1158,13 +1158,13 @@ Public Class pnlArtStav
             If PrikPaketiZaImaKomerc = "D" Then
                 ' When packages are shown, both quantity and packages are taken back from the
                 ' dialog as returned. Quantity is not recomputed from packages here.
-                tr.Item("Tezina") = CDec(frmPoed.Kolic)
-                tr.Item("Paketi") = CDec(frmPoed.Paketi)
+                tr.Item("Tezina") = frmPoed.Kolic
+                tr.Item("Paketi") = frmPoed.Paketi
             Else
-                tr.Item("Tezina") = CDec(frmPoed.Kolic)
+                tr.Item("Tezina") = frmPoed.Kolic
             End If
             If Kgr_AltKolic = "D" Then
-                tr.Item("AltKolic") = CDec(frmPoed.AltKolic)
+                tr.Item("AltKolic") = frmPoed.AltKolic
             End If
             Call IznosRedica(tr)
             Call IznosDokument()
@@ -1203,7 +1203,7 @@ Public Class pnlArtStav
     ''' Blank, zero or non-numeric text is ignored once the box has been cleared.
     ''' </summary>
     Private Sub txtKolic_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtKolic.Validated
-        Dim wtrKolic As String = CStr(txtKolic.Text.Trim)
+        Dim wtrKolic As String = txtKolic.Text.Trim
         Dim wKolic As Decimal = TxtVoDec(wtrKolic)
         Dim wAlKol As Decimal
         Dim wAltKolic As Decimal
@@ -1255,7 +1255,7 @@ Public Class pnlArtStav
 #End Region
 
     Private Sub txtPaket_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtPaket.Validated
-        Dim wtrPaket As String = CStr(txtPaket.Text.Trim)
+        Dim wtrPaket As String = txtPaket.Text.Trim
         Dim wPaket As Decimal = TxtVoDec(wtrPaket)
         Dim wImaKom As Decimal
         txtPaket.Text = ""
@@ -1287,7 +1287,7 @@ Public Class pnlArtStav
     End Sub
 #Region "Promeni Altkolic"
     Private Sub txtAltKolic_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAltKolic.Validated
-        Dim wtrKolA As String = CStr(txtAltKolic.Text.Trim)
+        Dim wtrKolA As String = txtAltKolic.Text.Trim
         Dim wKolA As Decimal = TxtVoDec(wtrKolA)
         Dim wKolN As Decimal
         Dim wDrgKol As Decimal

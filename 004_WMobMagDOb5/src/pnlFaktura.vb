@@ -518,11 +518,10 @@ Partial Public Class pnlFaktura
         Dim wSifArt As String
         Dim nKolic As Decimal
 
-        Dim ftblFaktura As DataTable = tblFaktura
 
-        nVkStav = ftblFaktura.Rows.Count
+        nVkStav = tblFaktura.Rows.Count
         For nStav = 0 To nVkStav - 1
-            oRow = ftblFaktura.Rows(nStav)
+            oRow = tblFaktura.Rows(nStav)
             wSifArt = oRow("Sifra_Art").ToString.Trim
             nKolic = Konv.TxtVoDec(oRow("Kolic").ToString)
             ' Returns True on the first row with a non-blank article code. The quantity is not

@@ -143,8 +143,8 @@ Public Class pnlSiteDok
                 .Parameters.Clear()
                 ' A zero unit or document type means "no filter" and is sent as NULL, so the
                 ' procedure is expected to return all units or types.
-                .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", CObj(IIf(bBrOe <> 0, bBrOe, DBNull.Value))))
-                .Parameters.Add(New SqlClient.SqlParameter("@ListaTipDok", CObj(IIf(bSifDok <> 0, bSifDok, DBNull.Value))))
+                .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", IIf(bBrOe <> 0, bBrOe, DBNull.Value)))
+                .Parameters.Add(New SqlClient.SqlParameter("@ListaTipDok", IIf(bSifDok <> 0, bSifDok, DBNull.Value)))
                 ' An empty current customer is sent as NULL rather than an empty string, so all
                 ' customers are listed.
                 If TekKomint = "" Then
