@@ -27,8 +27,7 @@ Public Class BazaPopis
 
 #Region "Overrides"
     Public Overrides Function InternoIme() As String
-        Dim IntIme As String = "Popis"
-        Return IntIme
+        Return "Popis"
     End Function
 
     Protected Overrides Sub KlucReset()
@@ -84,7 +83,7 @@ Public Class BazaPopis
             .Parameters.Clear()
             ' The org unit is sent as text here. Delete and load convert it with Convert.ToInt16,
             ' so a non-numeric code or one above 32767 throws there but not here.
-            .Parameters.Add(New SqlParameter("@Sifra_OE", Convert.ToString(bSifOE)))
+            .Parameters.Add(New SqlParameter("@Sifra_OE", bSifOE))
             .Parameters.Add(New SqlParameter("@Datum", bDatum))
             .Parameters.Add(New SqlParameter("@Opis", bOpis))
             .Parameters.Add(New SqlParameter("@Celosen", bCelosen))

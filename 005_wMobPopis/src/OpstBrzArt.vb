@@ -88,7 +88,7 @@ Public Class OpstBrzArt
         ElseIf wPole.StartsWith(IfcBarKodUnv.PrefixCitliv) Then
             bMojGrid.DataSource = Nothing
             bMojGrid.Visible = False
-        ElseIf wPole.Substring(0, 1) = "*" AndAlso wPole.Length > 6 Then
+        ElseIf wPole.Substring(0, 1) = "*" AndAlso wPole.Length > KOLKU_MINBARKOD Then
 
 
             Text = IfcBarKodUnv.PrefixCitliv & wPole.Substring(1)
@@ -249,7 +249,7 @@ Public Class OpstBrzArt
             Else
                 Dim DaliPrebarajVoImeArt As Boolean = True
                 If BrzoSt.StartsWith("*") Then
-                    If BrzoSt.Length > 6 Then 'limited 6 za celen bkod
+                    If BrzoSt.Length > KOLKU_MINBARKOD Then 'limited 6 za celen bkod
                         Me.Text = IfcBarKodUnv.PrefixCitliv & BrzoSt.Substring(1)
                         Me.SelectionStart = Me.Text.Length
                         GoTo MaticnoUpuv

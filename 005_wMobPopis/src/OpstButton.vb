@@ -17,9 +17,7 @@ Public Class OpstButton
     ''' Returns Nothing here. Overrides supply the next control.
     ''' </summary>
     Public Overridable Function SlednaKontrola(ByVal OdKontrol As System.Windows.Forms.Control) As System.Windows.Forms.Control
-        Dim Vracam As System.Windows.Forms.Control = Nothing
-
-        Return Vracam
+        Return Nothing
     End Function
 
 

@@ -28,7 +28,7 @@ Public Class OpstTextDate
     End Sub
     Private Sub CistoInic(ByVal wDatum As DateTime)
         bDatum = wDatum
-        Me.Text = bDatum.ToShortDateString().ToString()
+        Me.Text = bDatum.ToShortDateString()
     End Sub
 
 End Class

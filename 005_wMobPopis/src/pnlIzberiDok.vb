@@ -156,8 +156,7 @@ Public Class pnlIzberiDok
     End Sub
 
     Private Sub GridPrik_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles bGridPrik.KeyUp
-        ' Key code 134 is treated the same as Enter (13).
-        If e.KeyCode = 13 OrElse e.KeyCode = 134 Then
+        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.F23 Then
             Call SmestiVoTxt(bGridPrik.CurrentRowIndex)
         ElseIf e.KeyCode = Keys.Escape Then
             RaiseEvent BaraIzlez(frmGlavna.IzlezniStatusi.Nazad)

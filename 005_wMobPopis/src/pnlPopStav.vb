@@ -589,8 +589,8 @@ Public Class pnlPopStav
     End Sub
 
     Private Sub txtKolic_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtKolic.KeyDown
-        ' Enter, key code 134, or Down on a Pocket PC saves the line and moves to the next.
-        If e.KeyCode = Keys.Enter OrElse e.KeyCode = 134 OrElse _
+        ' Enter, F23, or Down on a Pocket PC saves the line and moves to the next.
+        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.F23 OrElse _
             (e.KeyCode = Keys.Down AndAlso DaliPocketPC = "D") Then
             'zapis ne prasuva
             e.Handled = True
@@ -677,7 +677,7 @@ Public Class pnlPopStav
     End Sub
 
     Private Sub txtPakuv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtPakuv.KeyDown
-        If e.KeyCode = Keys.Enter OrElse e.KeyCode = 134 OrElse _
+        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.F23 OrElse _
             (e.KeyCode = Keys.Down AndAlso DaliPocketPC = "D") Then
             ' Enter saves here only when no quantity is needed; otherwise the key is left
             ' unhandled.
@@ -819,7 +819,7 @@ Public Class pnlPopStav
     End Sub
 
     Private Sub GridPrik_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles bGridPrik.KeyUp
-        If e.KeyCode = Keys.Enter OrElse e.KeyCode = 134 Then
+        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.F23 Then
             SmestiVoTxt(bGridPrik.CurrentRowIndex)
         End If
     End Sub

@@ -83,7 +83,7 @@ Partial Public Class pnlPratiWeb
         Dim KomDoAdap As Integer = Konv.ObjVoInt(BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("Kom"))
         chkTipPrak.Width = MyBase.Width - 30
         ' Web mode is the default when the configured "Kom" value is above zero.
-        chkTipPrak.Checked = CBool(IIf(KomDoAdap > 0, True, False))
+        chkTipPrak.Checked = KomDoAdap > 0
 
         ' The label is placed just above the grid, and the checkbox above the label. That order
         ' requires the grid to be positioned first.

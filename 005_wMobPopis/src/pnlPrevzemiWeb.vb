@@ -96,7 +96,7 @@ Public Class pnlPrevzemiWeb
             ' Ticked means the download goes through the web service, and unticked means a
             ' direct connection to the central SQL server. The default is ticked when the
             ' configured Kom value is above 0.
-            .Checked = CType(IIf(ImaKom > 0, True, False), Boolean)
+            .Checked = ImaKom > 0
         End With
 
         With Me.chAktiven
@@ -356,7 +356,7 @@ Public Class pnlPrevzemiWeb
                         If ISter Then 'Samo vo slucaj deka ja ima ovaa sifra vo katalogot
                             tBroj = .Rows(nBrBark).Item("Nom").ToString().Trim
                             If nBrArt Mod 26 = 0 Then
-                                Me.txtBrDok.PoleOpis = sSifra + "/" + tBroj.ToString
+                                Me.txtBrDok.PoleOpis = sSifra + "/" + tBroj
                             End If
                             BarInfo.Sifra_Art = sSifra
                             BarInfo.Nom = tBroj
@@ -653,7 +653,7 @@ Public Class pnlPrevzemiWeb
                     If ISter Then 'Samo vo slucaj deka ja ima ovaa sifra vo katalogot
                         tBroj = .Rows(brZapis).Item("Nom").ToString().Trim
                         If BrPrevzeto Mod 26 = 0 Then
-                            Me.txtBrDok.PoleOpis = sSifra + "/" + tBroj.ToString
+                            Me.txtBrDok.PoleOpis = sSifra + "/" + tBroj
                         End If
                         BarInf.Sifra_Art = sSifra
                         BarInf.Nom = tBroj

@@ -340,14 +340,13 @@ Partial Public Class pnlVer
             daliOK = ws.DajImePret(Konekc, msg2, msg1)
 
             If daliOK = False Then
-                ' 48 = Exclamation, 64 = Information, 16 = Critical.
-                MsgBox("Greska: " + msg1, 48 + 0 + 0)
+                MsgBox("Greska: " + msg1, MsgBoxStyle.Exclamation)
             Else
-                MsgBox("ImePret: " + msg2, 64 + 0 + 0)
+                MsgBox("ImePret: " + msg2, MsgBoxStyle.Information)
             End If
 
         Catch ex As Exception
-            MsgBox(ex.Message, 0 + 16 + 0)
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 

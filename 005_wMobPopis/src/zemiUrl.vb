@@ -30,8 +30,7 @@ Public Class zemiUrl
             Return Url
 
         Catch ex As Exception
-            Dim url1 As String = "http://localhost/wmobsrv/wMobService.asmx"
-            Return url1
+            Return "http://localhost/wmobsrv/wMobService.asmx"
 
         End Try
 
@@ -71,8 +70,7 @@ Public Class zemiUrl
     ''' </summary>
     Public Shared ReadOnly Property ftpServer() As String
         Get
-            Dim sRet As String = GetFtpServer()
-            Return sRet
+            Return GetFtpServer()
         End Get
     End Property
 
