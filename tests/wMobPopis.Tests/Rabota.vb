@@ -5,7 +5,7 @@ Imports wMobPopis
 ''' The stock count program run as a user runs it: Sub Main on a fresh local database with the try
 ''' settings and catalogue, then steps on its main screen, typed where the scanner would read.
 ''' </summary>
-Public Module Meni
+Public Module Rabota
     Private Const Skrieno As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     ''' <summary>
