@@ -650,10 +650,10 @@ namespace IxroVex.Backlight
 
 			// Adding span minus one before dividing rounds away from zero, so the result is the
 			// ceiling in either direction.
-			int newMin = (max>min) ? 1 : -1;
+			int direction = (max>min) ? 1 : -1;
 
 			// E.g. val 12, min 4, max 20: (8*100+15)/16 = 50.
-			int Val = (((val-min)*100 + (max-min-newMin)) / (max - min));
+			int Val = (((val-min)*100 + (max-min-direction)) / (max - min));
 
 			return Val;
 		}
