@@ -110,7 +110,10 @@ Public Class BazaDokr
             If SakamVoSifDok.Trim = "" Then
                 ' A failure here returns before any transaction exists, so nothing has been
                 ' written.
-                If Not NapraviStavkiZaStavr(TekStavr, tblStavkiFakt, cnTemp, Toc200, MagVr, MagVrDan, wDanok1, wDanok2, wPakLista.Datum, wSifraZa, wPDanok1, wPDanok2, wMarza) Then Return False
+                If Not NapraviStavkiZaStavr(TekStavr, tblStavkiFakt, cnTemp, Toc200, MagVr, MagVrDan, wDanok1, wDanok2, wPakLista.Datum, wSifraZa, wPDanok1, wPDanok2, wMarza) Then
+                    UnvSQL.ResetKonekcijaSQL()
+                    Return False
+                End If
             End If
 
             '23.12.2004
@@ -148,6 +151,8 @@ Public Class BazaDokr
                         If SakamVoSifDok.Trim = "" Then
                             bSuccess = DodajStavr(SifOE, wTipDok, wBrojDok, WDokrID, cnTemp, sqlTrans, sqlComm, TekStavr, wPakLista, wPorakaGreska, wSerBrOpr, VlIzl, wSifraZa)
                         End If
+                    Else
+                        bSuccess = False
                     End If
                 End If
             End If
@@ -162,6 +167,7 @@ Public Class BazaDokr
             End If
 
         Catch ex As Exception
+            bSuccess = False
             Try
                 ' sqlTrans is Nothing when the exception came before BeginTransaction.
                 If sqlTrans IsNot Nothing Then sqlTrans.Rollback()
