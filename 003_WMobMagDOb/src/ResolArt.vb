@@ -115,8 +115,9 @@ Public Class ResolArt
         UnvSQL.ZatvoriServerSQL(False, OpcDrziKonekcija)
 
         If wKolkuNerascisteni > 0 Then
-            Dim fNerascisteni As New frmNerascisteni("k-nerascisteni-stavki", dsTemp)
-            fNerascisteni.ShowDialog()
+            Using fNerascisteni As New frmNerascisteni("k-nerascisteni-stavki", dsTemp)
+                fNerascisteni.ShowDialog()
+            End Using
         End If
 
         Return wUspeh
