@@ -263,7 +263,6 @@ Public Class frmGlavna
             ' The reader and keypad are released before exit, as required when they are created.
             If MojBarKod IsNot Nothing Then MojBarKod.ZavrsiBarKodCitac()
             If SymbKeyPad IsNot Nothing Then SymbKeyPad.Dispose()
-            Me.Close()
             Return True
         Else Return False
         End If
@@ -355,7 +354,7 @@ Public Class frmGlavna
         If TabCel.SelectedIndex = frmGlavna.IzlezniStatusi.Napred Then
 
         ElseIf TabCel.SelectedIndex = frmGlavna.IzlezniStatusi.Nazad Then
-            pnlStavki_BaraIzlez(IzlezniStatusi.Nazad)
+            pnlNaracki_BaraIzlez(IzlezniStatusi.Nazad)
         ElseIf TabCel.SelectedIndex = frmGlavna.IzlezniStatusi.Potvrda Then
         End If
     End Sub
