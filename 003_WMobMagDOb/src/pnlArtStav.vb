@@ -983,6 +983,7 @@ Public Class pnlArtStav : Inherits OpstPanel
             IznosRedica(kolfed)
             IznosDokument()
         End If
+        Forma.Dispose()
         Me.FokusNeutr()
         Return
     End Sub
