@@ -439,7 +439,6 @@ Public Class pnlIzborNar
     Private Sub txtKomint_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKomint.Validated
 
         TekKomint = txtKomint.Text
-        MsgBox(TekKomint)
 
     End Sub
 
