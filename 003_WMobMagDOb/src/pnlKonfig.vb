@@ -169,11 +169,11 @@ Public Class pnlKonfig
     Public Overrides Function PrethodnaKontrola(ByVal Kontrola As System.Windows.Forms.Control) As System.Windows.Forms.Control
         Dim PrevKontrola As System.Windows.Forms.Control = Nothing
 
-        ' These are the same pairs that SlednaKontrola uses.
-        If Kontrola Is txtKojP Then
+        ' These are the same pairs that SlednaKontrola uses, walked in reverse.
+        If Kontrola Is txtMakStrana Then
+            PrevKontrola = txtKojP
+        ElseIf Kontrola Is cmdPotvrdi Then
             PrevKontrola = txtMakStrana
-        ElseIf Kontrola Is txtMakStrana Then
-            PrevKontrola = cmdPotvrdi
         Else
             Return Nothing
         End If
