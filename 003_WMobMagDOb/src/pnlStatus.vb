@@ -48,7 +48,9 @@ Public Class pnlStatus
 
     Private Sub pnlStatus_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         ' Inset by 1 and 3 less than the size, so the right and bottom edges stay inside.
-        e.Graphics.DrawRectangle(New Pen(Color.Black), 1, 1, Me.Width - 3, Me.Height - 3)
+        Using p As New Pen(Color.Black)
+            e.Graphics.DrawRectangle(p, 1, 1, Me.Width - 3, Me.Height - 3)
+        End Using
     End Sub
 
 
