@@ -156,7 +156,7 @@ Public Class BazaABarKodCE
     Public Shared Function ZemiStrArt(ByVal Sifra_Art As String, _
                                 ByRef AbarSite As ABarPolinja) As Boolean
         Dim cmd As SqlCeCommand
-        Dim oRead As SqlCeDataReader
+        Dim oRead As SqlCeDataReader = Nothing
         Const conVratiVoDataSet As Boolean = False
 
         ZemiStrArt = False
@@ -183,6 +183,9 @@ Public Class BazaABarKodCE
         Catch ex As Exception
             ZemiStrArt = False
             MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
+        Finally
+            If Not oRead Is Nothing Then oRead.Close()
+            cmd.Dispose()
         End Try
     End Function
 
@@ -338,6 +341,7 @@ Public Class BazaABarKodCE
                 Dim adapter As New SqlCeDataAdapter
                 adapter.SelectCommand = cmd
                 adapter.Fill(VoDataSet, ImeTabelaVoDataSet)
+                PreglABarKod = True
             Catch ex As SqlCeException
                 ' Only SqlCeException is caught here. Any other exception from Fill reaches the
                 ' caller.
