@@ -318,8 +318,8 @@ Public Class BazaKatArt
         ZemiStr = -1
         If cnSpremna Is Nothing Then
             If KonektirajSeServer(cn, OpcDrziKonekcija) = False Then
-                ' A failed connect returns 0, which is the same value as a single row found.
-                ZemiStr = 0
+                ' A failed connect returns -1, the same value as no rows or an error.
+                ZemiStr = -1
                 Exit Function
             End If
         Else
