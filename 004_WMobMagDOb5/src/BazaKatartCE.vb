@@ -570,6 +570,7 @@ Public Class BazaKatartCE
             sparAdapt.SelectCommand = PretpreglCmdSqlCe
 
             sparAdapt.Fill(VoDataSet, ImeTabelaVoDataSet)
+            RezultPovratKod = True
 
         Catch ExceptionSqlCe As SqlCeException
 
