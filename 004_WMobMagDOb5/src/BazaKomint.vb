@@ -271,7 +271,7 @@ Public Class BazaKomint
         Dim cm As New SqlClient.SqlCommand
 
         If cnSpremna Is Nothing Then
-            If KonektirajSeServer(cn, OpcDrziKonekcija) = False Then Return 0
+            If KonektirajSeServer(cn, OpcDrziKonekcija) = False Then Return -1
         Else
             cn = cnSpremna
         End If
