@@ -110,6 +110,7 @@ Public Class BazaKonfigCE
 
         Try
             cmdSqlCe1.ExecuteNonQuery()
+            ZacuvajKonfig = True
         Catch exp As SqlCeException
             MessageBox.Show(exp.Message)
         End Try
@@ -135,6 +136,7 @@ Public Class BazaKonfigCE
 
         Try
             cmdSqlCe1.ExecuteNonQuery()
+            IzmeniKonfig = True
         Catch exp As SqlCeException
             MessageBox.Show(exp.Message)
         End Try
