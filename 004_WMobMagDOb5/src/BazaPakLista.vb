@@ -45,6 +45,7 @@ Public Class BazaPakLista
                     ResetKonekcijaSQL()
                 End If
             Catch ex As Exception
+                OK_Dodadena_PakLista = False
                 Try
                     ' If BeginTransaction itself threw, sqlTrans is still Nothing. The empty Catch
                     ' then absorbs the resulting error.
@@ -92,6 +93,7 @@ Public Class BazaPakLista
             OK_DodadenaPakLista = True
         Catch ex As Exception
             MyEx = ex
+            MsgBox("Greska -- sp_ZacuvajPakLista " & ex.Message)
         End Try
         Return OK_DodadenaPakLista
     End Function
@@ -152,6 +154,7 @@ Public Class BazaPakLista
 
         Catch ex As Exception
             MyEx = ex
+            MsgBox("Greska -- sp_ZacuvajPakListaStav " & ex.Message)
         End Try
         Return OK_DodadenaStavki
     End Function
