@@ -544,16 +544,16 @@ Public Class BazaPakListaCE
 
         ' Items are deleted before headers because this subquery finds them through ePakLista;
         ' deleting headers first would leave their items unmatched.
-        CmdText = "DELETE ePakListaStav WHERE Broj_Pak IN (SELECT Broj_Pak FROM ePakLista WHERE Datum <='" & Konv.VoSqlDat(Datum) & "'"
+        CmdText = "DELETE ePakListaStav WHERE EXISTS (SELECT * FROM ePakLista P WHERE P.Sifra_Oe = ePakListaStav.Sifra_Oe AND P.Broj_Pak = ePakListaStav.Broj_Pak AND P.Datum <='" & Konv.VoSqlDat(Datum) & "'"
         If SamoPreneseni = True Then
           CmdText = CmdText & " AND ePrenesen='D'"
         End If
         ' PomPakLista holds the highest Broj_Pak per unit, so the newest list of each unit
         ' survives the purge even if it is old or transferred.
-        CmdText = CmdText & ") AND Broj_Pak NOT IN (SELECT Broj_Pak FROM PomPakLista)"
+        CmdText = CmdText & ") AND NOT EXISTS (SELECT * FROM PomPakLista M WHERE M.Sifra_OE = ePakListaStav.Sifra_Oe AND M.Broj_Pak = ePakListaStav.Broj_Pak)"
         .CommandText = CmdText
         .ExecuteNonQuery()
-        CmdText = "DELETE ePakLista WHERE Datum <='" & Konv.VoSqlDat(Datum) & "' AND Broj_Pak NOT IN (SELECT Broj_Pak FROM PomPakLista)"
+        CmdText = "DELETE ePakLista WHERE Datum <='" & Konv.VoSqlDat(Datum) & "' AND NOT EXISTS (SELECT * FROM PomPakLista M WHERE M.Sifra_OE = ePakLista.Sifra_Oe AND M.Broj_Pak = ePakLista.Broj_Pak)"
         If SamoPreneseni = True Then
           CmdText = CmdText & " AND ePrenesen='D'"
         End If

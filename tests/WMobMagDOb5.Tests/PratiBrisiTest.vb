@@ -26,19 +26,21 @@ Public Class PratiBrisiTest
 
     ''' <summary>
     ''' Tab 5 "k-brisi": sent lists older than the days given go, with their lines; lists not yet
-    ''' sent and the newest list stay; the database is compacted and its copy written.
+    ''' sent and each unit's newest list stay (unit 2's 902 as well, though unit 1's old 902 goes);
+    ''' the database is compacted and its copy written.
     ''' </summary>
     <Fact>
     Public Sub BrisiStariPrateniIKompaktira()
-        Dim Baza = NovaBaza(Listi & "UPDATE ePakLista SET ePrenesen = 'D' WHERE Broj_Pak = 903;")
+        Dim Baza = NovaBaza(Listi & "UPDATE ePakLista SET ePrenesen = 'D' WHERE Broj_Pak = 903;" &
+                            "INSERT INTO ePakLista VALUES (2, 902, date('now'), 0, 'D'); INSERT INTO ePakListaStav VALUES (2, 902, '000101', 1, '', 1, '', 0, NULL);")
         Dim Kopija = IO.Path.Combine(PatekaExe, "wTrgBck.sdf")
         IO.File.Delete(Kopija)
         Assert.Empty(SoGlavna(Sub(f)
                                   Clen(f, "TabCel").SelectedIndex = 5
                                   Clen(Clen(f, "pnlPrati"), "cmdBrisiStari").PerformClick()
                               End Sub))
-        Assert.Equal({"901", "903"}, Lokalno(Baza, "SELECT Broj_Pak FROM ePakLista ORDER BY 1"))
-        Assert.Equal({"901", "903"}, Lokalno(Baza, "SELECT Broj_Pak FROM ePakListaStav ORDER BY 1"))
+        Assert.Equal({"1 901", "1 903", "2 902"}, Lokalno(Baza, "SELECT Sifra_Oe || ' ' || Broj_Pak FROM ePakLista ORDER BY 1"))
+        Assert.Equal({"1 901", "1 903", "2 902"}, Lokalno(Baza, "SELECT Sifra_Oe || ' ' || Broj_Pak FROM ePakListaStav ORDER BY 1"))
         Assert.True(IO.File.Exists(Kopija))
     End Sub
 End Class
