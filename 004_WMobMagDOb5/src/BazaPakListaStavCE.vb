@@ -127,14 +127,14 @@ Public Class BazaPakListaStavCE
         StaSite.Kolic = ObjVoDec(SqlRead("Kolicina").ToString())
         StaSite.BarKodPak = ObjVoStr(SqlRead("BarKodPak"))
         StaSite.Rbr = ObjVoInt(SqlRead("Rbr").ToString())
-        ' Paketi and SpecOzn are always reset here, even though Paketi is selected. AltKolic and
+        ' Paketi and SpecOzn are read from the row. AltKolic and
         ' Br are never filled from the row.
-        StaSite.Paketi = 0
+        StaSite.Paketi = ObjVoDec(SqlRead("Paketi").ToString())
         ' These columns come from the left outer join. For an article missing from eKatart they
         ' are DBNull.
         StaSite.ImeArt = ObjVoStr(SqlRead("ImeArt").ToString())
         StaSite.EdMera = ObjVoStr(SqlRead("EdMera").ToString())
-        StaSite.SpecOzn = ""
+        StaSite.SpecOzn = ObjVoStr(SqlRead("SpecOzn").ToString())
     End Sub
 #End Region
 
