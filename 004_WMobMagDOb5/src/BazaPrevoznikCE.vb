@@ -277,6 +277,7 @@ Public Class BazaPrevoznikCE
                 Dim slc_csda As New SqlCeDataAdapter
                 slc_csda.SelectCommand = slc_cmd
                 slc_csda.Fill(VoDataSet, ImeTabelaVoDataSet)
+                PreglPrev = True
             Catch ex As SqlCeException
                 UnvCE.PrikaziCEGreska(ex)
             Catch ex As Exception
