@@ -46,10 +46,11 @@ Public Class DataGridIfc
 
         NajdeProcMaster = False
 
-        ' There is no Try here, so a missing or malformed file throws out to the caller.
+        ' There is no Catch here, so a missing or malformed file throws out to the caller.
         Dim xtx As New System.Xml.XmlTextReader(modPrv.PatekaXml + sImeProc + ".xml")
         ' With no resolver, external DTDs and entities are not fetched.
         xtx.XmlResolver = Nothing
+        Try
         While (xtx.Read())
             If xtx.NodeType = System.Xml.XmlNodeType.Element Then
                 ' Each element is handled by the first of SubGr, KojTipIzv, CrTabKlucRed or ImeId
@@ -185,7 +186,9 @@ Public Class DataGridIfc
                 xtx.MoveToElement()
             End If
         End While
-        xtx.Close()
+        Finally
+            xtx.Close()
+        End Try
 
         ' True only if at least one ImeId element was found.
         Return NajdeProcMaster
