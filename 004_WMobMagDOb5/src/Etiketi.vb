@@ -296,7 +296,10 @@ Public Class Etiketi
         End With
 
         pComPort.Close()
+        fntArtT.Dispose()
+        fntValuta.Dispose()
 
+        Return True
     End Function
 
     ''' <summary>
@@ -384,6 +387,7 @@ Public Class Etiketi
         End If
 
         pComPort.Close()
+        Return True
     End Function
 
     ''' <summary>
