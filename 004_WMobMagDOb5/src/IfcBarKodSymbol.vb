@@ -33,8 +33,8 @@ Public Class IfcBarKodSymbol
             Return
         End If
 
-        ' The handler is added on every call, so a second call while a read is pending would
-        ' attach it twice. AktBarKodCitac prevents this with its IsPending check.
+        ' The handler is removed before it is added, so repeated calls never attach it twice.
+        RemoveHandler MyReader.ReadNotify, MyEventHandler
         AddHandler MyReader.ReadNotify, MyEventHandler
         MyReader.Actions.Read(MyReaderData)
     End Sub
