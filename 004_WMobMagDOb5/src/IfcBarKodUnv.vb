@@ -116,6 +116,7 @@ Public Class IfcBarKodUnv
     End Function
 
     Public Sub ZavrsiBarKodCitac()
+        If BarKodBlok Then Exit Sub
         ' Only the Symbol reader holds resources that are released here.
         If KojUred = KoiUredi.SymbolMC70 OrElse KojUred = KoiUredi.SymbolMC50 Then
             bBarKodSymbol.ZavrsiBarKodCitac()
@@ -125,6 +126,7 @@ Public Class IfcBarKodUnv
     End Sub
 
     Public Sub IskluciZrakSkener()
+        If BarKodBlok Then Exit Sub
         ' These switch only the Unitech reader; on other devices they do nothing.
         If KojUred = KoiUredi.Unitech Then
             bBarKodUnitech.IskluciZrakSkener()
@@ -132,6 +134,7 @@ Public Class IfcBarKodUnv
     End Sub
 
     Public Sub VkluciZrakSkener()
+        If BarKodBlok Then Exit Sub
         If KojUred = KoiUredi.Unitech Then
             bBarKodUnitech.VkluciZrakSkener()
         End If
