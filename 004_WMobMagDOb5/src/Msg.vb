@@ -44,6 +44,7 @@ Public Class Msg
         Dim Odg As DialogResult
         'ShowDialog i Dialog se prikazuvaat/izvrsuvaat modalno
         Odg = frmMsgKraj.ShowDialog
+        frmMsgKraj.Dispose()
         If Odg = DialogResult.Yes Then
             Pras = True
         Else
@@ -95,6 +96,7 @@ Public Class Msg
         Dim Odg As DialogResult
         'ShowDialog i Dialog se prikazuvaat/izvrsuvaat modalno
         Odg = frmMsgKraj.ShowDialog
+        frmMsgKraj.Dispose()
         If Odg = DialogResult.Yes Then
             PrasArt = True
         Else
@@ -126,6 +128,7 @@ Public Class Msg
         Dim Odg As DialogResult
         'ShowDialog i Dialog se prikazuvaat/izvrsuvaat modalno
         Odg = frmMsgKraj.ShowDialog
+        frmMsgKraj.Dispose()
         If Odg = DialogResult.Yes Then
             Pras = True
         Else
@@ -163,6 +166,7 @@ Public Class Msg
         Dim Odg As DialogResult
         'ShowDialog i Dialog se prikazuvaat/izvrsuvaat modalno
         Odg = frmMsgKraj.ShowDialog
+        frmMsgKraj.Dispose()
         If Odg = DialogResult.Yes Then
             Kazi = True
         Else
