@@ -15,8 +15,7 @@ Public Class MsgKraj
         InitComp(True)
     End Sub
     ''' <summary>
-    ''' bDefKopce must be set before InitComp, because InitComp reads it to decide which button gets
-    ''' the focus.
+    ''' bDefKopce decides which button gets the focus when the form is first activated.
     ''' </summary>
     Public Sub New(ByVal DefKopce As DaNe)
         MyBase.New()
@@ -127,12 +126,6 @@ Public Class MsgKraj
             Me.Controls.Add(Me.KopceNE)
         End If
 
-        If bDefKopce = DaNe.Da Then
-            Me.KopceDA.Focus()
-        Else
-            Me.KopceNE.Focus()
-        End If
-
         ' This runs after all controls are added, so the resize covers every one of them,
         ' including the No button when it is shown. The form then grows to hold them.
         frmGlavna.ResizeControls(Me)
@@ -145,6 +138,17 @@ Public Class MsgKraj
 
     Private Sub KopceNE_Click(ByVal sender As Object, ByVal e As EventArgs) Handles KopceNE.Click
         ZatvoriSoNe()
+    End Sub
+
+    Private bFokusPostaven As Boolean = False
+    Private Sub MsgKraj_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
+        If bFokusPostaven Then Return
+        bFokusPostaven = True
+        If bDefKopce = DaNe.Da Then
+            Me.KopceDA.Focus()
+        Else
+            Me.KopceNE.Focus()
+        End If
     End Sub
 
     Private Sub KopceDA_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles KopceDA.KeyDown
