@@ -97,8 +97,10 @@ Public Class NasEditGridMob
         Else
             txtEdit.Visible = False
             cbEdit.Visible = False
-            vsb.Enabled = vsbEnabled
-            hsb.Enabled = hsbEnabled
+            If bEditing Then
+                vsb.Enabled = vsbEnabled
+                hsb.Enabled = hsbEnabled
+            End If
             bEditing = False
         End If
     End Sub
@@ -128,8 +130,10 @@ Public Class NasEditGridMob
         If bReadOnlyMoj = True Then Exit Sub
         If MozeDaSeEditiraKelijata() = False Then Exit Sub
         ' Saved before disabling, so the Else branch of Me_Click can restore them.
-        vsbEnabled = vsb.Enabled
-        hsbEnabled = hsb.Enabled
+        If Not bEditing Then
+            vsbEnabled = vsb.Enabled
+            hsbEnabled = hsb.Enabled
+        End If
         If currentcell.ColumnNumber = 1333 Then
             Dim r As Rectangle = Me.GetCellBounds(currentcell.RowNumber, _
                        currentcell.ColumnNumber)
@@ -298,7 +302,7 @@ Public Class NasEditGridMob
         End If
         DataView = DirectCast(DataSource, DataView)
         Columns = DataView.Table.Columns(col).ColumnName
-        If DataView.Sort.StartsWith(Columns) Then
+        If DataView.Sort = Columns + " ASC" OrElse DataView.Sort = Columns + " DESC" Then
             'obrni go sortiranjeto
 
             If DataView.Sort.EndsWith("ASC") Then
