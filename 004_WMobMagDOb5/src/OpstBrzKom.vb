@@ -343,7 +343,7 @@ Public Class OpstBrzKom
     End Function
     Private Sub OpstBrzKom_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         Select Case e.KeyChar
-            Case vbCrLf, vbTab
+            Case vbCr, vbTab
             ' Keys listed in the first Case keep the barcode flag. Any other typed key sets it to
             ' N, so OdBarKod stays D only until manual typing.
             Case Else
