@@ -220,11 +220,12 @@ Public Class PecDok
         Else
             Nasel = False
             Dim itow2 As Integer
+            Dim iNas As Integer
             Dim PS As String
             For itow2 = 0 To UBound(STSR)
                 PS = STSR(itow2).SifArt
                 If STSR(itow2).SifArt = SifArt Then
-                    it = itow2
+                    iNas = itow2
                     Nasel = True
                     Exit For
                 End If
@@ -237,8 +238,8 @@ Public Class PecDok
                 STSR(it).Kolicina = Kolicina
                 STSR(it).Paketi = 1
             Else
-                STSR(it).Kolicina = STSR(it).Kolicina + Kolicina
-                STSR(it).Paketi = STSR(it).Paketi + 1
+                STSR(iNas).Kolicina = STSR(iNas).Kolicina + Kolicina
+                STSR(iNas).Paketi = STSR(iNas).Paketi + 1
             End If
 
         End If
@@ -305,7 +306,7 @@ Public Class PecDok
     Public Shared Sub EdenRedPecati(ByVal OdBarKod As String, ByVal SifArt As String, ByVal ImeArt As String, ByVal EdMera As String, ByVal Tezina As Decimal)
         Dim PecatRed As String = OdBarKod.PadRight(15) _
         + SifArt.PadRight(7) _
-        + ImeArt.PadRight(30) _
+        + ImeArt.PadRight(30).Substring(0, 30) _
         + Format(Tezina, "###,###0.000").PadLeft(16)
         If Not bPocnatoPec Then ' Pecati zaglavja 
             Dim NovBroj As Integer
@@ -316,8 +317,8 @@ Public Class PecDok
             PecIzv.PecatiPocni("1", NovBroj.ToString, Date.Today)
             PecIzv.PecatiNaslov()
             PecIzv.PecatiNaslovKoloniNormal()
-            VkTezina = VkTezina + Tezina
         End If
+        VkTezina = VkTezina + Tezina
         PecIzv.PecatiStavkiNormal(PecatRed)
     End Sub
     ''' <summary>
@@ -450,6 +451,7 @@ Public Class PecIfc
         For iW As Integer = 1 To 3
             Dim WRez As Integer
             If TekLibPecat = "2" Then ' Ne printaj
+                Exit For
             Else
                 WRez = SerPec.PrintMoj(Tekst)
             End If
