@@ -39,6 +39,7 @@ Public Class pnlPoIme
     End Property
 
     Private Sub cmdNaKraj_Kliknat() Handles cmdNaKraj.Kliknat
+        bIzlezenStatus = frmGlavna.IzlezniStatusi.Nazad
         RaiseEvent BaraIzlez(frmGlavna.IzlezniStatusi.Nazad)
     End Sub
 
@@ -46,17 +47,18 @@ Public Class pnlPoIme
     Private Sub cmdIzlez_Kliknat() Handles cmdIzlez.Kliknat
         ' Cleared before raising Kraj so OdbranArtikl reads empty after an exit.
         txtArt.Text = ""
+        bIzlezenStatus = frmGlavna.IzlezniStatusi.Kraj
         RaiseEvent BaraIzlez(frmGlavna.IzlezniStatusi.Kraj)
     End Sub
 
     Public Overrides Function PrethodnaKontrola(ByVal Kontrola As System.Windows.Forms.Control) As System.Windows.Forms.Control
         Dim Kaj As Control = Nothing
-        If Kontrola Is txtSifArt Then
+        If Kontrola Is txtArt Then
             Kaj = cmdNaKraj
         ElseIf Kontrola Is cmdNaKraj Then
-            Kaj = txtTezina
+            Kaj = txtArt
         ElseIf Kontrola Is cmdIzlez Then
-            Kaj = txtSifArt
+            Kaj = txtArt
         Else
             Kaj = Nothing
             Return Nothing
@@ -67,12 +69,12 @@ Public Class pnlPoIme
 
     Public Overrides Function SlednaKontrola(ByVal Kontrola As Control) As Control
         Dim Kaj As Control = Nothing
-        If Kontrola Is txtSifArt Then
+        If Kontrola Is txtArt Then
             Kaj = cmdNaKraj
         ElseIf Kontrola Is cmdNaKraj Then
             Kaj = cmdIzlez
         ElseIf Kontrola Is cmdIzlez Then
-            Kaj = txtSifArt
+            Kaj = txtArt
         Else
             Kaj = Nothing
             Return Nothing
