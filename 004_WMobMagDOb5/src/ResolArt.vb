@@ -114,6 +114,7 @@ Public Class ResolArt
         If iImaNeras > 0 Then
             Dim FormaNeras As New frmNerascisteni("k-nerascisteni-stavki", dsStavkiNerascisteni)
             FormaNeras.ShowDialog()
+            FormaNeras.Dispose()
         End If
 
         Return lOK
