@@ -59,6 +59,8 @@ Public Class TekstKakoSlika
             End With
 
             gr.Dispose()
+            brBela.Dispose()
+            brCrna.Dispose()
 
             ' Rows above wPocniOdLin are not sent. With iVisina 40 and wPocniOdLin 4, the header
             ' says 36 rows, and BmpTextVoHex starts reading at row 4 to match.
@@ -80,6 +82,8 @@ Public Class TekstKakoSlika
             Dim bmpData As BitmapData = bmp.LockBits(New Rectangle(0, 0, iSirina, iVisina), Imaging.ImageLockMode.ReadWrite, PixelFormat.Format24bppRgb)
 
             BmpTextVoHex(bmpData, strBuilder, wPocniOdLin)
+            bmp.UnlockBits(bmpData)
+            bmp.Dispose()
             sSlikaEGXX = strBuilder.ToString
 
             If pKojPort.IsOpen Then
