@@ -93,6 +93,7 @@ Public Class Tmf
             .ReadXml(wImeFileCelo)   'From XML schema and XML data 
 
         End With
+        VratiOdXML = True
 
 
     End Function
