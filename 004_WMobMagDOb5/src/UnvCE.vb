@@ -110,11 +110,11 @@ Public Class UnvCE
 
             ' The database must not be open here. When OtvorenaBaza is False, the caller must
             ' already have closed it.
-            Dim engine As New SqlCeEngine("Data Source = " + ImeBazaCE)
+            Using engine As New SqlCeEngine("Data Source = " + ImeBazaCE)
             Porakata = Porakata + "Pred kompakt vo " + ImeBazaCEPateka + Chr(13) + Chr(10)
             engine.Compact("Data Source = " + ImeBazaCEPateka)
             Porakata = Porakata + "Po kompakt" + Chr(13) + Chr(10)
-            engine.Dispose()
+            End Using
             Porakata = Porakata + "Brisam " + ImeBazaCE + Chr(13) + Chr(10)
             ' From this delete until the move succeeds, the database exists only at the temp path
             ' in \MobBck.
