@@ -19,7 +19,7 @@ Public Class UnvFunkcii
         If sngIzn < 0 Then
             wRab = ""
             Return wRab
-        ElseIf sngIzn = 0 Then
+        ElseIf CLng(sngIzn) = 0 Then
             wRab = "nula"
             Return wRab
         End If
