@@ -293,7 +293,6 @@ Partial Public Class frmGlavna
         If Msg.Pras("k-izlez-od-progr", DaNe.Ne, True) Then
             '
             If Not modPrv.MojBarKod Is Nothing Then modPrv.MojBarKod.ZavrsiBarKodCitac()
-            Me.Close()
             Return True
         Else
             Return False
@@ -661,6 +660,7 @@ Partial Public Class frmGlavna
             Else
                 vr = False
             End If
+            frmPovrat.Dispose()
         Else
             vr = False
         End If
