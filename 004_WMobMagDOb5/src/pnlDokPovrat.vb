@@ -256,6 +256,7 @@ Public Class pnlDokPovrat
         tblGridDir.Clear()
         tblGridDir.AcceptChanges()
 
+        bIzlezenStatus = frmGlavna.IzlezniStatusi.Nazad
         RaiseEvent BaraIzlez(frmGlavna.IzlezniStatusi.Nazad)
 
     End Sub
@@ -265,6 +266,7 @@ Public Class pnlDokPovrat
         ' This must run before the event is raised, so the handler reads an up-to-date ImaStavki.
         ImaStavkiGridDir()
 
+        bIzlezenStatus = frmGlavna.IzlezniStatusi.Potvrda
         RaiseEvent BaraIzlez(frmGlavna.IzlezniStatusi.Potvrda)
 
     End Sub
