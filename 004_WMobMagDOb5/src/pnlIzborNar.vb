@@ -332,6 +332,7 @@ Public Class pnlIzborNar
         End If
 
         b.Close()
+        b.Dispose()
 
         cmdZemiNaracka.Enabled = True
     End Sub
@@ -366,6 +367,7 @@ Public Class pnlIzborNar
         End If
 
         b.Close()
+        b.Dispose()
 
         cmdZemiDok.Enabled = True
     End Sub
