@@ -138,10 +138,10 @@ Public Class pnlKonfig
         Dim TekKontr As System.Windows.Forms.Control = Nothing
 
 
-        If Kontrola Is txtKojP Then
+        If Kontrola Is cmdPotvrdi Then
             TekKontr = txtMakStrana
         ElseIf Kontrola Is txtMakStrana Then
-            TekKontr = cmdPotvrdi
+            TekKontr = txtKojP
         Else
             Return Nothing
         End If
