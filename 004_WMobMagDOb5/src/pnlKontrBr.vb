@@ -37,7 +37,7 @@ Public Class pnlKontrBr
         Dim TekKontr As System.Windows.Forms.Control = Nothing
 
         If Kontrola Is txtKontrBr Then
-            TekKontr = cmdNapred
+            TekKontr = cmdNazad
         ElseIf Kontrola Is cmdNazad Then
             TekKontr = cmdNapred
         ElseIf Kontrola Is cmdNapred Then
