@@ -354,6 +354,7 @@ Public Class pnlOeDokBr
             Msg.Kazi(Naslov, Pod, True)
 
         End If
+        PomFrm.Dispose()
 
     End Sub
 
