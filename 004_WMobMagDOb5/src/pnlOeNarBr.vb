@@ -266,6 +266,7 @@ Public Class pnlOeNarBr
             If TekKomint <> "" Then KomintNazn = " (" & ResNasi.Daj("dobav") & ":" & TekKomint & ")"
             Msg.Kazi(Kazi, KomintNazn, True)
         End If
+        NarForm.Dispose()
     End Sub
 
     Dim lblKomerc As OpstLbl
