@@ -311,6 +311,9 @@ Public Class pnlPratiBrisi
             MsgBox(excpt.Message)
 
             Return False
+        Finally
+            daStavki.Dispose()
+            cmdStavki.Dispose()
         End Try
 
         Return bVrati
@@ -447,7 +450,7 @@ Public Class pnlPratiBrisi
 
             Dim wDrv As DataRow
 
-            wDrv = dsPakLst.Tables(ImeTabelaRez).Rows(bTekovnaStavka)
+            wDrv = CType(bGridPrik.DataSource, DataView)(bGridPrik.CurrentRowIndex).Row
             Opis = Konv.ObjVoStr(wDrv.Item("Opis"))
 
             System.Windows.Forms.MessageBox.Show(Opis)

@@ -5,7 +5,7 @@ using Mono.Data.Sqlite;
 
 namespace System.Data.SqlServerCe
 {
-	public sealed class SqlCeDataAdapter
+	public sealed class SqlCeDataAdapter : IDisposable
 	{
 		public SqlCeCommand SelectCommand { get; set; }
 
@@ -22,6 +22,11 @@ namespace System.Data.SqlServerCe
 		public int Fill(DataTable dataTable)
 		{
 			return SqlCeException.Run(() => new SqliteDataAdapter(SelectCommand.Build()).Fill(dataTable));
+		}
+
+		// Each fill makes and drops its own SQLite adapter, so there is nothing to release.
+		public void Dispose()
+		{
 		}
 	}
 }
