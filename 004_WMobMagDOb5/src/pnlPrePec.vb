@@ -46,6 +46,7 @@ Public Class pnlPrePec
         Dim wIzbranDok As BazaPakListaCE.PakListaPolinja
 
         wIzbranDok = frm.IzbranDokrPod
+        frm.Dispose()
         If wIzbranDok.Broj_Pak <> 0 Then PecDok.PecatiDok(wIzbranDok.Sifra_Oe, wIzbranDok.Broj_Pak)
 
     End Sub
