@@ -310,6 +310,7 @@ Public Class pnlSporedba
         ' AcceptChanges after Clear leaves no pending row changes before the next document.
         tblRazliki.AcceptChanges()
         txtOpisDok.Text = ""
+        txtOpis.Text = ""
     End Sub
 
     ''' <summary>
