@@ -35,7 +35,9 @@ Public Class pnlStatus
     End Sub
     Private Sub pnlStatus_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' The border is inset by 1 px so it stays inside the panel's client area.
-        e.Graphics.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.Black), 1, 1, Me.Width - 3, Me.Height - 3)
+        Using penRub As New System.Drawing.Pen(System.Drawing.Color.Black)
+            e.Graphics.DrawRectangle(penRub, 1, 1, Me.Width - 3, Me.Height - 3)
+        End Using
     End Sub
 
 End Class
