@@ -115,5 +115,6 @@ Public Class pnlVer
         Dim Forma As New frmZemiVer("Zemi Verzija")
         ' ShowDialog blocks until frmZemiVer is closed.
         Forma.ShowDialog()
+        Forma.Dispose()
     End Sub
 End Class
