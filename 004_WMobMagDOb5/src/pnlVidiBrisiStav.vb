@@ -86,12 +86,12 @@ Public Class pnlVidiBrisiStav
         txtEdMera.Text = IzbranaStavka.EdMera
         txtBarKod.Text = IzbranaStavka.Nom
 
-        txtTezina.Text = IzbranaStavka.Tezina.ToString
-
         If modPrv.PrikPaketiZaImaKomerc = "D" Then
-            txtPaketi.Text = IzbranaStavka.Paketi.ToString
             wImaKomerc = IzbranaStavka.ImaKomerc
+            txtPaketi.Text = IzbranaStavka.Paketi.ToString
         End If
+
+        txtTezina.Text = IzbranaStavka.Tezina.ToString
 
         If modPrv.Kgr_AltKolic = "D" Then
             txtAltKolic.Text = IzbranaStavka.AltKolic.ToString

@@ -159,6 +159,26 @@ Public Class SkenTest
     End Sub
 
     ''' <summary>
+    ''' With packages shown (PrikPaketiZaImaKomerc D), 2 packages typed for a scanned item (000101,
+    ''' 12 a package) give 24, and the line's dialog confirmed as it opened keeps them.
+    ''' </summary>
+    <Fact>
+    Public Sub IzmenaStavkaSoPaketiJaCuvaKolicinata()
+        Dim Stavki As DataTable = Nothing
+        NovaBaza("UPDATE eKonfig SET PrikPaketiZaImaKomerc = 'D';")
+        SoGlavna(Sub(f)
+                     Dim pnl = Skeniraj(f, "5310000001018")
+                     Vnesi(Clen(pnl, "txtPaket"), "2", "OnValidated")
+                     Nastan(Clen(pnl, "bGridPrik"), "OnKeyUp")
+                     Stavki = pnl.TabStavki.Copy()
+                 End Sub,
+                 Sub(f)
+                     If TypeOf f Is frmVidiBrisiStav Then Clen(Clen(f, "TabCel").TabPages(0), "cmdNaKraj").PerformClick()
+                 End Sub)
+        Assert.Equal({"000101 24 2"}, Redovi(Stavki, "Sifra_Art", "Tezina", "Paketi"))
+    End Sub
+
+    ''' <summary>
     ''' With ProvOptZal on: the line's dialog gets the item's stock (000101: 144) and refuses to
     ''' confirm a quantity above it.
     ''' </summary>
