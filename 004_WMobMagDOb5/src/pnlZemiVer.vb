@@ -165,7 +165,7 @@ Partial Public Class pnlZemiVer
     End Function
 
     Private Function IzvrsiKomandaSql(ByVal sKomanda As String) As Boolean
-        Dim myCmd As SqlCeCommand = New SqlCeCommand
+        Using myCmd As SqlCeCommand = New SqlCeCommand
 
         With myCmd
             .Connection = cn
@@ -176,6 +176,7 @@ Partial Public Class pnlZemiVer
                 Poraka(sKomanda & "ERROR : " & IzlezenEx.Message)
             End Try
         End With
+        End Using
     End Function
 
     Private Function PrevzemiFTP() As Boolean
@@ -211,7 +212,7 @@ Partial Public Class pnlZemiVer
             Next
         Catch ex As Exception
             Poraka(ex.Message)
-            Return True
+            Return False
         End Try
         Return True
     End Function
