@@ -26,9 +26,12 @@ Public Class zemiUrl
             myXmlTextReader.XmlResolver = Nothing
 
             Dim myXmlDocument As New System.Xml.XmlDocument()
-            myXmlDocument.Load(myXmlTextReader)
-            myXmlTextReader = Nothing
-            myStream.Close()
+            Try
+                myXmlDocument.Load(myXmlTextReader)
+                myXmlTextReader = Nothing
+            Finally
+                myStream.Close()
+            End Try
 
             Dim root As XmlNode = myXmlDocument.DocumentElement
             Dim wUrl As String
@@ -65,9 +68,12 @@ Public Class zemiUrl
             myXmlTextReader.XmlResolver = Nothing
 
             Dim myXmlDocument As New System.Xml.XmlDocument()
-            myXmlDocument.Load(myXmlTextReader)
-            myXmlTextReader = Nothing
-            myStream.Close()
+            Try
+                myXmlDocument.Load(myXmlTextReader)
+                myXmlTextReader = Nothing
+            Finally
+                myStream.Close()
+            End Try
 
             Dim root As XmlNode = myXmlDocument.DocumentElement
             vRes = root.Item("ftpServer").ChildNodes.Item(0).Value.Trim
