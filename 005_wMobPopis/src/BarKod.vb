@@ -146,6 +146,7 @@ Public Class IfcBarKodSymbol
     End If
 
     ' Assign the event handler for the reader
+    RemoveHandler MyReader.ReadNotify, MyEventHandler
     AddHandler MyReader.ReadNotify, MyEventHandler
 
     ' Submit a read to the reader
