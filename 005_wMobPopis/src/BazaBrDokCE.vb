@@ -386,13 +386,18 @@ Public Class BazaBrDokCE
         Dim wBrDokSite As BrDokPolinja
         Dim wExBrDokTab As BrDokPolinja
         Dim wSifraDok As String
+        If wSkraten Then
+            wSifraDok = KratkaSifDok(OsnovenTipDok())
+        Else
+            wSifraDok = OsnovenTipDok()
+        End If
         wBrDokSite.Sifra_Oe = Konv.TxtVoInt(wSifOe)
         wBrDokSite.Sifra_Dok = Konv.TxtVoInt(wSifraDok)
         wBrDokSite.Poc_Broj = Konv.TxtVoInt(wBrojDok)
         wBrDokSite.Broj_Dok = Konv.TxtVoInt(wBrojDok)
 
         If BazaBrDokCE.ZemiStr(wOrigOe, wExBrDokTab) Then
-            AzurBrDok1 = BazaBrDokCE.IzmeniBrDok(wOrigOe, wBrDokSite)
+            AzurBrDok1 = BazaBrDokCE.IzmeniBrDok(wExBrDokTab.Sifra_Oe.ToString, wBrDokSite)
         Else
             AzurBrDok1 = BazaBrDokCE.ZacuvajBrDok(wBrDokSite)
         End If
