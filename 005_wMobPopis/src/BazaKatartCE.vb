@@ -51,13 +51,21 @@ Public Class BazaKatartCE
     ''' on next use, bound to whatever cn is then.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
         cmdZemiStrEden = Nothing
+        If cmdZacuvajKatart IsNot Nothing Then cmdZacuvajKatart.Dispose()
         cmdZacuvajKatart = Nothing
+        If cmdIzmeniKatart IsNot Nothing Then cmdIzmeniKatart.Dispose()
         cmdIzmeniKatart = Nothing
+        If cmdAzurirajZaliha IsNot Nothing Then cmdAzurirajZaliha.Dispose()
         cmdAzurirajZaliha = Nothing
+        If cmdVnesiZaliha IsNot Nothing Then cmdVnesiZaliha.Dispose()
         cmdVnesiZaliha = Nothing
+        If cmdVnesiZalihaICena IsNot Nothing Then cmdVnesiZalihaICena.Dispose()
         cmdVnesiZalihaICena = Nothing
+        If cmdVnesiRbrLista IsNot Nothing Then cmdVnesiRbrLista.Dispose()
         cmdVnesiRbrLista = Nothing
+        If cmdVnesiPodelba IsNot Nothing Then cmdVnesiPodelba.Dispose()
         cmdVnesiPodelba = Nothing
     End Sub
 
@@ -294,7 +302,11 @@ Public Class BazaKatartCE
         Try
             ' The inner join leaves out every article whose Sifra_Podelba has no matching
             ' ePodelbiArt.Sifra.
-            SqlSlog = "Select A.Sifra_Art, A.ImeArt, A.Cena, A.Sostojba, P.PrvaSifra From eKatart A INNER JOIN ePodelbiArt P ON A.Sifra_Podelba=P.Sifra"
+            If VratiVoDataSet Then
+                SqlSlog = "Select A.Sifra_Art, A.ImeArt, A.Cena, A.Sostojba, P.PrvaSifra From eKatart A INNER JOIN ePodelbiArt P ON A.Sifra_Podelba=P.Sifra"
+            Else
+                SqlSlog = "Select A.*, P.PrvaSifra From eKatart A INNER JOIN ePodelbiArt P ON A.Sifra_Podelba=P.Sifra"
+            End If
             If Aos = "D" Then
                 ' Appended before ORDER BY, this lands in the ON clause. For an inner join it
                 ' filters the same as a WHERE would.
@@ -355,7 +367,12 @@ Public Class BazaKatartCE
         Try
             ' This is a prefix match on the group code: "01" takes groups 01, 0105 and 01A alike.
             ' Quotes in the code are doubled to keep it inside the literal.
-            SqlSlog = "Select A.Sifra_Art, A.ImeArt, A.EdMera, A.Cena, A.Sostojba FROM eKatart A INNER JOIN ePodelbiArt P ON A.Sifra_Podelba=P.Sifra WHERE Substring(A.Sifra_Podelba,1," _
+            If VratiVoDataSet Then
+                SqlSlog = "Select A.Sifra_Art, A.ImeArt, A.EdMera, A.Cena, A.Sostojba"
+            Else
+                SqlSlog = "Select A.*"
+            End If
+            SqlSlog = SqlSlog & " FROM eKatart A INNER JOIN ePodelbiArt P ON A.Sifra_Podelba=P.Sifra WHERE Substring(A.Sifra_Podelba,1," _
             & SifraLen.ToString & ")='" & Replace(Sif_Prv_Podel, "'", "''") & "' "
 
             If Aos = "D" Then
@@ -566,6 +583,7 @@ Public Class BazaKatartCE
                 da = New SqlServerCe.SqlCeDataAdapter
                 da.SelectCommand = cmd
                 da.Fill(VoDataSet, ImeTabelaVoDataSet)
+                PreglArt = True
             Catch err As SqlServerCe.SqlCeException
                 PrikaziCEGreska(err)
             Catch ex As Exception
