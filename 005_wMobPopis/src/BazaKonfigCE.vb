@@ -73,6 +73,7 @@ Public Class BazaKonfigCE
             bOK = False
         End Try
 
+        Sql.Dispose()
         DodajPoleVoKonfig_Kom = bOK
     End Function
 
@@ -126,6 +127,7 @@ Public Class BazaKonfigCE
                 DodeliKom(KonfigSite, Konv.ObjVoInt(SqlRead("Kom")))
                 BazaKonfigCE.ImaPoleKom = True
             End If
+            SqlRead.Close()
         Catch ex As Exception
             Ok2 = DodajPoleVoKonfig_Kom()
             DodeliKom(KonfigSite, 0)
@@ -145,6 +147,7 @@ Public Class BazaKonfigCE
                 KonfigSite.DaliPakuv = Konv.ObjVoStr(SqlRead("Dali_Pakuv"))
                 BazaKonfigCE.ImaPoleDaliPakuv = True
             End If
+            SqlRead.Close()
         Catch ex As Exception
             ' A missing Dali_Pakuv column is not added here. It defaults to "N" and is left out of
             ' later updates.
@@ -165,10 +168,11 @@ Public Class BazaKonfigCE
                 KonfigSite.Jazik = Konv.ObjVoStr(SqlRead("Jazik"))
                 BazaKonfigCE.ImaPoleJazik = True
             End If
+            SqlRead.Close()
         Catch ex As Exception
             ' Jazik defaults to "MK" when the select fails.
             KonfigSite.Jazik = "MK"
-            BazaKonfigCE.ImaPoleJazik = True
+            BazaKonfigCE.ImaPoleJazik = False
         End Try
 
         Sql.Dispose()
@@ -198,6 +202,7 @@ Public Class BazaKonfigCE
             .Parameters.Add("MakStrana", KonfigSite.MakStrana)
             Try
                 .ExecuteNonQuery()
+                ZacuvajKonfig = True
             Catch ex As SqlCeException
                 MessageBox.Show(ex.Message)
             End Try
@@ -231,6 +236,7 @@ Public Class BazaKonfigCE
             If BazaKonfigCE.ImaPoleJazik Then .Parameters.Add("Jazik", KonfigSite.Jazik)
             Try
                 .ExecuteNonQuery()
+                IzmeniKonfig = True
             Catch ex As SqlCeException
                 MessageBox.Show(ex.Message)
             End Try
