@@ -454,6 +454,7 @@ Public Class BazaLPopis
         End Get
         Set(ByVal Value As LPopis())
             If Value Is Nothing Then
+                If bStavkiLPopis IsNot Nothing AndAlso bStavkiLPopis.Length > 0 Then ObrabCepnat(True)
                 bStavkiLPopis = Nothing
             Else
                 Dim nu As Integer
@@ -464,7 +465,10 @@ Public Class BazaLPopis
                 ReDim rb(nu)
                 Array.Copy(Value, 0, rb, 0, nu + 1)
                 ' A length change discards the held items before the comparison.
-                If bStavkiLPopis Is Nothing OrElse rb.Length <> bStavkiLPopis.Length Then ReDim bStavkiLPopis(nu)
+                If bStavkiLPopis Is Nothing OrElse rb.Length <> bStavkiLPopis.Length Then
+                    If bStavkiLPopis IsNot Nothing AndAlso bStavkiLPopis.Length > 0 Then ObrabCepnat(True)
+                    ReDim bStavkiLPopis(nu)
+                End If
                 For Inx As Integer = 0 To nu
                     If Not rb(Inx).Equals(bStavkiLPopis(Inx)) Then
                         bStavkiLPopis(Inx) = rb(Inx)
