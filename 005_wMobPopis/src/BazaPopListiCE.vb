@@ -99,9 +99,9 @@ Public Class BazaPopListiCE
                     ' those lines out. A later change of PrimiNepoznatiSifri takes effect
                     ' only after CmdInicSite.
                     If PrimiNepoznatiSifri = "D" Then
-                        .CommandText = "Select L.Sifra_Art, A.ImeArt, L.Kolic, A.ImaKomerc Pakuv, L.Rbr From ePopListi L Left Outer JOIN eKatArt A ON L.Sifra_Art=A.Sifra_Art WHERE L.Sifra_Oe=? and L.Broj_Lista=? ORDER BY L.Rbr"
+                        .CommandText = "Select L.Sifra_Art, A.ImeArt, L.Kolic, A.ImaKomerc Pakuv, L.Rbr, L.Sifra_Oe, L.Broj_Lista, L.PopisID From ePopListi L Left Outer JOIN eKatArt A ON L.Sifra_Art=A.Sifra_Art WHERE L.Sifra_Oe=? and L.Broj_Lista=? ORDER BY L.Rbr"
                     Else
-                        .CommandText = "Select L.Sifra_Art, A.ImeArt, L.Kolic, A.ImaKomerc Pakuv, L.Rbr From ePopListi L INNER JOIN eKatArt A ON L.Sifra_Art=A.Sifra_Art WHERE L.Sifra_Oe=? and L.Broj_Lista=? ORDER BY L.Rbr"
+                        .CommandText = "Select L.Sifra_Art, A.ImeArt, L.Kolic, A.ImaKomerc Pakuv, L.Rbr, L.Sifra_Oe, L.Broj_Lista, L.PopisID From ePopListi L INNER JOIN eKatArt A ON L.Sifra_Art=A.Sifra_Art WHERE L.Sifra_Oe=? and L.Broj_Lista=? ORDER BY L.Rbr"
                     End If
                     .Parameters.Clear()
                     .Parameters.Add(New SqlCeParameter("Sifra_Oe", SqlDbType.SmallInt))
@@ -184,7 +184,7 @@ Public Class BazaPopListiCE
     ''' </summary>
     Public Shared Function ZemiStr(ByVal VratiVoDataSet As Boolean, ByVal Sif_Oe As String, ByVal Br_Lst As String, ByRef PopListiSiteNiza() As PopListiPolinja, ByVal VoDataSet As DataSet) As Integer
         Dim BrojRec As Integer = -1
-        Dim SqlRead As SqlCeDataReader
+        Dim SqlRead As SqlCeDataReader = Nothing
         PodgotviZemiStrNiza()
         Try
             With cmdZemiStrNiza
@@ -216,6 +216,8 @@ Public Class BazaPopListiCE
         Catch exc As Exception
             BrojRec = -1
             MessageBox.Show(exc.GetBaseException.ToString & " " & exc.Message)
+        Finally
+            If Not SqlRead Is Nothing AndAlso Not SqlRead.IsClosed Then SqlRead.Close()
         End Try
         Return BrojRec
     End Function 'ZemiStr

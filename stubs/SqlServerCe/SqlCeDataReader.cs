@@ -28,6 +28,11 @@ namespace System.Data.SqlServerCe
 			return SqlCeException.Run(() => sqlite.Read());
 		}
 
+		public bool IsClosed
+		{
+			get { return sqlite.IsClosed; }
+		}
+
 		public void Close()
 		{
 			sqlite.Close();
