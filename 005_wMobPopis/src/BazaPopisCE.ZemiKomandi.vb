@@ -89,8 +89,8 @@ Partial Public Class BazaPopisCE
                     .CommandType = CommandType.Text
                     .CommandText = "Select * From ePopis Where Operater=? "
                     .Parameters.Clear()
-                    ' NVarChar with no size given; the operator value is bound as passed.
-                    .Parameters.Add(New SqlCeParameter("Operater", SqlDbType.NVarChar))
+                    ' NVarChar sized to the largest nvarchar length; the operator value is bound as passed.
+                    .Parameters.Add(New SqlCeParameter("Operater", SqlDbType.NVarChar, 4000))
                     .Prepare()
                 End With
             Catch sqlExc As SqlCeException
@@ -115,7 +115,7 @@ Partial Public Class BazaPopisCE
                     ' Sifra_Art is '2'.
                     .CommandText = "Select * From eKatArt Where Operater=? and Sifra_Art<>'2'"
                     .Parameters.Clear()
-                    .Parameters.Add(New SqlCeParameter("Operater", SqlDbType.NVarChar))
+                    .Parameters.Add(New SqlCeParameter("Operater", SqlDbType.NVarChar, 4000))
                     .Prepare()
                 End With
             Catch sqlExc As SqlCeException
