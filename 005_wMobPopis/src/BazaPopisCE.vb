@@ -507,6 +507,8 @@ Partial Public Class BazaPopisCE
             ' Both deletes are committed together or rolled back together. PomPopis is dropped
             ' only after the commit.
             Tran.Commit() ' Commit Transaction 
+            TranZapo = False
+            Cmd.Transaction = Nothing
             Cmd.Parameters.Clear()
             Cmd.CommandText = "DROP TABLE PomPopis"
             Cmd.ExecuteNonQuery()
@@ -555,19 +557,24 @@ Partial Public Class BazaPopisCE
                 Dim SifOE As Integer
                 Dim BrLis As Integer
                 Dim PopId As Integer
+                Dim Redovi As New System.Collections.Generic.List(Of Integer())
                 Do While SqlRead.Read
                     PopId = ObjVoInt(SqlRead.Item("DID"))
                     SifOE = ObjVoInt(SqlRead.Item("Sifra_OE"))
                     BrLis = ObjVoInt(SqlRead.Item("Broj_Lista"))
+                    Redovi.Add(New Integer() {PopId, SifOE, BrLis})
+                Loop
+                SqlRead.Close()
+                For Each Red As Integer() In Redovi
                     With Cmd
                         .CommandText = "Update PomPopis SET PopisID=? WHERE Sifra_OE=? AND Broj_Lista=?"
                         .Parameters.Clear()
-                        .Parameters.Add("PopisID", PopId)
-                        .Parameters.Add("Sifra_OE", SifOE)
-                        .Parameters.Add("Broj_Lista", BrLis)
+                        .Parameters.Add("PopisID", Red(0))
+                        .Parameters.Add("Sifra_OE", Red(1))
+                        .Parameters.Add("Broj_Lista", Red(2))
                         .ExecuteNonQuery()
                     End With
-                Loop
+                Next
                 IsZapisal = True
             End With
         Catch SqlExc As SqlServerCe.SqlCeException
