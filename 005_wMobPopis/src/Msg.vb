@@ -45,6 +45,7 @@ Public Class Msg
         End With
 
         Rez = msgK.ShowDialog()
+        msgK.Dispose()
 
         ' Any result other than Yes counts as False, including a close without a button.
         If Rez = System.Windows.Forms.DialogResult.Yes Then
@@ -90,6 +91,7 @@ Public Class Msg
         End With
 
         Rez = msgK.ShowDialog()
+        msgK.Dispose()
 
         If Rez = System.Windows.Forms.DialogResult.Yes Then
             lInt = True
@@ -131,6 +133,7 @@ Public Class Msg
         End With
 
         Rez = msgK.ShowDialog()
+        msgK.Dispose()
 
         If Rez = System.Windows.Forms.DialogResult.Yes Then
             lInt = True
