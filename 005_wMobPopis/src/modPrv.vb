@@ -210,6 +210,10 @@ Module modPrv
             BazaSiteCE.CmdInicSite()
 
         Catch ExSql As SqlCeException
+            If Not cn Is Nothing Then
+                cn.Close()
+                cn.Dispose()
+            End If
             UnvCE.PrikaziCEGreska(ExSql)
 
             ' For native error 25017 the user is told the database is damaged and a compaction is
