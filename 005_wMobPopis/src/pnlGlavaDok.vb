@@ -131,7 +131,7 @@ Public Class pnlGlavaDok
         If Kontrola Is txtIdentifBr Then
             Return Nothing
         End If
-        NovaKont.Focus()
+        If Not NovaKont Is Nothing Then NovaKont.Focus()
         Return NovaKont
     End Function
     Public Overrides Function PrethodnaKontrola(ByVal Kontrola As System.Windows.Forms.Control) As System.Windows.Forms.Control
@@ -140,7 +140,7 @@ Public Class pnlGlavaDok
         If Kontrola Is txtIdentifBr Then
             Return Nothing
         End If
-        vo_kont.Focus()
+        If Not vo_kont Is Nothing Then vo_kont.Focus()
         NovaKont = vo_kont
         Return NovaKont
     End Function
@@ -262,6 +262,7 @@ Public Class pnlGlavaDok
     ''' else gives Nisto.
     ''' </summary>
     Private Sub OdiNaIzbor()
+        If Not frmIzberi Is Nothing Then frmIzberi.Dispose()
         frmIzberi = New frmIzberiDok(ResNasi.Daj("i-izberi-pop"))
         bVoIzberiSum = True
         frmIzberi.ShowDialog()
