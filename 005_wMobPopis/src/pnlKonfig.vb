@@ -59,7 +59,7 @@ Partial Public Class pnlKonfig
         chkDaliPakuv = New OpstCheckBox(Me, 1, 55, "", 30, False)
         With chkDaliPakuv
             .Text = ResNasi.Daj("dalipakuv")
-            .Top = chkDaliPakuv.Bottom + 5
+            .Top = chkKom.Bottom + 5
             .Width = chkKom.Width
         End With
 
@@ -132,6 +132,7 @@ Partial Public Class pnlKonfig
     Private Sub PostaviCombo()
         ' An unknown Kultura code leaves no selection and no flag. Saving then stores "MK"
         ' through KojJazik.
+        bPrethSost_Jazik = Kultura
         Select Case Kultura
             Case "MK"
                 cbKultura.SelectedIndex = 0 : PostaviZname(0)
@@ -272,10 +273,10 @@ Partial Public Class pnlKonfig
         Dim wCt As System.Windows.Forms.Control = Nothing
 
 
-        If (Kontrola Is txtKojP) Then
+        If (Kontrola Is cmdPotvrdi) Then
             wCt = txtMakStrana
         ElseIf (Kontrola Is txtMakStrana) Then
-            wCt = cmdPotvrdi
+            wCt = txtKojP
         Else
             Return Nothing
         End If
