@@ -181,7 +181,7 @@ Partial Public Class pnlPratiWeb
         TextLog = ""
         NeVns = ""
 
-        ' On failure the button stays disabled. The user has to reconnect or leave.
+        ' On failure the user has to reconnect or leave.
         If Not PratiDokumenti("P") Then Exit Sub
 
         ' The exit button turns green to show that the send finished.
@@ -328,6 +328,9 @@ Partial Public Class pnlPratiWeb
         If Not WebServ.VnesiPopisVoCen(ServStr, Datum, OrgED, dsPopRez, dsPopis, dsPopListi, dsPopRez, bIDPopis, Porak) Then
             Me.PorStatus("Greska pri prakjanje!")
             MessageBox.Show("wMobTrans.wMobService" & vbNewLine & Porak)
+            cmdPocni.Visible = False
+            cmdPocni.Enabled = True
+            cmdPovrziSe.Visible = True
             cmdPovrziSe.Enabled = True
             txtPwd.Focus()
             Return False
@@ -633,7 +636,9 @@ Partial Public Class pnlPratiWeb
                     BrPovrat += 1
                 End If
 
-                Me.DodajProblemi(SifOE, VnesenDok, Stat, Opis)
+                If Not dsPopRez.Tables(0) Is tblPop Then
+                    Me.DodajProblemi(SifOE, VnesenDok, Stat, Opis)
+                End If
             Else
                 Me.OznaciPrateni(Sto, VnesenDok)
                 VneseniPop += 1
