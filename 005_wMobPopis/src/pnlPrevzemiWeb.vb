@@ -223,6 +223,7 @@ Public Class pnlPrevzemiWeb
                 If Not ws.ZemiArtikliZaPopisNovo(sCon, Me.txtOrgEd.Text.Trim, Konv.ObjVoStr(KolDena), dsArtZapisi, sSifra, Me.chAktiven.Checked) Then
                     PorStatus("Ne se povrzav so WEB Servisot")
                     MessageBox.Show("wMobTrans.wMobService" + ControlChars.CrLf + sSifra)
+                    OdPocetok()
                     Exit Sub
                 End If
                 'Ja zema Bazata od podatocnata struktura DataSet
@@ -601,11 +602,6 @@ Public Class pnlPrevzemiWeb
         KolDena = Konv.TxtVoInt(Me.txtKolkuDena.Text)
         pBar.Value = 0
 
-        ' With 0 days this is a full download. All local barcodes are deleted first, so
-        ' barcodes missing from the new set do not remain. With a day filter the existing rows
-        ' are kept and only the returned ones are saved.
-        If KolDena = 0 Then BazaABarKodCE.BrisiSiteZapisi()
-
         Dim da As SqlDataAdapter
         Dim cm As SqlCommand
         Try
@@ -630,6 +626,11 @@ Public Class pnlPrevzemiWeb
             MessageBox.Show(exx.Message)
             Return False
         End Try
+
+        ' With 0 days this is a full download. All local barcodes are deleted once the new
+        ' set has been fetched, so barcodes missing from the new set do not remain. With a day
+        ' filter the existing rows are kept and only the returned ones are saved.
+        If KolDena = 0 Then BazaABarKodCE.BrisiSiteZapisi()
 
         brZapMax = dsZapisi.Tables(0).Rows.Count
         PorStatus("Vkupno BAR KODOVI " + CType(brZapMax, String))

@@ -28,4 +28,29 @@ Public Class PrevzemiTest
         Assert.Equal(Artikli, Citaj(Baza, "SELECT group_concat(Sifra_Art || ' ' || COALESCE(MalCena, ''), ' ') FROM (SELECT * FROM eKatart ORDER BY Sifra_Art)"))
         Assert.Equal(BarKodovi, Citaj(Baza, "SELECT group_concat(Nom, ' ') FROM (SELECT Nom FROM eABarKod ORDER BY Nom)"))
     End Sub
+
+    ''' <summary>
+    ''' A full direct download whose barcodes can't be fetched (the centre's barcode table is renamed
+    ''' away meanwhile) says so and keeps the local barcodes.
+    ''' </summary>
+    <Fact>
+    Public Sub NeuspesniBarKodoviOstanuvaatLokalnite()
+        Dim Poraki As List(Of String) = Nothing
+        Dim Baza = NovaBaza()
+        Centralno("ALTER TABLE ABarKod RENAME TO PrevzemiTestABarKod")
+        Try
+            SoGlavna(Sub(g) Opcija(g, 2, "m-zem"),
+                     Sub(f)
+                         Dim p = Clen(f, "pnlZemi")
+                         CType(Clen(p, "chkTipPrevz"), CheckBox).Checked = False
+                         CType(Clen(p, "txtPwd"), TextBox).Text = "wmob"
+                         CType(Clen(p, "txtKolkuDena"), TextBox).Text = "0"
+                         Poraki = Klikni(p, "cmdPocni")
+                     End Sub)
+        Finally
+            Centralno("ALTER TABLE PrevzemiTestABarKod RENAME TO ABarKod")
+        End Try
+        Assert.NotEmpty(Poraki)
+        Assert.Equal("5310000001018 P5310000009999", Citaj(Baza, "SELECT group_concat(Nom, ' ') FROM (SELECT Nom FROM eABarKod ORDER BY Nom)"))
+    End Sub
 End Class
