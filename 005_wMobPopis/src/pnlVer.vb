@@ -364,8 +364,8 @@ Partial Public Class pnlVer
         End If
 
         Try
-            ' The inner Try reports connection failures and returns. Failures in the query only
-            ' close the connection, with no message.
+            ' The inner Try reports connection failures and returns. Failures in the query show
+            ' the error and close the connection.
             Try
 
                 With SqlKonekcija
@@ -404,6 +404,7 @@ Partial Public Class pnlVer
             SqlKonekcija.Close()
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
             Try
                 SqlKonekcija.Close()
             Catch ex1 As Exception
@@ -474,6 +475,7 @@ Partial Public Class pnlVer
     Private Sub cmdZemiVer_Kliknat() Handles cmdZemiVer.Kliknat
         Dim frm As frmZemiVer = New frmZemiVer("Zemi Verzija")
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub cmdPovtoriTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPovtoriTest.Click
