@@ -18,9 +18,12 @@ Public Class zemiUrl
             trXMLReader = New System.Xml.XmlTextReader(fs)
             Dim doc As System.Xml.XmlDocument
             doc = New System.Xml.XmlDocument
-            doc.Load(trXMLReader)
+            Try
+                doc.Load(trXMLReader)
+            Finally
+                fs.Close()
+            End Try
             trXMLReader = Nothing
-            fs.Close()
             Dim nodo As System.Xml.XmlNode
             nodo = doc.DocumentElement()
 
@@ -52,9 +55,12 @@ Public Class zemiUrl
             trXMLReader = New System.Xml.XmlTextReader(fs)
             Dim doc As System.Xml.XmlDocument
             doc = New System.Xml.XmlDocument
-            doc.Load(trXMLReader)
+            Try
+                doc.Load(trXMLReader)
+            Finally
+                fs.Close()
+            End Try
             trXMLReader = Nothing
-            fs.Close()
             Dim nodo As System.Xml.XmlNode
             nodo = doc.DocumentElement()
 
