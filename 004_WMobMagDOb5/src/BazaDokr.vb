@@ -173,6 +173,7 @@ Public Class BazaDokr
          ' all totals stay 0.
          If SakamVoSifDok.Trim = "" OrElse (BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("DozvoliSifraDok").Trim = "D" AndAlso Not BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("NarIliDokr").ToUpper = "NAR") Then
             If Not NapraviStavkiZaStavr(TekStavr, tblStavkiFakt, cnCen, wToc200, wMagVr, wMagVrDan, wDanok1, wDanok2, wPakLista.Datum, Sifra_Za, wPDanok1, wPDanok2, wMarza, Znak) Then 'Formiranje na StavrArray()
+               UnvSQL.ResetKonekcijaSQL()
                Return False
             End If
          End If
@@ -217,6 +218,8 @@ Public Class BazaDokr
                   If SakamVoSifDok.Trim = "" OrElse (BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("DozvoliSifraDok").Trim = "D" AndAlso Not BazaKonfigCE.ZemiNekoePolePoImeAkoGoIma("NarIliDokr").ToUpper = "NAR") Then
                      tmpOk = DodajStavr(Sifra_Oe, Sifra_dok, Broj_Dok, DokrId, cnCen, VoSqlTrans, MojCmd, TekStavr, wPakLista, wPorakaGreska, Sifra_Div, VlIzl, Sifra_Za, Denes) 'Zacuvcanje na STAVR-PLUS
                   End If
+               Else
+                  tmpOk = False
                End If
             End If
          End If
@@ -234,6 +237,7 @@ Public Class BazaDokr
             UnvSQL.ResetKonekcijaSQL()
          End If
       Catch ex As Exception
+         tmpOk = False
          Try
             ' VoSqlTrans is Nothing when the exception came before BeginTransaction.
             If Not VoSqlTrans Is Nothing Then VoSqlTrans.Rollback()
