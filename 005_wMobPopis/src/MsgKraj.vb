@@ -119,13 +119,20 @@ Public Class MsgKraj
 
         If PrikaziKopceNe Then Me.Controls.Add(KopceNE)
 
-        ' Focus goes to the default button chosen by the constructor.
+    End Sub
+
+    Private bFokusPostaven As Boolean = False
+    ''' <summary>
+    ''' Focus goes to the default button chosen by the constructor, once the form is shown.
+    ''' </summary>
+    Private Sub MsgKraj_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
+        If bFokusPostaven Then Return
+        bFokusPostaven = True
         If Me.bDefKopce = DaNe.Da Then
             KopceDA.Focus()
         Else
             KopceNE.Focus()
         End If
-
     End Sub
 
     Private Sub KopceDA_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KopceDA.Click
