@@ -803,7 +803,7 @@ Partial Public Class pnlPratiWeb
 
             Dim bGreska As String
             Dim NovRed As DataRow
-            NovRed = dsPopRez.Tables.Item(ImeTabelaRez).Rows(bTekovnaStavka)
+            NovRed = CType(bGridPrik.DataSource, DataView)(bGridPrik.CurrentRowIndex).Row
 
             bGreska = Konv.ObjVoStr(NovRed("Opis"))
             MessageBox.Show(bGreska)
@@ -822,7 +822,7 @@ Partial Public Class pnlPratiWeb
 
             Dim bGreska As String
             Dim NovRed As DataRow
-            NovRed = dsPopRez.Tables.Item(ImeTabelaRez).Rows(bTekovnaStavka)
+            NovRed = CType(bGridPrik.DataSource, DataView)(bGridPrik.CurrentRowIndex).Row
 
             bGreska = Konv.ObjVoStr(NovRed("Opis"))
             MessageBox.Show(bGreska)
