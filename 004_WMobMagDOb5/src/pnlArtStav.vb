@@ -1169,6 +1169,7 @@ Public Class pnlArtStav
             Call IznosRedica(tr)
             Call IznosDokument()
         End If
+        frmPoed.Dispose()
 
         FokusNeutr()
 
