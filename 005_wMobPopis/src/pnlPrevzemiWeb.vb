@@ -331,6 +331,7 @@ Public Class pnlPrevzemiWeb
                 If Not ws.ZemiABarkodZaPopisNovo(sCon, Me.txtOrgEd.Text.Trim, Konv.ObjVoStr(KolDena), dsBarZapisi, sSifra, Me.chAktiven.Checked) Then
                     PorStatus("Ne se povrzav so WEB Servisot")
                     MessageBox.Show("wMobTrans.wMobService" + ControlChars.CrLf + sSifra)
+                    OdPocetok()
                     Exit Sub
                 End If
                 'Ja zema Bazata od podatocnata struktura DataSet
