@@ -25,8 +25,11 @@ Public Class BazaABarKodCE
     ''' again on the current modPrv.cn.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
         cmdZemiStrEden = Nothing
+        If cmdZacuvajABarKod IsNot Nothing Then cmdZacuvajABarKod.Dispose()
         cmdZacuvajABarKod = Nothing
+        If cmdBrisiBarKodEdenArt IsNot Nothing Then cmdBrisiBarKodEdenArt.Dispose()
         cmdBrisiBarKodEdenArt = Nothing
     End Sub
 

@@ -58,12 +58,19 @@ Public Class BazaKatartCE
     ''' Drops every cached command so the next call to each Podgotvi routine builds it again.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
         cmdZemiStrEden = Nothing
+        If cmdZacuvajKatart IsNot Nothing Then cmdZacuvajKatart.Dispose()
         cmdZacuvajKatart = Nothing
+        If cmdIzmeniKatart IsNot Nothing Then cmdIzmeniKatart.Dispose()
         cmdIzmeniKatart = Nothing
+        If cmdAzurirajZaliha IsNot Nothing Then cmdAzurirajZaliha.Dispose()
         cmdAzurirajZaliha = Nothing
+        If cmdVnesiZaliha IsNot Nothing Then cmdVnesiZaliha.Dispose()
         cmdVnesiZaliha = Nothing
+        If cmdVnesiZalihaICena IsNot Nothing Then cmdVnesiZalihaICena.Dispose()
         cmdVnesiZalihaICena = Nothing
+        If cmdVnesiRbrLista IsNot Nothing Then cmdVnesiRbrLista.Dispose()
         cmdVnesiRbrLista = Nothing
     End Sub
 

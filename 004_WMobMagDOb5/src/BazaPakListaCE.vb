@@ -26,14 +26,22 @@ Public Class BazaPakListaCE
   ''' modPrv.cn and options are current then.
   ''' </summary>
   Public Shared Sub CmdInicSite()
+    If cmdSledenId IsNot Nothing Then cmdSledenId.Dispose()
     cmdSledenId = Nothing
+    If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
     cmdZemiStrEden = Nothing
+    If cmdZemiStrNiza IsNot Nothing Then cmdZemiStrNiza.Dispose()
     cmdZemiStrNiza = Nothing
+    If cmdZemiStrNizaDok IsNot Nothing Then cmdZemiStrNizaDok.Dispose()
     cmdZemiStrNizaDok = Nothing
 
+    If cmdZacuvajPakLista IsNot Nothing Then cmdZacuvajPakLista.Dispose()
     cmdZacuvajPakLista = Nothing
+    If cmdIzmeniPakLista IsNot Nothing Then cmdIzmeniPakLista.Dispose()
     cmdIzmeniPakLista = Nothing
+    If cmdBrisiPakLista IsNot Nothing Then cmdBrisiPakLista.Dispose()
     cmdBrisiPakLista = Nothing
+    If cmdPreglNaDok IsNot Nothing Then cmdPreglNaDok.Dispose()
     cmdPreglNaDok = Nothing
   End Sub
 

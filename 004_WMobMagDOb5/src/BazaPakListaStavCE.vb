@@ -39,10 +39,14 @@ Public Class BazaPakListaStavCE
     ''' whatever cn is at that time.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
         cmdZemiStrEden = Nothing
+        If cmdZemiStrNiza IsNot Nothing Then cmdZemiStrNiza.Dispose()
         cmdZemiStrNiza = Nothing
 
+        If cmdZacuvajPakListaStav IsNot Nothing Then cmdZacuvajPakListaStav.Dispose()
         cmdZacuvajPakListaStav = Nothing
+        If cmdBrisiPakListaStav IsNot Nothing Then cmdBrisiPakListaStav.Dispose()
         cmdBrisiPakListaStav = Nothing
     End Sub
 

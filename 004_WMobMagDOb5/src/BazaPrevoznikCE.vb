@@ -21,8 +21,11 @@ Public Class BazaPrevoznikCE
     ''' next use, so it binds to whatever modPrv.cn holds at that moment.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
         cmdZemiStrEden = Nothing
+        If cmdZacuvajPrevoznik IsNot Nothing Then cmdZacuvajPrevoznik.Dispose()
         cmdZacuvajPrevoznik = Nothing
+        If cmdIzmeniPrevoznik IsNot Nothing Then cmdIzmeniPrevoznik.Dispose()
         cmdIzmeniPrevoznik = Nothing
     End Sub
 

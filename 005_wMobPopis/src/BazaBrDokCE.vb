@@ -47,10 +47,15 @@ Public Class BazaBrDokCE
     ''' on the current cn.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdZemiStrDok IsNot Nothing Then cmdZemiStrDok.Dispose()
         cmdZemiStrDok = Nothing
+        If cmdZemiStrOeDok IsNot Nothing Then cmdZemiStrOeDok.Dispose()
         cmdZemiStrOeDok = Nothing
+        If cmdSledenBroj IsNot Nothing Then cmdSledenBroj.Dispose()
         cmdSledenBroj = Nothing
+        If cmdIzmeniBrDok IsNot Nothing Then cmdIzmeniBrDok.Dispose()
         cmdIzmeniBrDok = Nothing
+        If cmdZacuvajBrDok IsNot Nothing Then cmdZacuvajBrDok.Dispose()
         cmdZacuvajBrDok = Nothing
     End Sub
 

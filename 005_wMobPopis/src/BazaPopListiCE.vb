@@ -43,12 +43,19 @@ Public Class BazaPopListiCE
     ''' command keeps the connection it was built with, so call this after cn is replaced.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
         cmdZemiStrEden = Nothing
+        If cmdZemiStrNiza IsNot Nothing Then cmdZemiStrNiza.Dispose()
         cmdZemiStrNiza = Nothing
+        If cmdZemiStrEdenArt IsNot Nothing Then cmdZemiStrEdenArt.Dispose()
         cmdZemiStrEdenArt = Nothing
+        If cmdZacuvajPopListi IsNot Nothing Then cmdZacuvajPopListi.Dispose()
         cmdZacuvajPopListi = Nothing
+        If cmdBrisiPopListi IsNot Nothing Then cmdBrisiPopListi.Dispose()
         cmdBrisiPopListi = Nothing
+        If cmdBrisiPopListiEdenArt IsNot Nothing Then cmdBrisiPopListiEdenArt.Dispose()
         cmdBrisiPopListiEdenArt = Nothing
+        If cmdZemiKartArt IsNot Nothing Then cmdZemiKartArt.Dispose()
         cmdZemiKartArt = Nothing
     End Sub
 

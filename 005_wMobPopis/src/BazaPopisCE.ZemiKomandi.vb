@@ -22,10 +22,15 @@ Partial Public Class BazaPopisCE
     ''' cn. CmdInicSite in BazaPopisCE.vb calls it.
     ''' </summary>
     Private Shared Sub CmdInicSiteDrugi()
+        If cmdKartArtZaPopis IsNot Nothing Then cmdKartArtZaPopis.Dispose()
         cmdKartArtZaPopis = Nothing
+        If cmdZemiStrPopNiza IsNot Nothing Then cmdZemiStrPopNiza.Dispose()
         cmdZemiStrPopNiza = Nothing
+        If cmdZemiStrPop IsNot Nothing Then cmdZemiStrPop.Dispose()
         cmdZemiStrPop = Nothing
+        If cmdZemiStrPopOper IsNot Nothing Then cmdZemiStrPopOper.Dispose()
         cmdZemiStrPopOper = Nothing
+        If cmdZemiKartArtOper IsNot Nothing Then cmdZemiKartArtOper.Dispose()
         cmdZemiKartArtOper = Nothing
 
     End Sub

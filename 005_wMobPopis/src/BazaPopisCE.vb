@@ -35,14 +35,23 @@ Partial Public Class BazaPopisCE
     ''' with.
     ''' </summary>
     Public Shared Sub CmdInicSite()
+        If cmdSledenId IsNot Nothing Then cmdSledenId.Dispose()
         cmdSledenId = Nothing
+        If cmdZemiStrEden IsNot Nothing Then cmdZemiStrEden.Dispose()
         cmdZemiStrEden = Nothing
+        If cmdZemiStrNiza IsNot Nothing Then cmdZemiStrNiza.Dispose()
         cmdZemiStrNiza = Nothing
+        If cmdZemiStrNizaDok IsNot Nothing Then cmdZemiStrNizaDok.Dispose()
         cmdZemiStrNizaDok = Nothing
+        If cmdZacuvajPopis IsNot Nothing Then cmdZacuvajPopis.Dispose()
         cmdZacuvajPopis = Nothing
+        If cmdIzmeniPopis IsNot Nothing Then cmdIzmeniPopis.Dispose()
         cmdIzmeniPopis = Nothing
+        If cmdBrisiPopis IsNot Nothing Then cmdBrisiPopis.Dispose()
         cmdBrisiPopis = Nothing
+        If cmdPreglNaDok IsNot Nothing Then cmdPreglNaDok.Dispose()
         cmdPreglNaDok = Nothing
+        If cmdZemiPoslNepraten IsNot Nothing Then cmdZemiPoslNepraten.Dispose()
         cmdZemiPoslNepraten = Nothing
         CmdInicSiteDrugi()
 
