@@ -131,8 +131,7 @@ Public Class BazaPakListaStavCE
         StaSite.Kolic = ObjVoDec(SqlRead("Kolicina").ToString())
         StaSite.BarKodPak = ObjVoStr(SqlRead("BarKodPak"))
         StaSite.Rbr = ObjVoInt(SqlRead("Rbr").ToString())
-        ' Paketi and SpecOzn are read from the row. AltKolic and
-        ' Br are never filled from the row.
+        ' Paketi and SpecOzn are read from the row. AltKolic and Br are never filled from it.
         StaSite.Paketi = ObjVoDec(SqlRead("Paketi").ToString())
         ' These columns come from the left outer join. For an article missing from eKatart they
         ' are DBNull.
