@@ -17,7 +17,6 @@ Public Class pnlPratiBrisi
 
     Dim dsPakLst As DataSet
     Dim tblPakL As DataTable
-    Dim bTekovnaStavka As Integer
 
     Private bIzlezenStatus As frmGlavna.IzlezniStatusi
     Private bVoForma As OpstForm

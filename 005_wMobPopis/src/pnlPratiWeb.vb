@@ -9,7 +9,6 @@ Partial Public Class pnlPratiWeb
     Private WithEvents bGridPrik As DataGrid
     Private dsPopRez As DataSet
     Private tblPop As DataTable
-    Private bTekovnaStavka As Integer
     Private bBrisi As Boolean = False
     Private bIzlezenStatus As frmGlavna.IzlezniStatusi
     Private bVoForma As OpstForm
