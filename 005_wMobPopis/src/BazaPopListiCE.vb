@@ -415,13 +415,13 @@ Public Class BazaPopListiCE
     End Sub
 
     ''' <summary>
-    ''' Deletes one line by Rbr. Transaction is never assigned on this command, so the
-    ''' delete is not part of a caller's transaction. Returns True also when no row matched.
+    ''' Deletes one line by Rbr inside sqlTransCE. Returns True also when no row matched.
     ''' </summary>
-    Public Shared Function BrisiPopListiEdnoOs(ByVal Sifra_Oe As String, ByVal Broj_Lista As String, ByVal Rbr As Integer) As Boolean
+    Public Shared Function BrisiPopListiEdnoOs(ByVal sqlTransCE As SqlCeTransaction, ByVal Sifra_Oe As String, ByVal Broj_Lista As String, ByVal Rbr As Integer) As Boolean
         Dim RezultatMetod As Boolean = False
         PodgotviBrisiPopListiEdnoOS()
         With cmdBrisiPopListiEdenArt
+            .Transaction = sqlTransCE
             .Parameters(0).Value = TxtVoInt(Sifra_Oe)
             .Parameters(1).Value = TxtVoInt(Broj_Lista)
             .Parameters(2).Value = Rbr
@@ -436,13 +436,14 @@ Public Class BazaPopListiCE
     End Function
 
     ''' <summary>
-    ''' Moves the lines after Rbr up by one, as the grid does when a row is removed.
+    ''' Moves the lines after Rbr up by one inside sqlTransCE, as the grid does when a row is removed.
     ''' </summary>
-    Public Shared Function PomestiRbr(ByVal Sifra_Oe As String, ByVal Broj_Lista As String, ByVal Rbr As Integer) As Boolean
+    Public Shared Function PomestiRbr(ByVal sqlTransCE As SqlCeTransaction, ByVal Sifra_Oe As String, ByVal Broj_Lista As String, ByVal Rbr As Integer) As Boolean
         Dim RezultatMetod As Boolean = False
         Dim cmdPomesti As New SqlCeCommand
         With cmdPomesti
             .Connection = cn
+            .Transaction = sqlTransCE
             .CommandType = CommandType.Text
             .CommandText = "Update ePopListi Set Rbr = Rbr - 1 Where Sifra_Oe = ? and Broj_Lista = ? and Rbr > ?"
             .Parameters.Add("Sifra_Oe", TxtVoInt(Sifra_Oe))

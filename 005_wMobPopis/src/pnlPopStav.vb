@@ -389,10 +389,10 @@ Public Class pnlPopStav
                                                  bTekovnaStavka + 1, BPopPol) Then
 
                 Tran = cn.BeginTransaction()
-                BazaPopListiCE.BrisiPopListiEdnoOs(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, _
+                BazaPopListiCE.BrisiPopListiEdnoOs(Tran, modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, _
                                                     bTekovnaStavka + 1)
                 ' The lines after it move up one, as their grid rows do, so Rbr stays row + 1.
-                BazaPopListiCE.PomestiRbr(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, bTekovnaStavka + 1)
+                BazaPopListiCE.PomestiRbr(Tran, modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, bTekovnaStavka + 1)
 
                 Tran.Commit()
             Else
@@ -496,17 +496,20 @@ Public Class pnlPopStav
 
                         If BazaPopListiCE.ZemiStrEdnoOS(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, _
                                                     bTekovnaStavka + 1, BPopStar) Then
-                            If BazaPopListiCE.BrisiPopListiEdnoOs(modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, _
+                            Tran = cn.BeginTransaction()
+                            If BazaPopListiCE.BrisiPopListiEdnoOs(Tran, modPrv.TekovnaOrgEd, bVoForma.Broj_Lista.ToString, _
                                                                     bTekovnaStavka + 1) Then
 
                                 If BazaPopListiCE.ZacuvajPopListi(Tran, BPop) Then
-
+                                    Tran.Commit()
                                 Else
                                     Uspe = False
                                 End If
                             Else
                                 Uspe = False
                             End If
+                            ' A failed delete or insert puts the stored line back.
+                            If Not Uspe Then Tran.Rollback()
                             'sega imame izbrisano sre i modificirana staovka 
                             Exit Try
                         End If
@@ -518,6 +521,7 @@ Public Class pnlPopStav
 
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
+                    If Not Tran Is Nothing Then Tran.Rollback()
                     Uspe = False
                 End Try
 
