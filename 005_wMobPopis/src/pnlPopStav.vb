@@ -424,14 +424,13 @@ Public Class pnlPopStav
                 .Opis = bVoForma.Opis
                 .Sifra_Oe = modPrv.TekovnaOrgEd
 
-                Dim Uspe As Boolean
                 Try
                     If bVoForma.SostMask = UnvMask.SostMaskCE.DefiniranNov Then
                         Dim ID As Integer = BazaPopisCE.SledenId()
                         If ID <= 0 Then
                             MessageBox.Show("Ne mozam da najdam nareden ID")
 
-                            Uspe = False
+                            Return False
                         Else
                             .PopisId = ID
                         End If
