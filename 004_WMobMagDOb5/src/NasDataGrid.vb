@@ -349,7 +349,7 @@ Public Class NasDataGrid
 
                         ssST = Tabela.Columns(sPoleId).Expression
                         sFormat = ""
-                        ssSG = dPresmSumaGrup.ToString(sFormat)
+                        ssSG = dPresmSumaGrup.ToString(sFormat, Globalization.CultureInfo.InvariantCulture)
                         Tabela.Columns(sPoleId).Expression = "iif (xxxsum12='S'," & ssSG & "," & ssST & ")"
                     End If
                     Exit For
