@@ -274,7 +274,7 @@ Public Class NasDataGrid
             nGrupi = UBound(acGrupi)
             ReDim acBeseGroup(nGrupi)
             ' The starting key is all empty strings, so a first row with empty group values counts
-            ' as continuing the current group.
+            ' as continuing the current group, and a first row with other values only takes its key.
             InicGrupa(nGrupi, acBeseGroup)
             i = 0
             While i <= iObrab - 1
@@ -282,7 +282,8 @@ Public Class NasDataGrid
                     ' With Skrati1Grupi, a one-row group gets no subtotal, only a blank row when
                     ' ForsPrazenRedPoSubGr is "D". Otherwise a blank row follows the subtotal
                     ' unless the setting is "N".
-                    If wKoi > 1 OrElse Not Skrati1Grupi Then
+                    If wKoi = 0 Then
+                    ElseIf wKoi > 1 OrElse Not Skrati1Grupi Then
                         Dim DaliPrazenRedInsert As Boolean = True
                         If ForsPrazenRedPoSubGr = "N" Then
                             DaliPrazenRedInsert = False
