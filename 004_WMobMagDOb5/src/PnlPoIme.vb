@@ -89,6 +89,8 @@ Public Class pnlPoIme
     End Sub
     Public ReadOnly Property Kolic() As Decimal
         Get
+            ' DrugoInic makes no weight box, so no quantity is chosen here.
+            If txtTezina Is Nothing Then Return 0
             Return Konv.TxtVoDec(Me.txtTezina.Text)
         End Get
     End Property
