@@ -132,6 +132,9 @@ Public Class pnlSiteNaracki
             MsgBox(ex.Message, MsgBoxStyle.Critical, "SQL Exception")
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Exception")
+        Finally
+            ' The connection was made without the keep option, so it is closed here too.
+            UnvSQL.ZatvoriServerSQL(False, False)
         End Try
     End Sub
 

@@ -110,13 +110,15 @@ Public Class GlavaNarackaTest
 
     ''' <summary>
     ''' From the list: with the customer chosen, k-prikazi-naracki lists its open orders of the last
-    ''' 7 days (frmSiteNaracki) in the unit typed, or in all units when none is; the chosen one is taken.
+    ''' 7 days (frmSiteNaracki) in the unit typed, or in all units when none is, and closes the server
+    ''' connection it read them with; the chosen one is taken.
     ''' </summary>
     <Theory>
     <InlineData("1")>
     <InlineData("")>
     Public Sub ZemaNarackaOdLista(ByVal OrgEd As String)
         Dim Lista As New List(Of String)
+        Dim Otvorena As Boolean = True
         Assert.Empty(VoGlavna("",
                  Sub(g, p)
                      Vnesi(Clen(p, "txtKomint"), "201", "OnValidated")
@@ -134,9 +136,11 @@ Public Class GlavaNarackaTest
                      ElseIf TypeOf f Is frmSiteNaracki Then
                          Dim pl = Clen(f, "pnlSiteNar")
                          Lista.AddRange(CType(Clen(pl, "dtPrik"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("TipNar"))))
+                         Otvorena = UnvSQL.cnPosleden IsNot Nothing
                          Clen(pl, "cmdPotvrdi").PerformClick()
                      End If
                  End Sub))
+        Assert.False(Otvorena)
     End Sub
 
     ''' <summary>
