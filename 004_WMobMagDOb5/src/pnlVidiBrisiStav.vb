@@ -68,7 +68,13 @@ Public Class pnlVidiBrisiStav
         txtTezina.Size = New Size(txtTezina.Width, Convert.ToInt32(txtTezina.Height * 1.4))
 
         If modPrv.PrikPaketiZaImaKomerc = "D" Then
-            txtPaketi = New OpstParLblTxt(Me, 54, 160, CInt(Monitor.Spro * 6), "k-krt-paket")
+            ' With alternate units on, the quantity box holds the 160 slot, so the package box sits
+            ' beside the unit of measure.
+            If modPrv.Kgr_AltKolic = "D" Then
+                txtPaketi = New OpstParLblTxt(Me, 160, 75, CInt(Monitor.Spro * 3.5), "k-krt-paket", 110)
+            Else
+                txtPaketi = New OpstParLblTxt(Me, 54, 160, CInt(Monitor.Spro * 6), "k-krt-paket")
+            End If
             txtPaketi.Font = New System.Drawing.Font(txtPaketi.Font.Name, 16, FontStyle.Regular)
         End If
 

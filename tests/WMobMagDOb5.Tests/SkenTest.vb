@@ -179,6 +179,23 @@ Public Class SkenTest
     End Sub
 
     ''' <summary>
+    ''' With alternate units shown too, the line's dialog keeps the package box clear of the quantity box.
+    ''' </summary>
+    <Fact>
+    Public Sub IzmenaStavkaSoPaketiIAltKolic()
+        Dim Preklopeni As Boolean = True
+        NovaBaza("UPDATE eKonfig SET PrikPaketiZaImaKomerc = 'D', Kgr_AltKolic = 'D';")
+        SoGlavna(Sub(f) Nastan(Clen(Skeniraj(f, "5310000001018"), "bGridPrik"), "OnKeyUp"),
+                 Sub(f)
+                     If Not TypeOf f Is frmVidiBrisiStav Then Exit Sub
+                     Dim pnl = Clen(f, "TabCel").TabPages(0)
+                     Preklopeni = Clen(pnl, "txtPaketi").Bounds.IntersectsWith(Clen(pnl, "txtTezina").Bounds)
+                     Clen(pnl, "cmdNaKraj").PerformClick()
+                 End Sub)
+        Assert.False(Preklopeni)
+    End Sub
+
+    ''' <summary>
     ''' With ProvOptZal on: the line's dialog gets the item's stock (000101: 144) and refuses to
     ''' confirm a quantity above it.
     ''' </summary>
