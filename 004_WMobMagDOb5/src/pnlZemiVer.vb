@@ -11,9 +11,10 @@ Partial Public Class pnlZemiVer
     Private WithEvents txtPoraki As OpstTextBox
     Private WithEvents cmdIzlez As OpstButtonLok
     Private WithEvents cmdZemiVer As OpstButtonLok
-    Private FTPIPAdresa As String = "192.168.0.55"
-    Private FTPUsername As String = "Administrator"
-    Private FTPPassword As String = "<ftp-password>"
+    ' The server and its account come from the ftpServer setting (ZemiKonfig).
+    Private FTPIPAdresa As String
+    Private FTPUsername As String
+    Private FTPPassword As String
     Private FTPDir As String = "wMobVer"
 
     Public Sub New(ByVal VoForma As OpstForm)
@@ -234,7 +235,7 @@ Partial Public Class pnlZemiVer
     End Function
     Private Function ZemiKonfig() As Boolean
         Dim sURL As String = ""
-        If zemiUrl.ftpServer.Trim = "" Then sURL = "ftp://Administrator:<ftp-password>@192.168.0.55/wMobVer" Else sURL = zemiUrl.ftpServer.Trim
+        sURL = zemiUrl.ftpServer.Trim
 
         If sURL.StartsWith("ftp://") Then
             sURL = sURL.Replace("ftp://", "")
