@@ -357,7 +357,7 @@ Public Class pnlPopStav
 
     ''' <summary>
     ''' Removes the grid row first. The stored line with Rbr = bTekovnaStavka + 1 is deleted only
-    ''' when the article box is not blank and such a line is found.
+    ''' when the row held an article and such a line is found.
     ''' </summary>
     Private Sub BrisiStavka()
 
@@ -366,13 +366,16 @@ Public Class pnlPopStav
         End If
 
         Dim vkupBr As Integer = tblArtStav.Rows.Count
+        Dim VoDBSifra As String = ""
         If bTekovnaStavka >= 0 AndAlso bTekovnaStavka < vkupBr Then
+            VoDBSifra = tblArtStav.Rows(bTekovnaStavka).Item("Sifra_Art").ToString
             tblArtStav.Rows.RemoveAt(bTekovnaStavka)
         End If
         tblArtStav.AcceptChanges()
 
-        ' A blank article box ends here without touching the database.
-        If txtBrzArt.Text.Trim = "" Then
+        ' A row without an article has no stored line, so the database is left alone. An article
+        ' box cleared on a stored line still deletes that line.
+        If VoDBSifra.Trim = "" Then
             Exit Sub
         End If
 

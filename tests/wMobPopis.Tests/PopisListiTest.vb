@@ -138,6 +138,27 @@ Public Class PopisListiTest
     End Sub
 
     ''' <summary>
+    ''' The article box cleared on a stored line and confirmed deletes that line, and the one after
+    ''' it moves up.
+    ''' </summary>
+    <Fact>
+    Public Sub PraznaSifraBriseStavka()
+        Dim Baza = NovaBaza()
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Jazice(g, 1)
+                                  Vnesi(g, "101", "1", "12345", "2")
+                                  Dim p As pnlPopStav = Clen(g, "_pnlStavki")
+                                  Dim Lista As DataGrid = Clen(p, "_bGridPrik")
+                                  Lista.CurrentRowIndex = 0
+                                  Nastan(Lista, "OnKeyUp")
+                                  Clen(p, "_txtBrzArt").Text = ""
+                                  Vnesi(g, "", "")
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"012345|2|1"}, Lokalno(Baza, "SELECT Sifra_Art || '|' || Kolic || '|' || Rbr FROM ePopListi ORDER BY Rbr"))
+    End Sub
+
+    ''' <summary>
     ''' The unit and the last list number are stored; a new list takes the next number.
     ''' </summary>
     <Fact>
