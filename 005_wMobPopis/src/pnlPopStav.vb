@@ -346,7 +346,7 @@ Public Class pnlPopStav
                     .Item("Sifra_Art") = wSifra
                     .Item("ImeArt") = txtBrzArt.OpisPole
                     .Item("Kolic") = txtKolic.Text
-                    .Item("Pakuv") = txtPakuv.Text
+                    .Item("Pakuv") = Konv.TxtVoDec(txtPakuv.Text)
                     .Item("Rbr") = (bTekovnaStavka + 1).ToString
                 End With
             End If

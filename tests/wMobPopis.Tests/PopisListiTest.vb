@@ -309,4 +309,22 @@ Public Class PopisListiTest
         Assert.Empty(Poraki)
         Assert.Equal(Kolic, Citaj(Baza, "SELECT Kolic FROM ePopListi"))
     End Sub
+
+    ''' <summary>
+    ''' An item without a pack size whose package box is emptied still takes the quantity typed.
+    ''' </summary>
+    <Fact>
+    Public Sub PrazenPaketBezPakuvanje()
+        Dim Baza = NovaBaza("UPDATE eKatart SET ImaKomerc = 0 WHERE Sifra_Art = '000101';")
+        Dim Redovi As String = ""
+        Dim Poraki = SoGlavna(Sub(g)
+                                  Jazice(g, 1)
+                                  Vnesi(g, "101")
+                                  Clen(Clen(g, "_pnlStavki"), "_txtPakuv").Text = ""
+                                  Vnesi(g, "5")
+                                  Redovi = String.Join(";", g.tblStavkitePopListi.Rows.Cast(Of DataRow).Select(Function(r) r("Sifra_Art") & "|" & r("Kolic")))
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("000101|5;|0", Redovi)
+    End Sub
 End Class
