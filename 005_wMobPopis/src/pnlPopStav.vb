@@ -955,6 +955,7 @@ Public Class pnlPopStav
         txtBrzArt.ReadOnly = DaliReadOnly
         txtKolic.ReadOnly = DaliReadOnly
         txtPakuv.ReadOnly = DaliReadOnly
+        cmdBrisiStav.Enabled = Not DaliReadOnly
     End Sub
 
 

@@ -59,7 +59,7 @@ Public Class PopisListiTest
 
     ''' <summary>
     ''' "*" opens the lists; 0 and 1 mark the list under the cursor not sent / sent, and
-    ''' choosing one brings its header and lines (a sent list read-only).
+    ''' choosing one brings its header and lines (a sent list read-only, its lines kept from delete).
     ''' </summary>
     <Fact>
     Public Sub IzberiListaIOznaciPratena()
@@ -71,6 +71,10 @@ Public Class PopisListiTest
                                   Dim Art As TextBox = Clen(Clen(g, "_pnlStavki"), "_txtBrzArt")
                                   Izbrana = g.Broj_Lista & " " & g.Opis & " " & g.Prenesen & " " & CType(Clen(g, "_TabCel"), TabControl).SelectedIndex &
                                             " " & g.tblStavkitePopListi.Rows(0)("Sifra_Art").ToString & " " & Art.ReadOnly
+                                  Dim Stavki As DataGrid = Clen(Clen(g, "_pnlStavki"), "_bGridPrik")
+                                  Stavki.CurrentRowIndex = 0
+                                  Nastan(Stavki, "OnKeyUp")
+                                  CType(Clen(Clen(g, "_pnlStavki"), "_cmdBrisiStav"), Button).PerformClick()
                               End Sub,
                               Sub(f)
                                   If TypeOf f Is frmIzberiDok Then
@@ -85,6 +89,7 @@ Public Class PopisListiTest
         Assert.Empty(Poraki)
         Assert.Equal("5|N;6|D", Citaj(Baza, "SELECT Broj_Lista, Prenesen FROM ePopis ORDER BY Broj_Lista"))
         Assert.Equal("6 Vtora D 1 000102 True", Izbrana)
+        Assert.Equal("6|000102", Citaj(Baza, "SELECT Broj_Lista, Sifra_Art FROM ePopListi WHERE Broj_Lista = 6"))
     End Sub
 
     ''' <summary>
