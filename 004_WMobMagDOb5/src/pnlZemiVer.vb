@@ -234,8 +234,7 @@ Partial Public Class pnlZemiVer
         Return vTemp
     End Function
     Private Function ZemiKonfig() As Boolean
-        Dim sURL As String = ""
-        sURL = zemiUrl.ftpServer.Trim
+        Dim sURL As String = zemiUrl.ftpServer.Trim
 
         If sURL.StartsWith("ftp://") Then
             sURL = sURL.Replace("ftp://", "")
